@@ -5,6 +5,9 @@ set -uo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build EDGE.sln -c Release -nologo -v quiet || { echo "build failed"; exit 1; }
+# Mono cannot open a pseudo-terminal as a serial port: the device tests run with stubs/Devices/ptymodem.c preloaded.
+shim=$(python3 stubs/Devices/device.py --shim) || { echo "shim build failed"; exit 1; }
+export LD_PRELOAD="$shim"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
 dlls=$(ls tests/*/bin/Release/*.Tests.dll)
 log=$(mktemp)

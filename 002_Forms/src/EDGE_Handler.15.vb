@@ -54,7 +54,7 @@ Partial Public Class EDGE_Handler
 		' full path goes to PopulatedFileFields.
 		If fileDialog.ShowDialog <> DialogResult.Cancel Then
 			e.Cell.Value = Path.GetFileName(fileDialog.FileName)
-			PopulatedFileFields(e, fileDialog.FileName)
+			PopulatedFileFields(e.Cell.Row.ListObject.Row, fileDialog.FileName)
 		End If
 	End Sub
 

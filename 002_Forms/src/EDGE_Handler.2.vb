@@ -753,7 +753,7 @@ Partial Public Class EDGE_Handler
                 ' Handlers whose switch comes from the schema can only be added after the loop has
                 ' seen every include.
                 If IxrarioCheck Then
-                    AddHandler Note.ColumnChanged, AddressOf CheckIxrario
+                    AddHandler Note.ColumnChanged, AddressOf CheckChevron
                 End If
                 If BelleVoCheck Then
                     AddHandler FieldSample_v1.ColumnChanged, AddressOf CheckBelleVo

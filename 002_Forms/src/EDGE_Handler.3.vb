@@ -12,7 +12,6 @@ Imports SyreRa.EDGE.DataAccessLayer
 Imports SyreRa.Common.Extensions
 Imports System.Data.SqlTypes
 Imports System.Linq
-Imports EDGE = SyreRa.EDGE
 
 Partial Public Class EDGE_Handler
     Inherits EddCustomHandler

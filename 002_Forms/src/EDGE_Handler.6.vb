@@ -200,7 +200,7 @@ Partial Public Class EDGE_Handler
                 facilityCode = GetFacilityCode()
             End If
             Dim casRnList As New List(Of String)
-            Dim view As DataView = FieldResults_v1.AsDataView()
+            Dim view As DataView = New DataView(FieldResults_v1)
             ' Rows are read newest first, and casRnList keeps only the first row seen per cas_rn.
             ' So stabilization runs once per parameter, on its most recent result. Rows with a
             ' null cas_rn are skipped.

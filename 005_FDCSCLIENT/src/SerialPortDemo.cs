@@ -32,7 +32,8 @@ namespace FDCS_CLIENT
         public SerialPortDemo()
         {
             this.serialPort = new SerialPort();
-            this.serialPort.DiscardNull = true;
+            // Mono does not implement DiscardNull and throws.
+            try { this.serialPort.DiscardNull = true; } catch (NotImplementedException) { }
             this.serialPort.DtrEnable = true;
             this.serialPort.RtsEnable = true;
             this.serialPort.DataReceived += new SerialDataReceivedEventHandler(serialPort_DataReceived);

@@ -4,7 +4,7 @@ using SyreRa.EDGE.Extra.Extensions;
 using SyreRa.EDGE.Extra.Helpers;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinGrid;
-using Syncfusion.XlsIO.Implementation;
+using ColumnStyle = Infragistics.Win.UltraWinGrid.ColumnStyle;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -177,7 +177,7 @@ namespace SyreRa.EDGE.Extra.COC
             if (rvfData != null && rvfData.Tables.Contains("rt_preservative"))
             {
                 UltraDropDown preservativeDataDropDown = new UltraDropDown();
-                preservativeDataDropDown.SetDataBinding(rvfData.Tables["rt_preservative"].AsDataView().ToTable(false, new string[] { "preservative", "preservative_desc" }), null);
+                preservativeDataDropDown.SetDataBinding(new DataView(rvfData.Tables["rt_preservative"]).ToTable(false, new string[] { "preservative", "preservative_desc" }), null);
                 preservativeDataDropDown.ValueMember = preservativeDataDropDown.DisplayMember = "preservative";
                 ultraGrid1.DisplayLayout.Bands[0].Columns["preservative"].ValueList = preservativeDataDropDown;
                 preservativeDataDropDown.DisplayLayout.PerformAutoResizeColumns(false,PerformAutoSizeType.VisibleRows);
@@ -188,7 +188,7 @@ namespace SyreRa.EDGE.Extra.COC
            
             if (_containerReferenceTable != null)
             {
-                var dv = _containerReferenceTable.AsDataView();
+                var dv = new DataView(_containerReferenceTable);
                 // Sorted by code so that the drop-down lists the codes in order.
                 dv.Sort = "container_code";
                 DataTable containerDataTable = dv.ToTable(false, new string[] { "container_code", "remark" });

@@ -98,7 +98,7 @@ namespace SyreRa.EDGE.Extra.COC
             if (rows.Length <= 0)
             {
                 isTableEmpty = true;
-                if (writerFormat.TableInclusion == EDDWriterConfiguration.BlankTableInclusion.IncludeInnerTablesAlways)
+                if (writerFormat.TableInclusion == EDDWriterConfiguration.BlankTableInclusion.IncludeTable)
                 {
                     if (writerFormat.StartGroup)
                     {

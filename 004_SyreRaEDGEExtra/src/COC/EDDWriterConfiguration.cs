@@ -659,6 +659,7 @@ namespace SyreRa.EDGE.Extra.COC
             componentSoil.DistinctColumns.Add("depth");
             componentSoil.DistinctColumns.Add("sys_loc_code");
             componentSoil.StoreFields.Add(new FieldMap { Name = "Depth", EDDName = "depth" });
+            componentSoil.StoreFields.Add(new FieldMap { Name = "PointID", EDDName = "sys_loc_code" });
             componentSoil.FieldNames.Add(new FieldMap { Name = "PointID", EDDName = "sys_loc_code" });
             componentSoil.FieldNames.Add(new FieldMap { Name = "Depth", EDDName = "depth" });
             componentSoil.FieldNames.Add(new FieldMap { Name = "USCS Group Name", EDDName = "material" });

@@ -19,14 +19,29 @@ namespace SyreRa.EDGE.Extra.Controls
         public enum VerticalPresentation
         {
             MultiPage,
-            SinglePage
+            SinglePage,
+            Top = MultiPage,
+            TopPageAlignment = MultiPage,
+            PageAsNecessary = MultiPage,
+            Straight = MultiPage,
+            FitToHeight = SinglePage,
+            PageHeight = SinglePage,
+            DrawOnFirstPage = SinglePage
         }
 
         public enum HorazontalPresentation
         {
             Standard,
             ShrinkStretch,
-            ShrinkOnly
+            ShrinkOnly,
+            Center = Standard,
+            AsIs = Standard,
+            RightPageAlignment = Standard,
+            DrawOnFirstPage = Standard,
+            FitToWidth = ShrinkStretch,
+            PageWidth = ShrinkStretch,
+            Fitted = ShrinkStretch,
+            Best_fit = ShrinkOnly
         }
 
         public enum ImageFileType
@@ -95,6 +110,10 @@ namespace SyreRa.EDGE.Extra.Controls
                     ctrl.BringToFront();
                 }
                 Control.DrawToBitmap(ctrlImg, sourceBounds);
+                if (Type.GetType("Mono.Runtime") != null)
+                {
+                    DrawChildrenToBitmap(Control, ctrlImg, Point.Empty);
+                }
                 foreach (Control ctrl in _behindControls)
                 {
                     ctrl.SendToBack();
@@ -210,6 +229,24 @@ namespace SyreRa.EDGE.Extra.Controls
             return ctrlImg;
         }
 
+        /// <summary>
+        /// Mono's DrawToBitmap draws only the control itself, so its visible children are drawn
+        /// over it, back to front.
+        /// </summary>
+        private static void DrawChildrenToBitmap(Control parent, Bitmap bitmap, Point offset)
+        {
+            for (int i = parent.Controls.Count - 1; i >= 0; i--)
+            {
+                Control child = parent.Controls[i];
+                if (child.Visible && child.Width > 0 && child.Height > 0)
+                {
+                    Rectangle bounds = new Rectangle(offset.X + child.Left, offset.Y + child.Top, child.Width, child.Height);
+                    child.DrawToBitmap(bitmap, bounds);
+                    DrawChildrenToBitmap(child, bitmap, bounds.Location);
+                }
+            }
+        }
+
         private TagMemoryStream ReturnPDFStream(string fileName)
         {
             TagMemoryStream returnStream = new TagMemoryStream();
@@ -256,8 +293,10 @@ namespace SyreRa.EDGE.Extra.Controls
                     {
                         newGraphics.DrawImage(bmp, newSourceRect, sourceRect, GraphicsUnit.Pixel);
                     }
-                    PdfSharp.Drawing.XImage img = workImg;
-                    gfx.DrawImage(img, destinationRect, newSourceRect, PdfSharp.Drawing.XGraphicsUnit.Point);
+                    MemoryStream png = new MemoryStream();
+                    workImg.Save(png, System.Drawing.Imaging.ImageFormat.Png);
+                    PdfSharp.Drawing.XImage img = PdfSharp.Drawing.XImage.FromStream(png);
+                    gfx.DrawImage(img, new PdfSharp.Drawing.XRect(destinationRect.X, destinationRect.Y, destinationRect.Width, destinationRect.Height), new PdfSharp.Drawing.XRect(0, 0, newSourceRect.Width, newSourceRect.Height), PdfSharp.Drawing.XGraphicsUnit.Point);
                 }
                 
 

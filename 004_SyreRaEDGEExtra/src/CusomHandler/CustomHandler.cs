@@ -35,7 +35,7 @@ namespace SyreRa.EDGE.Extra.CusomHandler
         }
 
         /// <summary>
-        /// Returns false unless more than two values are supplied. Modes 1 and 2 replace each value
+        /// Returns false unless more than two values are supplied. Modes 0, 1 and 2 replace each value
         /// with the step to the next value, so values[0..2] become the three successive
         /// differences. Example: 7.0, 7.1, 7.3, 7.2 become 0.1, 0.2, 0.1 in the first three slots.
         /// The caller's list is changed in place.
@@ -45,7 +45,7 @@ namespace SyreRa.EDGE.Extra.CusomHandler
             bool errorStatus = false;
             if (values.Count() > 2)
             {
-                if (percent == 1 || percent == 2)
+                if (percent == 0 || percent == 1 || percent == 2)
                 {
                     // Runs forward so that values[i] is still the original reading when the
                     // difference into values[i - 1] is written.
@@ -69,11 +69,15 @@ namespace SyreRa.EDGE.Extra.CusomHandler
                         // Mode 2 uses a strict limit, so a difference equal to the limit fails.
                         errorStatus = (actionlevel > values[0] && actionlevel > values[1] && (actionlevel > values[2]));
                     }
+                    else
+                    {
+                        errorStatus = (actionlevel >= values[0] && actionlevel >= values[1] && (actionlevel >= values[2]));
+                    }
                 }
                 else
                 {
-                    // Any other mode compares the first three raw readings, not their differences,
-                    // against an inclusive limit.
+                    // Mode 3 compares the first three raw readings, not their differences, against
+                    // an inclusive limit.
                     errorStatus = (actionlevel >= values[0] && actionlevel >= values[1] && (actionlevel >= values[2]));
                 }
             }
@@ -296,7 +300,7 @@ namespace SyreRa.EDGE.Extra.CusomHandler
                     {
                         if ((values = GetResultValues(resultRows, 3)) != null)
                         {
-                            errorStatus = (Math.Abs(actionLevel) > values.Last());
+                            errorStatus = (Math.Abs(actionLevel) > values.First());
                         }
                     }
                     else if (notes.Contains("drophighlow"))
@@ -680,6 +684,29 @@ namespace SyreRa.EDGE.Extra.CusomHandler
                 }
             }
 
+        }
+
+        /// <summary>
+        /// The sample date must fall, by day, within the start and end dates of the SPM task
+        /// (TaskSPM_v1, keyed by scheduled_task_code) of the sample's task_code. A sample without a
+        /// readable date or SPM task passes, and a missing task date leaves that side open.
+        /// </summary>
+        public static bool SPMDateCheck(EddFormatDefinition eddFormatDefinition, DataRow dataRow)
+        {
+            DateTime sampleDate, startDate, endDate;
+            if (!eddFormatDefinition.Tables.Contains("TaskSPM_v1") || !dataRow.Table.Columns.Contains("task_code") || !DateTime.TryParse(dataRow["sample_date"].ToString(), out sampleDate))
+            {
+                return true;
+            }
+
+            DataRow[] taskRows = eddFormatDefinition.Tables["TaskSPM_v1"].Select(string.Format("scheduled_task_code = '{0}'", EscapeFilterValue(dataRow["task_code"].ToString())));
+            if (taskRows.Length == 0)
+            {
+                return true;
+            }
+
+            return (!DateTime.TryParse(taskRows[0]["start_date"].ToString(), out startDate) || sampleDate.Date >= startDate.Date)
+                && (!DateTime.TryParse(taskRows[0]["end_date"].ToString(), out endDate) || sampleDate.Date <= endDate.Date);
         }
 
         private static void ClearStabilizationCriteraMet(EddFormatDefinition eddFormatDefinition, string sys_loc_code, string sys_sample_code)

@@ -13,6 +13,16 @@ using SyreRa.EDGE.Extra;
 namespace SyreRa.EDGE.Extra.DataLoggers
 {
     /// <summary>
+    /// Outcome of ImportGA2000: whether the file was read, and how its units met the stored ones.
+    /// </summary>
+    public struct GA2000Result
+    {
+        public bool ImportResult;
+        public bool NewUnitSet;
+        public bool OldUnitExists;
+    }
+
+    /// <summary>
     /// Static importers, one per logger export format. Each reads one file and appends rows to the
     /// named table of the format definition: first comment rows whose column 0 holds a "#" marker
     /// (location, logger, series, units, depth, offset), then one row per reading.
@@ -41,6 +51,9 @@ namespace SyreRa.EDGE.Extra.DataLoggers
         const string COLUMN_DATE = "date";
         const string COLUMN_SYS_LOC_CODE = "sys_loc_code";        
         const string COLUMN_DEPTH = "depth";
+        const string COLUMN_MODEL_SERIAL = "Model_Serial";
+        const string COLUMN_TASK_CODE = "task_code";
+        const string COMMENT_UNIT_ROW = "#Unit_Row";
 
         /// <summary>
         /// Readings start at column 3 in the table, after the date, site and depth columns these
@@ -649,9 +662,6 @@ namespace SyreRa.EDGE.Extra.DataLoggers
 
                                     table.Rows.Add(commentCasRnRow);
                                     table.Rows.Add(commentUnitRow);
-                                    // The continue skips the ReadLine at the bottom of the loop,
-                                    // because the units line has already been read here.
-                                    continue;
                                 }
                             }
                         }
@@ -757,7 +767,6 @@ namespace SyreRa.EDGE.Extra.DataLoggers
                     {
                         if (mass.ToUpper().Equals("CREATED"))
                         {
-                            newSeries[COLUMN_DATE] = mass + " (Date)";
                             dataColumnIndex++;
                         }
                     }
@@ -1727,9 +1736,8 @@ namespace SyreRa.EDGE.Extra.DataLoggers
                         List<string> depthandunit = depthunits[i].Trim().Split(' ').ToList();
                         //the last block is the unit
                         string wholeColTry = depthandunit[depthandunit.Count - 1];
-                        // For "12.5ft", depthval becomes "125" (the decimal point is dropped) and
-                        // depthunt becomes "ft".
-                        string depthval = Regex.Replace(wholeColTry, "[^0-9]", "");
+                        // For "12.5ft", depthval becomes "12.5" and depthunt becomes "ft".
+                        string depthval = Regex.Replace(wholeColTry, "[^0-9.]", "");
                         string depthunt = Regex.Replace(wholeColTry, "[^A-Za-z]+", "");
                         depth[COLUMN_DATE] = COMMENT_DEPTH;
                         depthUnit[COLUMN_DATE] = COMMENT_DEPTH_UNIT;
@@ -1953,6 +1961,100 @@ namespace SyreRa.EDGE.Extra.DataLoggers
             }
 
             return retVal;
+        }
+
+        /// <summary>
+        /// Reads a gas analyser comma export. A line before the header that holds "Serial No" is the
+        /// instrument line and goes whole into Model_Serial. The header line starts with "ID" and
+        /// names the columns, the next line holds their units, and each later line is a reading:
+        /// its cells go to the table columns of the same name, sys_loc_code takes the ID and
+        /// task_code the given task. The units go to the table's unit row ("#Unit_Row" in
+        /// sys_loc_code): a unit from the file replaces the stored one, and NewUnitSet tells that a
+        /// unit left blank before has been set; a unit the file leaves blank keeps the stored one,
+        /// which OldUnitExists tells.
+        /// </summary>
+        public static GA2000Result ImportGA2000(string fileName, EddFormatDefinition efd, string tableName, string taskCode)
+        {
+            GA2000Result result = new GA2000Result();
+            EddTable table = (EddTable)efd.Tables[tableName];
+
+            try
+            {
+                List<string> lines = File.ReadAllLines(fileName).Select(l => l.Replace("\"", string.Empty)).ToList();
+                int header = lines.FindIndex(l => l.Split(',')[0].Trim().ToUpper().Equals("ID"));
+                if (header < 0 || header + 1 >= lines.Count)
+                {
+                    return result;
+                }
+                string modelSerial = lines.Take(header).LastOrDefault(l => l.Contains("Serial No")) ?? string.Empty;
+
+                List<string> names = lines[header].Split(',').Select(n => n.Trim()).ToList();
+                string[] units = lines[header + 1].Split(',');
+
+                DataRow unitRow = table.Rows.Cast<DataRow>().FirstOrDefault(r => r.RowState != DataRowState.Deleted && r[COLUMN_SYS_LOC_CODE].ToString().StartsWith(COMMENT_UNIT_ROW));
+                bool isNewUnitRow = unitRow == null;
+                if (isNewUnitRow)
+                {
+                    unitRow = table.NewRow();
+                    unitRow[COLUMN_SYS_LOC_CODE] = COMMENT_UNIT_ROW;
+                }
+                for (var i = 0; i < names.Count; ++i)
+                {
+                    if (names[i].Length == 0 || !table.Columns.Contains(names[i]))
+                    {
+                        continue;
+                    }
+                    string unit = i < units.Length ? units[i].Trim() : string.Empty;
+                    bool hasUnit = unitRow[names[i]].ToString().Length > 0;
+                    if (unit.Length > 0)
+                    {
+                        result.NewUnitSet |= !isNewUnitRow && !hasUnit;
+                        unitRow[names[i]] = unit;
+                    }
+                    else
+                    {
+                        result.OldUnitExists |= hasUnit;
+                    }
+                }
+                if (isNewUnitRow)
+                {
+                    table.Rows.Add(unitRow);
+                }
+
+                for (var i = header + 2; i < lines.Count; ++i)
+                {
+                    string[] fields = lines[i].Split(',');
+                    if (fields.All(f => f.Trim().Length == 0))
+                    {
+                        continue;
+                    }
+                    DataRow dr = table.NewRow();
+                    for (var j = 0; j < names.Count && j < fields.Length; ++j)
+                    {
+                        if (names[j].Length > 0 && table.Columns.Contains(names[j]))
+                        {
+                            dr[names[j]] = fields[j].Trim().Length > 0 ? (object)fields[j].Trim() : DBNull.Value;
+                        }
+                    }
+                    dr[COLUMN_SYS_LOC_CODE] = fields[names.IndexOf("ID")].Trim();
+                    if (table.Columns.Contains(COLUMN_MODEL_SERIAL))
+                    {
+                        dr[COLUMN_MODEL_SERIAL] = modelSerial;
+                    }
+                    if (!string.IsNullOrEmpty(taskCode) && table.Columns.Contains(COLUMN_TASK_CODE))
+                    {
+                        dr[COLUMN_TASK_CODE] = taskCode;
+                    }
+                    table.Rows.Add(dr);
+                }
+                result.ImportResult = true;
+            }
+            catch (System.Exception)
+            {
+                result.ImportResult = false;
+            }
+
+            return result;
         }
 
         /// <summary>

@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using SyreRa.EDP.EarthCore;
 using System.Xml.Schema;
 using System.Linq;
+using System.IO;
 
 namespace SyreRa.EDGE.Extra.Helpers
 {  
@@ -118,6 +119,65 @@ namespace SyreRa.EDGE.Extra.Helpers
                 }
             }
             return topValue;
+        }
+
+        /// <summary>
+        /// Returns the enumeration values of the named type in the enum files, or null when no enum
+        /// file defines that type.
+        /// </summary>
+        public static List<string> GetEnumValueList(Format format, string enumString)
+        {
+            XmlSchema enumSchema;
+            XmlSchemaSimpleTypeRestriction restriction = FindEnumRestriction(format.Edd, enumString, out enumSchema);
+            if (restriction == null)
+            {
+                return null;
+            }
+            return restriction.Facets.OfType<XmlSchemaEnumerationFacet>().Select(f => f.Value.Trim()).Where(v => v.Length > 0).ToList();
+        }
+
+        /// <summary>
+        /// Moves the value to the first place of the named enumeration and writes the enum file back,
+        /// so the first value keeps the last choice.
+        /// </summary>
+        public static void MoveEnumValueToTop(Format format, string enumString, string value)
+        {
+            XmlSchema enumSchema;
+            XmlSchemaSimpleTypeRestriction restriction = FindEnumRestriction(format.Edd, enumString, out enumSchema);
+            XmlSchemaEnumerationFacet facet = restriction == null ? null : restriction.Facets.OfType<XmlSchemaEnumerationFacet>().FirstOrDefault(f => f.Value.Trim() == value);
+            if (facet == null)
+            {
+                return;
+            }
+            restriction.Facets.Remove(facet);
+            restriction.Facets.Insert(0, facet);
+            if (!string.IsNullOrEmpty(enumSchema.SourceUri) && new Uri(enumSchema.SourceUri).IsFile)
+            {
+                using (FileStream stream = new FileStream(new Uri(enumSchema.SourceUri).LocalPath, FileMode.Create))
+                {
+                    enumSchema.Write(stream);
+                }
+            }
+        }
+
+        private static XmlSchemaSimpleTypeRestriction FindEnumRestriction(EddFormatDefinition efd, string enumString, out XmlSchema enumSchema)
+        {
+            enumSchema = null;
+            foreach (XmlSchemaInclude inc in efd.Schema.Includes.OfType<XmlSchemaInclude>())
+            {
+                if (inc.Schema != null && inc.SchemaLocation.ToLower().Contains("-enum"))
+                {
+                    foreach (XmlSchemaSimpleType type in inc.Schema.Items.OfType<XmlSchemaSimpleType>())
+                    {
+                        if (string.Compare(type.Name, enumString, true) == 0 && type.Content is XmlSchemaSimpleTypeRestriction)
+                        {
+                            enumSchema = inc.Schema;
+                            return (XmlSchemaSimpleTypeRestriction)type.Content;
+                        }
+                    }
+                }
+            }
+            return null;
         }
     }
 

@@ -299,7 +299,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
 
                                 if (filtersInScan)
                                 {
-                                    foreach (DataRow row in tableInfo.Select(locationFilter.ToString() + mapFilter.ToString()))
+                                    foreach (DataRow row in tableInfo.Select("(" + locationFilter.ToString() + ")" + mapFilter.ToString()))
                                     {
                                         row[map.ColumnName] = scans[map.Position - 1];
                                     }
@@ -315,7 +315,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
                                 Main.GetInstance().GetIntelligentBar().AddLine("" + ComCommunicationValues.DisplayName + ": Unable to find [" + map.TableName + "][" + map.ColumnName + "] in current format");
                             }
                         }
-                        else
+                        else if (!map.Filter)
                         {
                             Main.GetInstance().GetIntelligentBar().AddLine("" + ComCommunicationValues.DisplayName + ": Item position not in scanned value [" + map.TableName + "][" + map.ColumnName + "]");
                         }
@@ -360,6 +360,9 @@ namespace EDGE.Plugins.Devices.ComCommunication
                 try
                 {
                     SerialPort.Open();
+                    //Mono never raises DataReceived: poll the port instead.
+                    if (Type.GetType("Mono.Runtime") != null)
+                        new System.Threading.Thread(PollPort) { IsBackground = true }.Start();
                 }
                 catch (Exception e)
                 {
@@ -368,6 +371,24 @@ namespace EDGE.Plugins.Devices.ComCommunication
             }
 
             return SerialPort.IsOpen;
+        }
+
+        private void PollPort()
+        {
+            try
+            {
+                while (SerialPort.IsOpen)
+                {
+                    if (SerialPort.BytesToRead > 0)
+                        SerialPortDataReceived(SerialPort, null);
+                    else
+                        System.Threading.Thread.Sleep(50);
+                }
+            }
+            catch (InvalidOperationException)
+            {
+                //port closed
+            }
         }
 
         /// <summary>
@@ -462,7 +483,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
 
             public static bool Parse(string stringValue, out DataMappingCollection dataMappingCollection)
             {
-                bool result = false;
+                bool result = true;
                 dataMappingCollection = new DataMappingCollection();
 
                 string[] maps = stringValue.Split(new[] { ',' });

@@ -3,14 +3,10 @@ Imports SyreRa.Common, SyreRa.Common.Data, SyreRa.Common.log4net
 Imports SyreRa.EDP
 Imports SyreRa.EDGE.Forms
 Imports SyreRa.EDGE.Extra.DataLoggers
-Namespace SyreRa.EDGE
+Imports SyreRa.EDGE
 Partial Public Class EDGE_Handler
     Inherits EddCustomHandler
 
-    Dim Connection As Connection
-    Dim Efd As EddFormatDefinition
-    Dim IsEdge As Boolean
-    Dim solinstGoldCreateLevelSeries As Boolean
 
 #Region "Solinst Barologger"
 
@@ -98,13 +94,6 @@ Partial Public Class EDGE_Handler
 
 #Region "Solinst Leveltroll"
 
-    Private Const SERIES_LEVEL As String = "Level"
-    Private Const SERIES_ELEVATION As String = "Elevation"
-    Private Const COMMENT_SYS_LOC_CODE As String = "#sys_loc_code"
-    Private Const COMMENT_LOGGER_ID As String = "#loggerid"
-    Private Const COMMENT_OFFSET As String = "#Offset"
-    Private Const TABLE_SOLINST_BAROLOGGER As String = "Solinst_Barologger"
-    Private Const TABLE_SOLINST_GOLDLEVEL As String = "Solinst_GoldLevel"
 
     ''' <summary>
     ''' Escapes single quotes in a value that is placed inside a quoted SQL or filter literal.
@@ -185,14 +174,6 @@ Partial Public Class EDGE_Handler
     Public Function GetSolinstElevationSeriesId(eddRow As DataRow, targetRow As DataRow) As Object
         Return GetNewLiveLoggerSeriesId(eddRow, targetRow, Me.GetLiveSeriesNameRemap(targetRow.Table.DataSet, targetRow.Table.TableName, SERIES_ELEVATION))
     End Function
-    ''' <summary>
-    ''' The value of the elevation.
-    ''' </summary>
-    Dim _elevationValue As Single?
-    ''' <summary>
-    ''' The height of the transducer.
-    ''' </summary>
-    Dim _heightOfTransducer As Single?
     ''' <summary>
     ''' Determines whether the specified eddRow is solinst/leveltroll elevation data.
     ''' </summary>
@@ -577,11 +558,6 @@ Partial Public Class EDGE_Handler
 #End Region
 
 #Region "Live DataLogger"
-
-    ''' <summary>
-    ''' The logger ids.
-    ''' </summary>
-    Dim loggerIds As Dictionary(Of String, Object)
     ''' <summary>
     ''' Gets the live logger id.
     ''' </summary>
@@ -684,4 +660,3 @@ Partial Public Class EDGE_Handler
 #End Region
 
 End Class
-End Namespace

@@ -1,0 +1,12 @@
+// Stand-in for the host's tab interface (SyreRa.EDGE.Forms.ITabForm): the members a format handler calls.
+namespace SyreRa.EDGE.Forms
+{
+	public partial interface ITabForm
+	{
+		string Name { get; set; }
+
+		void Handler_BeforeEddOpen(object sender, EventArgsEdd e);
+
+		void Handler_AfterEddOpen(object sender, EventArgsEdd e);
+	}
+}

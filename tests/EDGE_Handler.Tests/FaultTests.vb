@@ -1,0 +1,151 @@
+''' <summary>Rules, branches and error paths the jobs rest on.</summary>
+<TestFixture>
+Public Class FaultTests
+
+    Private Shared Function AddRow(table As DataTable, ParamArray values() As Object) As DataRow
+        Dim row As DataRow = table.NewRow()
+        table.Rows.Add(row)
+        For i As Integer = 0 To values.Length - 1 Step 2
+            If values(i + 1) IsNot Nothing Then row(CStr(values(i))) = values(i + 1)
+        Next
+        Return row
+    End Function
+
+    Public Shared Function SampleErrors() As Object
+        Dim a = Args()
+        Dim row = AddRow(OpenFormat().Tables("FieldSample_v1"), "sys_loc_code", a(1), "parent_sample_code", a(2), "sample_type_code", a(0))
+        Return Errors(row, "sys_loc_code") & "|" & Errors(row, "parent_sample_code")
+    End Function
+
+    <TestCase("N", "MW-1", Nothing, "|")>
+    <TestCase("TB", Nothing, Nothing, "|")>
+    <TestCase("FD", "MW-1", "MW-1-20240115", "|")>
+    <TestCase("FD", Nothing, Nothing, "|ParentSampleCodeIsNull")>
+    Public Sub SampleLocationAndParentRules(type As String, location As String, parent As String, expected As String)
+        Assert.That(Run(AddressOf SampleErrors, type, location, parent), [Is].EqualTo(expected))
+    End Sub
+
+    Public Shared Function ResultErrors() As Object
+        Dim a = Args()
+        Dim row = AddRow(OpenFormat().Tables("FieldResults_v1"), "sys_loc_code", "MW-1", "cas_rn", a(0), "remark", a(1), "result_value", a(2))
+        Return Errors(row, "result_value")
+    End Function
+
+    <TestCase("COLOR", "FIELD_PARAMS", "cloudy", "")>
+    <TestCase("PH", "FIELD_PARAMS", "7.2", "")>
+    <TestCase("PH", Nothing, "n/a", "")>
+    <TestCase("PH", "FIELD_PARAMS", "n/a", "MethodRemarkMustBeFourCharacterCodeorActualValue")>
+    Public Sub NumericResultRule(casRn As String, remark As String, value As String, expected As String)
+        Assert.That(Run(AddressOf ResultErrors, casRn, remark, value), [Is].EqualTo(expected))
+    End Sub
+
+    Public Shared Function WellVolume() As Object
+        Dim a = Args()
+        Dim row = AddRow(OpenFormat().Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1", "measured_depth_of_well", "20", "depth_unit", a(0),
+                         "well_diameter", "2", "diameter_unit", a(1), "purge_vol_unit", a(2), "water_level_depth", "10")
+        Return row("well_volume").ToString() & " " & row("purge_vol_unit").ToString()
+    End Function
+
+    <TestCase("ft", "in", "L", "6.18 L")>
+    <TestCase("ft", "ft", "gal", "234.99 gal")>
+    <TestCase("in", "in", Nothing, "0.14 gal")>
+    <TestCase("m", "cm", Nothing, "3.14 L")>
+    Public Sub WellVolumeUnits(depthUnit As String, diameterUnit As String, volumeUnit As String, expected As String)
+        Assert.That(Run(AddressOf WellVolume, depthUnit, diameterUnit, volumeUnit), [Is].EqualTo(expected))
+    End Sub
+
+    Public Shared Function LastReadingErrors() As Object
+        Dim efd = OpenFormat()
+        AddRow(efd.Tables("Location_v1"), "sys_loc_code", "MW-1", "alert_purge_criteria", "LOWFLOW")
+        Dim row As DataRow = Nothing
+        For i As Integer = 0 To 2
+            row = AddRow(efd.Tables("FieldResults_v1"), "sys_loc_code", "MW-1", "sys_sample_code", "S1", "result_date", New DateTime(2024, 1, 15, 10, i, 0),
+                         "cas_rn", "PH", "result_unit", "pH units", "result_value", Args()(i))
+        Next
+        Return Errors(row, "result_value")
+    End Function
+
+    <TestCase("7.0", "7.3", "7.1", "")>
+    <TestCase("7.0", "7.0", "7.0", "QUALITY_ASSURANCE_CHECK")>
+    <TestCase("7.0", "x", "7.1", "")>
+    Public Sub StabilizationOverThreeReadings(first As String, second As String, third As String, expected As String)
+        Assert.That(Run(AddressOf LastReadingErrors, first, second, third), [Is].EqualTo(expected))
+    End Sub
+
+    Public Shared Function Redevelopment() As Object
+        Dim a = Args()
+        Dim row = AddRow(OpenFormat().Tables("Well_Redevelopment"), "sys_loc_code", "MW-1", "TotalVol", a(2), "StartTime", a(0), "StopTime", a(1))
+        Return row("TotalTime").ToString() & " " & row("FlowRate").ToString()
+    End Function
+
+    <TestCase("0930", "1115", "50", "105 0.48")>
+    <TestCase("1400", "1300", "10", "-60 -0.17")>
+    <TestCase("0930", "xx", "10", " ")>
+    Public Sub RedevelopmentTimesAndRates(start As String, [stop] As String, volume As String, expected As String)
+        Assert.That(Run(AddressOf Redevelopment, start, [stop], volume), [Is].EqualTo(expected))
+    End Sub
+
+    Public Shared Function NoteErrors() As Object
+        Dim a = Args()
+        Dim row = AddRow(OpenFormat().Tables("Note"), "sys_loc_code", "MW-1", "completed_date", a(1), "note_category_1", a(0))
+        Return Errors(row, "completed_date")
+    End Function
+
+    <TestCase("Closed", Nothing, "107")>
+    <TestCase("Closed", "2024-01-15", "")>
+    <TestCase("Open", Nothing, "")>
+    Public Sub ClosedNoteNeedsCompletedDate(category As String, completed As String, expected As String)
+        Assert.That(Run(AddressOf NoteErrors, category, If(completed Is Nothing, Nothing, CObj(DateTime.Parse(completed)))), [Is].EqualTo(expected))
+    End Sub
+
+    <Test>
+    Public Sub OutsideEdgeNothingIsCalculated()
+        Dim efd = OpenFormat()
+        AddRow(efd.Tables("Location_v1"), "sys_loc_code", "MW-1", "top_casing_elev", "101.5")
+        Dim level = AddRow(efd.Tables("WaterLevel_v1"), "sys_loc_code", "MW-1", "water_level_depth", "12.25")
+        Assert.That(level("historical_reference_elev"), [Is].EqualTo(DBNull.Value))
+        Assert.That(level("water_level_elev"), [Is].EqualTo(DBNull.Value))
+    End Sub
+
+    Public Shared Function OpenOther() As Object
+        Dim efd = OpenFormat()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "tasks.dat")
+        IO.File.WriteAllLines(file, {"task_code" & vbTab & "task_desc", "T-7" & vbTab & "Well survey"})
+        Dim opened As Boolean = efd.CustomHandler.Open(file, efd, "Task_v1")
+        Return opened.ToString() & " " & efd.Tables("Task_v1").Rows(0)("task_desc").ToString()
+    End Function
+
+    <Test>
+    Public Sub UnmatchedDeviceFileGoesToTheTextLoader()
+        Assert.That(Run(AddressOf OpenOther), [Is].EqualTo("True Well survey"))
+    End Sub
+
+    Public Shared Function LabPreSampling() As Object
+        Dim efd = OpenFormat(True)
+        Dim name As String = efd.CustomHandler.PopulatePreSamplingEdd(efd, CType(efd.package, EddPackage), "T-2024-Q1", "lab")
+        Return name & " " & efd.Tables("LabSample_v1").Rows.Count & " " & efd.Tables("TestResults_v1").Rows.Count & " " & efd.Tables("FieldSample_v1").Rows.Count
+    End Function
+
+    <Test>
+    Public Sub LabPreSamplingFillsTheLabTables()
+        If Environment.GetEnvironmentVariable("EDGE_DB") Is Nothing Then Assert.Ignore("EDGE_DB is not set: run stubs/Database/start.sh")
+        Assert.That(Run(AddressOf LabPreSampling), [Is].EqualTo("T-2024-Q1_lab.FAC1.EDGE 2 4 0"))
+    End Sub
+
+    <TestCase("#units", "field1", "m")>
+    <TestCase("#series", "field2", "TEMPERATURE")>
+    <TestCase("#offset", "field1", Nothing)>
+    Public Sub LoggerHeaderByColumnName(comment As String, column As String, expected As String)
+        Dim efd = OpenFormat()
+        Dim gold = efd.Tables("Solinst_GoldLevel")
+        AddRow(gold, "date", "#series", "field1", "LEVEL", "field2", "TEMPERATURE")
+        AddRow(gold, "date", "#units", "field1", "m", "field2", "Deg C")
+        Dim data = AddRow(gold, "date", "2024/01/15 10:00:00", "field1", "10.1", "field2", "12.5")
+        Assert.That(CType(efd.CustomHandler, EDGE_Handler).GetHeaderInfo(data, comment, column), [Is].EqualTo(expected))
+    End Sub
+
+    <Test>
+    Public Sub ErrSetterNeedsAnErrorObject()
+        Assert.Throws(Of NullReferenceException)(Sub() CType(New EDGE_Handler(), EddCustomHandler).Err = Nothing)
+    End Sub
+End Class
