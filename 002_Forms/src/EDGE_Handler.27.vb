@@ -530,7 +530,7 @@ Partial Public Class EDGE_Handler
             If def.Tables.Contains("GENERICFIELDRESULTS") Then
                 ' Data goes to the selected tab if it can receive sensor data, otherwise to the
                 ' first open tab that can. If neither exists, the rows are left in the table.
-                Dim selectedTab As IReceiverSensorData = TryCast(Forms.Main.GetInstance().GetSelectedITabForm(), IReceiverSensorData)
+                Dim selectedTab As IReceiverSensorData = TryCast(SyreRa.EDGE.Forms.Main.GetInstance().GetSelectedITabForm(), IReceiverSensorData)
                 If selectedTab Is Nothing Then
                     selectedTab = Main.GetInstance().GetTabs().OfType(Of IReceiverSensorData)().FirstOrDefault()
                 End If
@@ -538,7 +538,7 @@ Partial Public Class EDGE_Handler
                     Dim table As EddTable = CType(def.Tables.Item("GENERICFIELDRESULTS"), EddTable)
                     Dim genericSensor As Sensor = Nothing
                     ' get the generic sensor
-                    Dim mgr As SensorManager = Forms.Main.GetInstance().GetSensorManager()
+                    Dim mgr As SensorManager = SyreRa.EDGE.Forms.Main.GetInstance().GetSensorManager()
                     If mgr IsNot Nothing Then
                         ' The sensor is found by exact group and sensor names. If it is absent,
                         ' nothing is sent, but the table is still cleared below.

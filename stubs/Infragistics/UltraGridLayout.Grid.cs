@@ -102,7 +102,7 @@ namespace Infragistics.Win.UltraWinGrid
 
 	public partial class UltraGridBand
 	{
-		internal readonly List<UltraGridColumn> SortedColumns = new List<UltraGridColumn>();
+		public SortedColumnsCollection SortedColumns => _sortedColumns ?? (_sortedColumns = new SortedColumnsCollection(this));
 		internal readonly List<RowsCollection> RowCollections = new List<RowsCollection>();
 		private ColumnFiltersCollection _columnFilters;
 

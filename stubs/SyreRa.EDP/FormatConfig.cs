@@ -49,14 +49,14 @@ namespace SyreRa.EDGE
 		}
 
 		/// <summary>
-		/// Writes the configuration, schema included, to the format's config file.
+		/// Writes the configuration to the format's config file.
 		/// </summary>
 		public void Save()
 		{
 			XmlDocument doc = new XmlDocument();
 			using (StringWriter writer = new StringWriter())
 			{
-				WriteXml(writer, XmlWriteMode.WriteSchema);
+				WriteXml(writer);
 				doc.LoadXml(writer.ToString());
 			}
 			doc.DocumentElement.SetAttribute("version", Version);

@@ -5,7 +5,7 @@ Imports SyreRa.EDGE.BaseForms.Forms
 Namespace Forms
 Public Class TabFieldSamples
     Inherits BaseFormMenu
-    Implements SyreRa.EDGE.Forms.ITabForm, SyreRa.EDGE.Forms.ITabFormDataStatus, SyreRa.EDGE.IReceiverSensorData, SyreRa.EDGE.Forms.ITabExporterLite, SyreRa.EDGE.BaseForms.Interfaces.ICustomFileForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomGridForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomViewForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomAttachmentsForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomNavigateForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomEditForm
+    Implements SyreRa.EDGE.Forms.ITabForm, SyreRa.EDGE.Forms.ITabRowsCount, SyreRa.EDGE.Forms.ITabSpmData, SyreRa.EDGE.IReceiverSensorData, SyreRa.EDGE.Forms.ITabExporterLite, SyreRa.EDGE.BaseForms.Interfaces.ICustomFileForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomGridForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomViewForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomAttachmentsForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomNavigateForm, SyreRa.EDGE.BaseForms.Interfaces.ICustomEditForm
 
     ''' <summary>
     ''' Tab positions in UltraTabControl1, in the order the designer adds them: water level and
@@ -648,7 +648,7 @@ Public Class TabFieldSamples
     ''' Returns    :  list of table names (empty for now)
     ''' 
     ''' -----------------------------------------------------------------------------
-    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String) Implements ITabForm.GetUsedTableNames
+    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String)
         Return New List(Of String)()
     End Function
     ''' -----------------------------------------------------------------------------
@@ -662,7 +662,7 @@ Public Class TabFieldSamples
     ''' Returns    :  boolean value if format is/is not compatible
     ''' 
     ''' -----------------------------------------------------------------------------
-    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean Implements SyreRa.EDGE.Forms.ITabForm.IsCompatibleFormat
+    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean
         Return SyreRa.EDGE.BaseForms.Forms.BaseFormMenu.CheckCompatibleFormat(aFormat, Me.GetUsedTableNames)
     End Function
     ''' -----------------------------------------------------------------------------
@@ -810,11 +810,11 @@ Public Class TabFieldSamples
     ''' Returns    :  nohting.
     ''' 
     ''' -----------------------------------------------------------------------------
-    Public Sub DisplayData(ByRef ultraGrid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal displayFlag As Boolean) Implements SyreRa.EDGE.IReceiverSensorData.DisplayData
+    Public Sub DisplayData(ByRef ultraGrid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal displayFlag As Boolean)
         Me.ucFieldChemistry.DisplayData(ultraGrid, displayFlag)
     End Sub
 
-    Public Sub MergeData(ByRef rowEdd As System.Data.DataRow, ByVal eddColumnName As String, ByVal value As Object) Implements SyreRa.EDGE.IReceiverSensorData.MergeData
+    Public Sub MergeData(ByRef rowEdd As System.Data.DataRow, ByVal eddColumnName As String, ByVal value As Object)
         Me.ucFieldChemistry.MergeData(rowEdd, eddColumnName, value)
     End Sub
 
@@ -829,7 +829,7 @@ Public Class TabFieldSamples
     ''' Returns    :  nothing.
     ''' 
     ''' -----------------------------------------------------------------------------
-    Public Sub ReceiveSensorData(ByRef sd As SensorData) Implements SyreRa.EDGE.IReceiverSensorData.ReceiveSensorData
+    Public Sub ReceiveSensorData(ByRef sd As SensorData)
         Me.ucFieldChemistry.ReceiveSensorData(sd)
     End Sub
     ''' -----------------------------------------------------------------------------
@@ -1019,7 +1019,7 @@ Public Class TabFieldSamples
         End If
     End Sub
 
-    Public Sub Handler_LiteToolbar_AddItemsToExport(ByVal sender As Object)
+    Public Sub Handler_LiteToolbar_AddItemsToExport(ByVal sender As Object) Implements SyreRa.EDGE.Forms.ITabExporterLite.Handler_Form_LiteToolbar_AddItemsToExport
         If Me.dmLiteManager Is Nothing Then
             Throw New NotSupportedException("EDGE Lite Export is not possible, EDGE Lite Manager is not set.")
         End If
@@ -1057,13 +1057,13 @@ Public Class TabFieldSamples
         Me.dmLiteManager.AddToExport(_LiteFormList)
     End Sub
 
-    Public Function TabRowsCount(ByVal locationRow As System.Data.DataRow) As Integer Implements SyreRa.EDGE.Forms.ITabFormDataStatus.TabRowsCount
+    Public Function TabRowsCount(ByVal locationRow As System.Data.DataRow) As Integer Implements SyreRa.EDGE.Forms.ITabRowsCount.TabRowsCount
         Return Me.dmProxySamples.TabRowsCount(locationRow)
     End Function
-    Public Function HasSPMRows(ByVal locationRow As System.Data.DataRow) As Boolean Implements SyreRa.EDGE.Forms.ITabFormDataStatus.HasSPMRows
+    Public Function HasSPMRows(ByVal locationRow As System.Data.DataRow) As Boolean Implements SyreRa.EDGE.Forms.ITabSpmData.HasSPMRows
         Return CBool(Me.dmProxySamples.HasSPMRows(locationRow))
     End Function
-    Public Function TabInError(ByVal locationRow As System.Data.DataRow) As Boolean Implements SyreRa.EDGE.Forms.ITabFormDataStatus.TabInError
+    Public Function TabInError(ByVal locationRow As System.Data.DataRow) As Boolean
         ' The tab is in error when either the samples proxy or the purge proxy reports an error
         ' for the location.
         Return False OrElse Me.dmProxySamples.TabInError(locationRow) OrElse dmProxyWLPurge.TabInError(locationRow)

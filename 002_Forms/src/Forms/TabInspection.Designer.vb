@@ -205,7 +205,7 @@ Partial Class TabInspection
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(678, 403)
-        Me.Name = "TabInspection"
+        MyBase.Name = "TabInspection"
         Me.helpProvider.SetShowHelp(Me, True)
         Me.Text = "TabInspection"
         Me.BaseFormMenu_Fill_Panel.ClientArea.ResumeLayout(False)

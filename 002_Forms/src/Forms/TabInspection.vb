@@ -9,7 +9,7 @@ Namespace Forms
 Public Class TabInspection
     Inherits SyreRa.EDGE.BaseForms.Forms.BaseFormMenu
     Implements SyreRa.EDGE.Forms.ITabForm,
-               SyreRa.EDGE.Forms.ITabFormDataStatus,
+               SyreRa.EDGE.Forms.ITabRowsCount, SyreRa.EDGE.Forms.ITabSpmData,
                SyreRa.EDGE.Forms.ITabExporterLite,
                SyreRa.EDGE.BaseForms.Interfaces.ICustomEditForm,
                SyreRa.EDGE.BaseForms.Interfaces.ICustomFileForm,
@@ -250,12 +250,12 @@ Public Class TabInspection
     'In EDP, a table that has a group_type always exist with the Corresponding 
     'group_id (casing Is important) in global And project
 
-    Function GetUsedTableNames() As List(Of String) Implements SyreRa.EDGE.Forms.ITabForm.GetUsedTableNames
+    Function GetUsedTableNames() As List(Of String)
         ' These names must match the RVF table names, including case.
         Return New List(Of String) From {"Location_v1", "LocationParameter_v1", "Files_v1"}
     End Function
 
-    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean Implements SyreRa.EDGE.Forms.ITabForm.IsCompatibleFormat
+    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean
         Return CheckCompatibleFormat(aFormat, GetUsedTableNames())
     End Function
 
@@ -335,7 +335,7 @@ Public Class TabInspection
 
 #Region "ITabFormDataStatus"
 
-    Public Function TabInError(ByVal locationRow As DataRow) As Boolean Implements SyreRa.EDGE.Forms.ITabFormDataStatus.TabInError
+    Public Function TabInError(ByVal locationRow As DataRow) As Boolean
         Return dmProxy.TabInError(locationRow)
     End Function
 

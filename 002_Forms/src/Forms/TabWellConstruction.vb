@@ -134,7 +134,7 @@ Public Class TabWellConstruction
 
 #Region "ITabForm Implementation"
 
-    Public ReadOnly Property Form() As System.Windows.Forms.Form Implements SyreRa.EDGE.Forms.ITabForm.Form
+    Public ReadOnly Property Form() As System.Windows.Forms.Form Implements SyreRa.EDGE.Forms.ITabForm.Form, SyreRa.EDGE.IFormSnapshot.Form
         Get
             Return Me
         End Get
@@ -161,7 +161,7 @@ Public Class TabWellConstruction
     ''' <summary>
     ''' Gets the user input fields associated with the form if any
     ''' </summary>
-    Public Function GetUserInputFields() As List(Of IUserInputField) Implements SyreRa.EDGE.Forms.ITabForm.GetUserInputFields
+    Public Function GetUserInputFields() As List(Of IUserInputField) Implements SyreRa.EDGE.ITabFormTouchUI.GetUserInputFields
         ' The list is built once and cached. Binders added later by SetupControlBinders are not
         ' picked up, so the first call must come after the format is opened.
         If Me.dmUserInputFields Is Nothing Then
@@ -305,7 +305,7 @@ Public Class TabWellConstruction
     ''' </summary>
     ''' <param name="locationRow">Row of the dataset</param>
     ''' <returns>List of TagMemoryStream</returns>
-    Public Function GetStreamsToPrint(ByVal locationRow As DataRow) As List(Of TagMemoryStream)
+    Public Function GetStreamsToPrint(ByVal locationRow As DataRow) As List(Of TagMemoryStream) Implements SyreRa.EDGE.IFormSnapshot.GetStreamsToPrint
         Dim resultList As New List(Of TagMemoryStream)
         Dim locationColKey As String = dmFormat.FormatInfo.GetLocationColKey()
         If Not locationRow Is Nothing AndAlso Not String.IsNullOrEmpty(locationRow(locationColKey).ToString()) Then
@@ -346,11 +346,11 @@ Public Class TabWellConstruction
     ''' <summary>
     ''' No table names are declared to CheckCompatibleFormat.
     ''' </summary>
-    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String) Implements SyreRa.EDGE.Forms.ITabForm.GetUsedTableNames
+    Public Function GetUsedTableNames() As System.Collections.Generic.List(Of String)
         Return New List(Of String)
     End Function
 
-    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean Implements SyreRa.EDGE.Forms.ITabForm.IsCompatibleFormat
+    Public Function IsCompatibleFormat(ByVal aFormat As SyreRa.EDGE.Format) As Boolean
         Return BaseFormMenu.CheckCompatibleFormat(aFormat, Me.GetUsedTableNames)
     End Function
 
@@ -430,7 +430,7 @@ Public Class TabWellConstruction
 
 #Region "Helpers"
 
-    Private Sub Handler_NoRowPresentForDataEntry(ByVal sender As SyreRa.EDGE.IControlRowBinder, ByVal value As String)
+    Private Sub Handler_NoRowPresentForDataEntry(ByRef sender As SyreRa.EDGE.IControlRowBinder, ByVal value As String)
         ' Without a selected location there is no key to attach a new row to, so nothing is
         ' created.
         If dmRowLocation Is Nothing Then Exit Sub
@@ -448,7 +448,7 @@ Public Class TabWellConstruction
     ''' The end depth comes from total_depth and the diameter from hole_diameter, each with its
     ''' unit.
     ''' </summary>
-    Private Sub Handler_NoRowPresentForDataEntryBackfillBase(ByVal sender As SyreRa.EDGE.IControlRowBinder, ByVal value As String)
+    Private Sub Handler_NoRowPresentForDataEntryBackfillBase(ByRef sender As SyreRa.EDGE.IControlRowBinder, ByVal value As String)
         Dim table As DataTable = dmEdd.Tables(sender.TableName)
         Dim row As DataRow = table.NewRow
         row.Item(dmFormat.FormatInfo.GetLocationColKey) = dmRowLocation(dmFormat.FormatInfo.GetLocationColKey)
@@ -460,13 +460,13 @@ Public Class TabWellConstruction
         ' type. The backfill starts where the first FILTER_PACK row ends. For example, with
         ' total_depth 30 and a filter pack ending at 25, the new row spans 25 to 30. With no
         ' filter pack row, start_depth stays DBNull.
-        Dim rows() As DataRow = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").ToString().Replace("'", "''"), "FILTER_PACK"))
+        Dim rows() As DataRow = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").ToString().Replace("'", "''"), GetClientSegmentType("FILTER_PACK")))
         If rows.Length > 0 Then row.Item("start_depth") = rows(0).Item("end_depth")
         sender.PopulateRow(row)
         table.Rows.Add(row)
     End Sub
 
-    Private Sub Handler_NoRowPresentForDataEntrySump(ByVal sender As SyreRa.EDGE.IControlRowBinder, ByVal value As String)
+    Private Sub Handler_NoRowPresentForDataEntrySump(ByRef sender As SyreRa.EDGE.IControlRowBinder, ByVal value As String)
         Dim table As DataTable = dmEdd.Tables(sender.TableName)
         Dim row As DataRow = table.NewRow
         row.Item(dmFormat.FormatInfo.GetLocationColKey) = dmRowLocation(dmFormat.FormatInfo.GetLocationColKey)
@@ -475,14 +475,14 @@ Public Class TabWellConstruction
         ' the start of the first END_CAP row. For example, a screen ending at 20 and an end cap
         ' starting at 22 give a sump from 20 to 22. Any segment that is missing leaves its columns
         ' DBNull.
-        Dim rows() As DataRow = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").ToString().Replace("'", "''"), "SCREEN"))
+        Dim rows() As DataRow = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").ToString().Replace("'", "''"), GetClientSegmentType("SCREEN")))
         If rows.Length > 0 Then
             row.Item("start_depth") = rows(0).Item("end_depth")
             row.Item("inner_diameter") = rows(0).Item("inner_diameter")
             row.Item("diameter_unit") = rows(0).Item("diameter_unit")
         End If
 
-        rows = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").ToString().Replace("'", "''"), "END_CAP"))
+        rows = dmFormat.Edd.Tables(FormatInfoEQEDD.TABLE_WellConstruction).Select(String.Format("segment_type = '{1}' and sys_loc_code='{0}'", dmRowLocation("sys_loc_code").ToString().Replace("'", "''"), GetClientSegmentType("END_CAP")))
         If rows.Length > 0 Then
             row.Item("end_depth") = rows(0).Item("start_depth")
             row.Item("depth_unit") = rows(0).Item("depth_unit")
@@ -954,7 +954,7 @@ Public Class TabWellConstruction
     ''' the codes this format uses.
     ''' </summary>
     Private Function GetClientSegmentType(ByVal segmentType As String) As String
-        Return EdpHelper.GetRemapInternal("edge_segment_type", "segment_type", segmentType, dmFormat.Rvf)
+        Return SyreRa.EDGE.Helpers.EdpHelper.GetRemapInternal("edge_segment_type", "segment_type", segmentType, dmFormat.Rvf)
     End Function
 
     Private Sub CopyWellInstallation()

@@ -1,5 +1,6 @@
 using SyreRa.EDGE;
 using EDGE.CustomForms.Helpers;
+using SyreRa.EDGE.Extra.Helpers;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -59,6 +60,7 @@ namespace EDGE.CustomForms.Controls
       _edgeFormat = edgeFormat;
 
       _flowLayoutPanel.Controls.Clear();
+      _magsCheckbox.Clear();
 
       List<string> analyteGroups = new List<string>();
       List<string> analyteMembers = new List<string>();

@@ -88,7 +88,7 @@ namespace EDGE.CustomForms.Controls
             // "cas_rn" field given to AnalyteMagToolManager and to AddCategoryResults.
             _proxyResults.EddField_FieldParameter = "cas_rn";
             _proxyResults.Handler_AfterFormatOpened(sender, e);
-            _analyteMagToolManager = new AnalyteMagToolManager("cas_rn", "Menu.MAG", ",", _proxyResults);
+            _analyteMagToolManager = new AnalyteMagToolManager("cas_rn", "Menu.MAG", null, _proxyResults);
             _analyteMagToolManager.SetupAnalyteMagMenu("rt_mth_anl_group", "rt_mth_anl_group_member", e.Format, _ultraToolbarsManager, _ultraToolbarsManager.Toolbars[0], MagShortcuts);
             if (SensorToolSupport)
             {
@@ -397,7 +397,7 @@ namespace EDGE.CustomForms.Controls
 
         private void UpdateGridSize()
         {
-            GridSizer.AutoSizeGrid(_resultUltraGrid);
+            Helpers.GridSizer.AutoSizeGrid(_resultUltraGrid);
             // The grid always ends 50 px taller than the height GridSizer computed.
             _resultUltraGrid.Height = _resultUltraGrid.Height + 50;
             // When the global autosize option is on, every resize switches columns back to

@@ -8,7 +8,6 @@ using SyreRa.EDGE.Extra;
 using SyreRa.EDGE;
 using SyreRa.EDGE.Helpers;
 using SyreRa.EDGE.Extra.Helpers;
-using SyreRa.EDGE.Extra.WebHelp.Common.Ext;
 
 using Infragistics.Shared;
 using Infragistics.Win;

@@ -8,7 +8,6 @@ using SyreRa.EDGE.Controls;
 using SyreRa.EDGE.Data;
 using SyreRa.EDGE.Extra;
 using SyreRa.EDGE.Extra.Helpers;
-using SyreRa.EDGE.Extra.Constants;
 using EDGE.CustomForms.Helpers;
 using Infragistics.Win.UltraWinGrid;
 using DataRow = System.Data.DataRow;

@@ -14,7 +14,6 @@ using SyreRa.EDGE.Extra.Helpers;
 using Infragistics.Win.UltraWinToolbars;
 using EDGE.CustomForms.Forms.Dialogs;
 using EDGE.CustomForms.Models;
-using SyreRa.EDGE.Extra.Helpers.IConsole;
 
 namespace EDGE.CustomForms.Forms
 {

@@ -7,7 +7,6 @@ using SyreRa.EDP;
 using EDGE.CustomForms.Controls;
 using EDGE.CustomForms.Forms.Dialogs;
 using EDGE.CustomForms.Helpers;
-using EDGE.CustomForms.Interfaces;
 using EDGE.CustomForms.Model;
 using EDGE.CustomForms.Models;
 using Infragistics.Win.Printing;

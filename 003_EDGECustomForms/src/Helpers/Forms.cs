@@ -12,7 +12,6 @@ using SyreRa.EDGE.Extra;
 using SyreRa.EDGE.Helpers;
 using SyreRa.EDGE.Forms;
 using SyreRa.EDGE.Extra.Helpers;
-using SyreRa.EDGE.Extra.WebHelp.Common.Ext;
 using System.IO;
 
 using System.Windows.Forms;
@@ -50,9 +49,9 @@ namespace EDGE.CustomForms.Helpers
             if (eddTaskCodeRequired && selectedTask == null)
             {
                 List<Task> taskList = Main.GetInstance().GetTaskChooser().GetTasks();
-                // The chooser's own task list is passed by reference, so a task created in the
-                // selector may be added to that list.
-                selectedTask = TaskHelper.SelectOrCreate(ref format, true, "Please select or create a task first.", true,  ref taskList);
+                // The chooser's own task list is passed, so a task created in the selector is
+                // added to that list.
+                selectedTask = TaskHelper.SelectOrCreate(format, true, "Please select or create a task first.", true,  taskList);
                 if (selectedTask == null)
                 {//cant continue with out a task
                     return false;
@@ -89,7 +88,7 @@ namespace EDGE.CustomForms.Helpers
             if (eddTaskCodeRequired && !isSpmRow && selectedTask == null)
             {
                 List<Task> taskList = Main.GetInstance().GetTaskChooser().GetTasks();
-                selectedTask = TaskHelper.SelectOrCreate(ref format, true, "Please select or create a task first.", true,  ref taskList);
+                selectedTask = TaskHelper.SelectOrCreate(format, true, "Please select or create a task first.", true,  taskList);
                 if (selectedTask == null)
                 {//cant continue with out a task
                     return false;
@@ -320,7 +319,7 @@ namespace EDGE.CustomForms.Helpers
         public static DataView GetLocationDataView(DataTable locationTable, string sortColumn, Format format, List<string> locationsToSearch = null)
         {
             // The sort sets the order that FindNextLocation and Next follow, for example rank.
-            DataView dv = locationTable.AsDataView(); //use this to sort by rank
+            DataView dv = new DataView(locationTable); //use this to sort by rank
             dv.Sort = sortColumn;
 
             // The first column is taken as the location code column for the comment filter, while

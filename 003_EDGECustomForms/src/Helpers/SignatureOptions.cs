@@ -36,8 +36,7 @@ namespace EDGE.CustomForms.Helpers
         }
 
         /// <summary>
-        /// Filled only by the list constructor and AddNewSignature. The two-key constructor leaves
-        /// it empty, so the index-based methods then throw.
+        /// Filled by the constructors and AddNewSignature.
         /// </summary>
         List<SignatureDetails> sigDetails = new List<SignatureDetails>();
 
@@ -51,6 +50,8 @@ namespace EDGE.CustomForms.Helpers
             _signatureName1 = signatureKey1 + "_NAME";
             _signatureKey2 = signatureKey2;
             _signatureName2 = signatureKey2 + "_NAME";
+            AddNewSignature(signatureKey1);
+            AddNewSignature(signatureKey2);
         }
 
         /// <summary>

@@ -3,8 +3,6 @@ namespace SyreRa.EDGE.Forms
 {
 	public partial interface ITabForm
 	{
-		string Name { get; set; }
-
 		void Handler_BeforeEddOpen(object sender, EventArgsEdd e);
 
 		void Handler_AfterEddOpen(object sender, EventArgsEdd e);

@@ -24,15 +24,19 @@ namespace SyreRa.EDGE.Forms
 		}
 
 		/// <summary>
-		/// Opens the current format again from its files, so changed settings, schema and enumerations take effect; without
-		/// force, a format whose EDD has unsaved changes stays as it is.
+		/// Opens the current format again from its files (with its tabs and the open EDD), so changed settings, schema and
+		/// enumerations take effect; without force, a format whose EDD has unsaved changes stays as it is.
 		/// </summary>
 		public void ReopenFormat(bool force)
 		{
 			if (!force && _format.Edd.HasChanges())
 				return;
-			Format reopened = Format.Open(_format.Edd.Filename);
-			SetFormat(reopened);
+			string eddFile = _eddFile;
+			OpenFormat(_format.Edd.Filename);
+			if (eddFile != null)
+				OpenEdd(eddFile);
+			else
+				NewEdd();
 		}
 
 		/// <summary>The user settings (SyreRa.Common.CurrentUser) are read from settings.xml on every call, so nothing is cached here.</summary>

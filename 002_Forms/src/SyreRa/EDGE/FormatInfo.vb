@@ -545,7 +545,7 @@ Namespace SyreRa.EDGE
             Return FormatInfoEQEDD_FileInfo.GetFileRows(eddRow, infoRow, Me, Me, FIELD_PlaceType, FIELD_PlaceCode, FIELD_PlaceSubCode)
         End Function
 
-        Public Overloads Function AddFileRow(ByRef eddRow As DataRow, ByRef infoRow As DataRow) As Data.DataRow Implements IFormatInfoFile.AddFileRow
+        Public Overloads Function AddFileRow(ByRef eddRow As DataRow, ByRef infoRow As DataRow) As DataRow Implements IFormatInfoFile.AddFileRow
             Return FormatInfoEQEDD_FileInfo.AddFileRow(eddRow, infoRow, Me, Me, FIELD_PlaceType, FIELD_PlaceCode, FIELD_PlaceSubCode)
         End Function
 
@@ -694,15 +694,15 @@ Namespace SyreRa.EDGE
                 Case TAB_NAME_Calibration
                     tabForm = New SyreRa.EDGE.GenericForms.Forms.TabGenericCalibration(TABLE_Equipment, TABLE_Calibration, TABLE_CalibrationNotes, TAB_NAME_Calibration)
                 Case TAB_NAME_ACTIVITYSPM_PURGE
-                    tabForm = New SyreRa.EDGE.Forms.TabActivitySPM_Purge
+                    tabForm = New Global.TabActivitySPM_Purge
                 Case TAB_NAME_ACTIVITYSPM_WATERLEVEL
-                    tabForm = New SyreRa.EDGE.Forms.TabActivitySPM_WaterLevel
+                    tabForm = New Global.Forms.TabActivitySPM_WaterLevel
                 Case TAB_NAME_FIELD_SAMPLES
-                    tabForm = New SyreRa.EDGE.Forms.TabFieldSamples
+                    tabForm = New Global.Forms.TabFieldSamples
                 Case TAB_NAME_Inspection
-                    tabForm = New SyreRa.EDGE.Forms.TabInspection
+                    tabForm = New Global.Forms.TabInspection
                 Case TAB_NAME_WellConstruction
-                    tabForm = New SyreRa.EDGE.Forms.TabWellConstruction
+                    tabForm = New Global.Forms.TabWellConstruction
 
                 Case TAB_NAME_Drill_Parameter
                     tabForm = New SyreRa.EDGE.GenericForms.Forms.TabGenericProxyMulti(TABLE_Drill_Parameter, DataTableProxyMulti.SpmTables.NONE, TAB_NAME_Drill_Parameter)
@@ -1111,8 +1111,8 @@ Namespace SyreRa.EDGE
         Public Function GenerateCOCId() As String Implements IFormatInfoCOCGeneration.GenerateCOCId
             Dim cocId As String = String.Empty
             ' Returns an empty string when the custom handler is not an EDGE_Handler.
-            If TypeOf Format.Edd.CustomHandler Is EDGE_Handler Then
-                cocId = TryCast(Format.Edd.CustomHandler, EDGE_Handler).CreateCOCId()
+            If TypeOf Format.Edd.CustomHandler Is Global.EDGE_Handler Then
+                cocId = TryCast(Format.Edd.CustomHandler, Global.EDGE_Handler).CreateCOCId()
 
             End If
             Return cocId
