@@ -52,7 +52,8 @@ namespace SyreRa.EDGE.Extra.Helpers
 		/// </summary>
 		void fsw_Created(object sender, FileSystemEventArgs e)
 		{
-			// A path counts once, even if it gets both Created and Changed events.
+			// A path counts once, even if it gets both Created and Changed events (on two threads).
+			lock (_filePaths)
 			if (!_filePaths.Contains(e.FullPath))
 			{
 				_filePaths.Add(e.FullPath);
@@ -66,6 +67,7 @@ namespace SyreRa.EDGE.Extra.Helpers
 		/// </summary>
 		void fsw_Changed(object sender, FileSystemEventArgs e)
 		{
+			lock (_filePaths)
 			if (!_filePaths.Contains(e.FullPath))
 			{
 				_filePaths.Add(e.FullPath);
