@@ -9,6 +9,7 @@ namespace
 	using System.IO;
 	using System.Linq;
 	using System.Windows.Forms;
+	using MessageBox = SyreRa.EDGE.Helpers.MessageBoxHelper;
 	using System.Xml;
 	using System.Xml.Schema;
 

@@ -14,6 +14,7 @@ namespace Infragistics.Win.UltraWinGrid
 		private string _dataMember = "";
 		private bool _initializing;
 		private RowsCollection _rows;
+		private DataTable _boundTable;
 
 		protected UltraGridBase()
 		{
@@ -82,7 +83,24 @@ namespace Infragistics.Win.UltraWinGrid
 					DisplayLayout.Bands.Add(new UltraGridBand(DisplayLayout, "", null, null));
 			}
 			_rows = new RowsCollection(list == null ? null : DisplayLayout.Bands[0], list, null);
+			_boundTable = (list as DataView)?.Table;
+			if (_boundTable != null)
+				_boundTable.Columns.CollectionChanged += BoundColumnsChanged;
 			OnDataBound();
+			InvalidateView();
+		}
+
+		/// <summary>A column added to the bound table after binding becomes a column of band 0.</summary>
+		private void BoundColumnsChanged(object sender, CollectionChangeEventArgs e)
+		{
+			if (e.Action != CollectionChangeAction.Add || !(e.Element is DataColumn column) || _rows.List == null || DisplayLayout.Bands[0].Columns.Exists(column.ColumnName))
+				return;
+			PropertyDescriptor property = ListBindingHelper.GetListItemProperties(_rows.List)[column.ColumnName];
+			if (property == null)
+				return;
+			UltraGridColumn added = new UltraGridColumn(DisplayLayout.Bands[0], column.ColumnName, property);
+			added.Header.Caption = column.Caption;
+			DisplayLayout.Bands[0].Columns.Add(added);
 			InvalidateView();
 		}
 
@@ -145,6 +163,9 @@ namespace Infragistics.Win.UltraWinGrid
 
 		private void DetachRows()
 		{
+			if (_boundTable != null)
+				_boundTable.Columns.CollectionChanged -= BoundColumnsChanged;
+			_boundTable = null;
 			foreach (UltraGridBand band in DisplayLayout.Bands)
 			{
 				foreach (RowsCollection rows in band.RowCollections)

@@ -182,11 +182,13 @@ namespace Infragistics.Win.UltraWinGrid
 		}
 
 		public UltraGridBand Band { get; }
-		public string Key { get; }
+		public string Key { get; set; }
 		public int Index { get; internal set; }
 		// Null for a list of plain values, whose one column holds the item itself.
 		internal PropertyDescriptor Descriptor { get; }
-		public Type DataType => Descriptor?.PropertyType ?? typeof(object);
+		// An unbound column (no descriptor) keeps the type it is given.
+		private Type _dataType;
+		public Type DataType { get { return Descriptor?.PropertyType ?? _dataType ?? typeof(object); } set { _dataType = value; } }
 		public HeaderBase Header { get; } = new HeaderBase();
 		public ColumnAutoSizeMode AutoSizeMode { get; set; }
 		public string Format { get; set; }

@@ -1,6 +1,6 @@
 // Stand-in for the Infragistics tool bars (Infragistics.Win.UltraWinToolbars): the manager's ribbon groups and tool bars
 // are shown as Windows Forms ToolStrips in its dock areas; a click raises ToolClick with the manager's tool of that key
-// (tools of the same key share their properties), a state button toggles Checked first.
+// (tools of the same key share their properties, shown again when one changes), a state button toggles Checked first.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -19,15 +19,21 @@ namespace Infragistics.Win.UltraWinToolbars
 
 	public partial class AppearancesHolder
 	{
-		public Appearance Appearance { get; set; }
+		public Appearance Appearance { get; set; } = new Appearance();
 	}
 
 	public partial class SharedProps
 	{
-		public string Caption { get; set; }
+		private string _caption;
+		private bool _enabled = true;
+		private bool _visible = true;
+
+		internal Action Changed;
+
+		public string Caption { get { return _caption; } set { _caption = value; Changed?.Invoke(); } }
 		public string ToolTipText { get; set; }
-		public bool Enabled { get; set; } = true;
-		public bool Visible { get; set; } = true;
+		public bool Enabled { get { return _enabled; } set { _enabled = value; Changed?.Invoke(); } }
+		public bool Visible { get { return _visible; } set { _visible = value; Changed?.Invoke(); } }
 		public ToolDisplayStyle DisplayStyle { get; set; }
 		public AppearancesHolder AppearancesSmall { get; } = new AppearancesHolder();
 		public AppearancesHolder AppearancesLarge { get; } = new AppearancesHolder();
@@ -47,6 +53,7 @@ namespace Infragistics.Win.UltraWinToolbars
 		public ToolBase(string key)
 		{
 			Key = key;
+			_shared.Changed = () => Manager?.Refresh();
 		}
 
 		public string Key { get; }
@@ -131,7 +138,7 @@ namespace Infragistics.Win.UltraWinToolbars
 	{
 		public PopupMenuTool(string key) : base(key)
 		{
-			Tools = new ToolsCollection(null);
+			Tools = new ToolsCollection(null) { OwnerTool = this };
 		}
 
 		public ToolsCollection Tools { get; }
@@ -169,6 +176,10 @@ namespace Infragistics.Win.UltraWinToolbars
 			_manager = manager;
 		}
 
+		internal ToolBase OwnerTool { get; set; }
+
+		private UltraToolbarsManager ToolsManager => _manager ?? OwnerTool?.Manager;
+
 		public int Count => _tools.Count;
 
 		public ToolBase this[int index] => _tools[index];
@@ -198,14 +209,14 @@ namespace Infragistics.Win.UltraWinToolbars
 
 		public ToolBase AddTool(string key)
 		{
-			return Add(_manager?.Tools.Owner(key, null) ?? new ButtonTool(key));
+			return InsertTool(_tools.Count, key);
 		}
 
 		public ToolBase InsertTool(int index, string key)
 		{
-			ToolBase tool = _manager?.Tools.Owner(key, null) ?? new ButtonTool(key);
+			ToolBase tool = ToolsManager?.Tools.Owner(key, null) ?? new ButtonTool(key);
 			_tools.Insert(index, tool);
-			_manager?.Refresh();
+			ToolsManager?.Refresh();
 			return tool;
 		}
 

@@ -36,7 +36,8 @@ namespace SyreRa.EDGE
 			menu.AssignProxyMulti(dmProxy);
 			Controls.Add(_grid);
 			Controls.Add(menu);
-			dmProxy.AssignUltraGrid(_grid, this);
+			Form form = this;
+			dmProxy.AssignUltraGrid(ref _grid, ref form);
 		}
 
 		public string ActivityType { get; }
@@ -67,7 +68,8 @@ namespace SyreRa.EDGE
 			foreach (DataRow row in rows)
 			{
 				object rowTask = task ?? (row.Table.Columns.Contains(FormatInfoEQEDD.FIELD_TaskCode) ? row[FormatInfoEQEDD.FIELD_TaskCode] : null);
-				dmProxy.AddRows(new List<DataRow> { row }, rowTask, sender?.GetType().Name, true, null);
+				List<DataRow> parents = new List<DataRow> { row };
+				dmProxy.AddRows(ref parents, rowTask, sender?.GetType().Name, true, null);
 			}
 			return rows.Count > 0;
 		}

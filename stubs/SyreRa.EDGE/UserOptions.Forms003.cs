@@ -1,5 +1,5 @@
 // Stand-in for the host's named user options (SyreRa.EDGE.UserOptions): values kept in the user settings under
-// "<name>.<key>"; an unknown key reads as null and a null value removes the key.
+// "<name>.<key>"; an unknown key reads as empty and a null value removes the key.
 using SyreRa.Common;
 
 namespace SyreRa.EDGE
@@ -17,7 +17,7 @@ namespace SyreRa.EDGE
 
 		public string GetValue(string key)
 		{
-			return _user.GetValue(_name + "." + key, null);
+			return _user.GetValue(_name + "." + key, string.Empty);
 		}
 
 		public string get_GetValue(string key)

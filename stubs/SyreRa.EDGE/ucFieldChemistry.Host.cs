@@ -28,7 +28,8 @@ namespace SyreRa.EDGE
 		public ucFieldChemistry()
 		{
 			Controls.Add(_grid);
-			_proxy.AssignUltraGrid(_grid, null);
+			Form form = null;
+			_proxy.AssignUltraGrid(ref _grid, ref form);
 		}
 
 		public bool DefaultDeleteAnswerIsYes { get; set; }
@@ -71,7 +72,8 @@ namespace SyreRa.EDGE
 		{
 			_samples.Clear();
 			_samples.AddRange(sampleCodes);
-			_proxy.FilterMasterTable_Master(FormatInfoEQEDD.FIELD_FieldSampleCode, sampleCodes.Cast<object>().DefaultIfEmpty(string.Empty).ToList(), true);
+			List<object> values = sampleCodes.Cast<object>().DefaultIfEmpty(string.Empty).ToList();
+			_proxy.FilterMasterTable_Master(FormatInfoEQEDD.FIELD_FieldSampleCode, ref values, true);
 		}
 
 		public bool IsValidToReceiveSensorData(ref string notReadyReasonMessage)
@@ -166,7 +168,8 @@ namespace SyreRa.EDGE
 		public ucFieldCoc()
 		{
 			Controls.Add(_grid);
-			_proxy.AssignUltraGrid(_grid, null);
+			Form form = null;
+			_proxy.AssignUltraGrid(ref _grid, ref form);
 			_grid.AfterSelectChange += (s, e) =>
 			{
 				UltraGridRow row = _grid.Selected.Rows.FirstOrDefault();
@@ -183,7 +186,8 @@ namespace SyreRa.EDGE
 
 		public void FilterSamples(ref List<string> sampleCodes)
 		{
-			_proxy.FilterMasterTable_Master(FormatInfoEQEDD.FIELD_FieldSampleCode, sampleCodes.Cast<object>().DefaultIfEmpty(string.Empty).ToList(), true);
+			List<object> values = sampleCodes.Cast<object>().DefaultIfEmpty(string.Empty).ToList();
+			_proxy.FilterMasterTable_Master(FormatInfoEQEDD.FIELD_FieldSampleCode, ref values, true);
 		}
 
 		public int GetRowCount() => _proxy.Rows.Count;

@@ -57,7 +57,7 @@ namespace SyreRa.EDP
 					{
 						string[] parts = lookup.Value.Split('.');
 						if (pkg.Tables.Contains(parts[0]))
-							column.Lookup = new DataView(pkg.Tables[parts[0]], "", parts[1], DataViewRowState.CurrentRows);
+							column.Lookup = new EddLookup(pkg.Tables[parts[0]], "", parts[1], DataViewRowState.CurrentRows);
 					}
 					table.Columns.Add(column);
 				}

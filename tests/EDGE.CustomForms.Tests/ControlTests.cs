@@ -116,23 +116,9 @@ namespace EDGE.CustomForms.Tests
             Assert.AreEqual(1, Find<CheckBox>(selector).Count(c => c.Text == "VOC"));
         }
 
-        /// <summary>
-        /// The chain of custody tables and columns the selector reads, which the shipped format lacks.
-        /// </summary>
         private COCSelector NewCocSelector()
         {
-            DataTable coc = Format.Edd.Tables.Add("COC_v1");
-            coc.Columns.Add("chain_of_custody");
-            coc.Columns.Add("lab_code");
-            coc.Rows.Add("COC-1", "LAB");
-            foreach (string column in new[] { "EDGE_parent_rowID", "method_analyte_group_code", "spm_contract_mag_id", "parent_mag" })
-            {
-                Format.Edd.Tables["SampleCOCSPM_v1"].Columns.Add(column);
-            }
-            Format.Edd.Tables["ContractMagSPM_Bottles"].Columns.Add("method_analyte_group_code");
-            DataTable groups = Format.Rvf.Tables.Add("rt_mth_anl_group");
-            groups.Columns.Add("method_analyte_group_code");
-            groups.Rows.Add("VOC");
+            AddRow("COC_v1", "chain_of_custody", "COC-1", "lab_code", "LAB");
             COCSelector selector = new COCSelector();
             selector.SetUp(Format, new List<string> { "VOC" }, new List<string>());
             return selector;

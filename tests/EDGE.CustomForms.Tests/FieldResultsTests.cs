@@ -14,9 +14,8 @@ namespace EDGE.CustomForms.Tests
         [Test]
         public void AnalyteMenuHidesGroupsAndTheLockRestoresTheAnalytesSaved()
         {
-            DataTable groups = Format.Rvf.Tables.Add("rt_mth_anl_group");
-            groups.Columns.Add("method_analyte_group_code");
-            groups.Columns.Add("group_type");
+            DataTable groups = Format.Rvf.Tables["rt_mth_anl_group"];
+            groups.Clear();
             groups.Rows.Add("FIELD_PARAMS", "field");
             groups.Rows.Add("Alkalinity", "field");
             AddRow("FieldResults_v1", "sys_sample_code", "S-1", "method_analyte_group_code", "FIELD_PARAMS", "cas_rn", "PH", "result_value", "7.1");

@@ -1,4 +1,4 @@
-namespace My {
+namespace EDGE_Configuration.My {
     
     
     /// <summary>

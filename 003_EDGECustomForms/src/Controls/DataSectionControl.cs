@@ -41,10 +41,25 @@ namespace EDGE.CustomForms.Controls
 
         public int VerticleControlSpacing { get; set; } = 28;
 
+        private SectionColumnList _displayColumns;
+
         /// <summary>
-        /// The columns shown; none means all the columns of the table.
+        /// The columns shown; with none set, all the columns of the table.
         /// </summary>
-        public SectionColumnList DisplayColumns { get; set; }
+        public SectionColumnList DisplayColumns
+        {
+            get
+            {
+                if ((_displayColumns != null && _displayColumns.Count > 0) || EdgeFormat == null || string.IsNullOrEmpty(SectionName) || !EdgeFormat.Edd.Tables.Contains(SectionName))
+                {
+                    return _displayColumns;
+                }
+                SectionColumnList all = new SectionColumnList();
+                all.AddRange(EdgeFormat.Edd.Tables[SectionName].Columns.Cast<DataColumn>().Select(c => new SectionColumn { ColumnName = c.ColumnName, DisplayName = EdgeFormat.Config.GetColumnCaption(SectionName, c.ColumnName) }));
+                return all;
+            }
+            set { _displayColumns = value; }
+        }
 
         public List<string> ReadOnlyColumns
         {
@@ -134,9 +149,7 @@ namespace EDGE.CustomForms.Controls
                 return;
             }
             DataTable table = EdgeFormat.Edd.Tables[SectionName];
-            IEnumerable<SectionColumn> columns = DisplayColumns != null && DisplayColumns.Count > 0
-                ? DisplayColumns
-                : table.Columns.Cast<DataColumn>().Select(c => new SectionColumn { ColumnName = c.ColumnName, DisplayName = EdgeFormat.Config.GetColumnCaption(SectionName, c.ColumnName) });
+            IEnumerable<SectionColumn> columns = DisplayColumns;
             ProxyContainer.SuspendLayout();
             foreach (SectionColumn column in columns)
             {

@@ -13,8 +13,8 @@ using SyreRa.EDGE.Forms;
 namespace EDGE.CustomForms.Controls
 {
     /// <summary>
-    /// A titled section showing the rows given to it (the child rows of a record) in a grid, with the columns of a
-    /// stored column list.
+    /// A titled section showing the rows given to it (the child rows of a record), or with SPMTableDetails all the rows
+    /// of its table, in a grid, with the columns of a stored column list.
     /// </summary>
     public class DataSectionTableControl : UltraExpandableGroupBox
     {
@@ -92,7 +92,7 @@ namespace EDGE.CustomForms.Controls
             {
                 return;
             }
-            string filter = _view != null && _view.Table == EdgeFormat.Edd.Tables[SectionName] ? _view.RowFilter : "1 = 0";
+            string filter = _view != null && _view.Table == EdgeFormat.Edd.Tables[SectionName] ? _view.RowFilter : NoRecordFilter();
             _view = new DataView(EdgeFormat.Edd.Tables[SectionName], filter, string.Empty, DataViewRowState.CurrentRows);
             Grid.DataSource = _view;
             ApplyColumns();
@@ -144,9 +144,23 @@ namespace EDGE.CustomForms.Controls
         {
             if (_view != null)
             {
-                _view.RowFilter = "1 = 0";
+                _view.RowFilter = NoRecordFilter();
             }
             SetupControl();
+        }
+
+        /// <summary>
+        /// The rows shown before any record is given: none, or with SPMTableDetails (a table edited as a whole) all the
+        /// data rows of the table.
+        /// </summary>
+        private string NoRecordFilter()
+        {
+            if (SPMTableDetails == null)
+            {
+                return "1 = 0";
+            }
+            DataTable table = EdgeFormat.Edd.Tables[SectionName];
+            return string.Format("ISNULL([{0}], '') NOT LIKE '{1}*'", table.Columns[0].ColumnName, EdgeFormat.Edd.CommentIndicator[0].Replace("'", "''"));
         }
 
         public void Handler_AfterTabSelected(object sender, ITabForm tabForm, bool selected)

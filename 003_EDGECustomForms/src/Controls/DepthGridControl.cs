@@ -451,8 +451,8 @@ namespace EDGE.CustomForms.Controls
 					{
 						var tasks = Main.GetInstance().GetTaskChooser().GetTasks();
 						Format edgeFormat = EDGEFormat;
-						selectedTask = TaskHelper.SelectOrCreate(edgeFormat, true,
-							"Please select or create a task first.", true, tasks);
+						selectedTask = TaskHelper.SelectOrCreate(ref edgeFormat, true,
+							"Please select or create a task first.", true, ref tasks);
 						if (selectedTask == null)
 						{
 							return;

@@ -324,6 +324,7 @@ namespace EDGE.CustomForms.Forms
             this.navigationControl1.Size = new System.Drawing.Size(150, 24);
             this.navigationControl1.TabIndex = 5;
             this.navigationControl1.Visible = false;
+            this.navigationControl1.PageChange += new System.EventHandler<EDGE.CustomForms.Controls.NavigationControl.PageChangeEventArgs>(this.navigationControl1_PageChange);
             // 
             // ultraToolbarsManager1
             // 

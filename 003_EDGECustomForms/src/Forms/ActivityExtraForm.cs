@@ -202,7 +202,7 @@ namespace EDGE.CustomForms.Forms
             {
                 // ACTIVITY_FORM holds a pipe-separated list of activity names, each with its own
                 // option under "activity_form_ex_{name}".
-                foreach (string item in chosenActivities.CreatSVList())
+                foreach (string item in chosenActivities.CreatSVList('|'))
                 {
                     EDGE.CustomForms.Controls.ActivityControl control = new Controls.ActivityControl();
                     control.Width = 679;
@@ -211,7 +211,7 @@ namespace EDGE.CustomForms.Forms
                     string s = ActivitiyFormOptions.GetUserOption(string.Format("{0}_{1}", ACTIVITY_FORM, item));
                     if (!string.IsNullOrEmpty(s))
                     {
-                        List<string> l = s.CreatSVList();
+                        List<string> l = s.CreatSVList('|');
                         // Options are applied only with exactly three fields; otherwise the
                         // control keeps its defaults.
                         if (l.Count == 3)
@@ -538,7 +538,7 @@ namespace EDGE.CustomForms.Forms
                         // activity name. The prefix test runs on the lower-cased key but the cut
                         // is taken from the original, so the name keeps its case.
                         key = e.Tool.Key.Substring(17);
-                        List<string> arrayV = ActivitiyFormOptions.GetUserOption(string.Format("{0}_{1}", ACTIVITY_FORM, key)).CreatSVList();
+                        List<string> arrayV = ActivitiyFormOptions.GetUserOption(string.Format("{0}_{1}", ACTIVITY_FORM, key)).CreatSVList('|');
                         // A valid option is "activity|ComplexLayout|CodePlusRemarkTitle", for
                         // example "pH|True|False". Anything else drops the activity from the form.
                         if (arrayV.Count == 3)
@@ -549,7 +549,7 @@ namespace EDGE.CustomForms.Forms
                             // Abort from the selector means remove this activity and its option.
                             if (DialogResult.Abort == dialogResult)
                             {
-                                List<string> existingChosenActivities = ActivitiyFormOptions.GetUserOption(ACTIVITY_FORM).CreatSVList();
+                                List<string> existingChosenActivities = ActivitiyFormOptions.GetUserOption(ACTIVITY_FORM).CreatSVList('|');
                                 existingChosenActivities.Remove(dataSelectionDialog.Activity);
                                 ActivitiyFormOptions.SetUserOption(ACTIVITY_FORM, existingChosenActivities.ToSVString("|"));
                                 ActivitiyFormOptions.SetUserOption(string.Format("{0}_{1}", ACTIVITY_FORM, dataSelectionDialog.Activity), null);
@@ -584,7 +584,7 @@ namespace EDGE.CustomForms.Forms
                         }
                         else
                         {
-                            List<string> existingChosenActivities = ActivitiyFormOptions.GetUserOption(ACTIVITY_FORM).CreatSVList();
+                            List<string> existingChosenActivities = ActivitiyFormOptions.GetUserOption(ACTIVITY_FORM).CreatSVList('|');
                             existingChosenActivities.Remove(key);
                             ActivitiyFormOptions.SetUserOption(ACTIVITY_FORM, existingChosenActivities.ToSVString("|"));
                             ActivitiyFormOptions.SetUserOption(string.Format("{0}_{1}", ACTIVITY_FORM, key), null);
@@ -814,7 +814,7 @@ namespace EDGE.CustomForms.Forms
             List<string> chosenList = new List<string>();
             if (!string.IsNullOrEmpty(chosenActivities))
             {
-                chosenList = chosenActivities.CreatSVList();
+                chosenList = chosenActivities.CreatSVList('|');
             }
             // A non-empty alert_purge_criteria adds category activity sections for the location.
             // Otherwise those sections are removed, leaving the user-chosen ones.
@@ -865,6 +865,9 @@ namespace EDGE.CustomForms.Forms
                 _dateQuery = displayFirst ? _activitiesDates.Keys.First() : _activitiesDates.Keys.Last();
                 sampleRow = _activitiesDates[_dateQuery];
             }
+            navigationControl1.PageTotal = _activitiesDates.Count;
+            navigationControl1.Reset(displayFirst ? 1 : _activitiesDates.Count);
+            navigationControl1.Visible = _activitiesDates.Count > 1;
             UpdateForm(locationRow, sampleRow, _dateQuery);
         }
 
@@ -1082,6 +1085,10 @@ namespace EDGE.CustomForms.Forms
         public void EnableExportToLite(LiteManager liteManager, bool enableFlag)
         {
 
+        }
+
+        void SyreRa.EDGE.Forms.ITabExporterLite.Handler_Form_LiteToolbar_AddItemsToExport(object sender)
+        {
         }
         #endregion
     }

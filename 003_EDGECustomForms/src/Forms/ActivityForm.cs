@@ -342,7 +342,7 @@ namespace EDGE.CustomForms.Forms
                     }
                     break;
                 case "add_files":
-                    DataRow sample = _edgeFormat.Config.GetFileAttachementInfo(TABLE_LOC_PARAM);
+                    DataRow sample = _edgeFormat.Config.GetFileAttachementInfo(TABLE_LOC_PARAM).FirstOrDefault();
                     // Files can be attached only to a selected activity record. Afterwards the
                     // caption count is refreshed and the signatures are reloaded.
                     if (_headerActivityRow != null)
@@ -1074,7 +1074,7 @@ namespace EDGE.CustomForms.Forms
         /// </summary>
         private void FileAttachmentUpdate()
         {
-            DataRow sample = _edgeFormat.Config.GetFileAttachementInfo(TABLE_LOC_PARAM);
+            DataRow sample = _edgeFormat.Config.GetFileAttachementInfo(TABLE_LOC_PARAM).FirstOrDefault();
             if (sample != null && _headerActivityRow != null)
             {
                 DataRow[] rowList = PhotoManager.GetFileRows(this._edgeFormat, _headerActivityRow, sample);

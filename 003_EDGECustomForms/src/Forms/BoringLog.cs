@@ -6,7 +6,7 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using EDGE.CustomForms.Model;
-using EDGE.CustomForms.Controls.DepthGridControl;
+using static EDGE.CustomForms.Controls.DepthGridControl;
 using EDGE.CustomForms.Forms;
 using Infragistics.Win;
 

@@ -469,6 +469,7 @@ namespace EDGE.CustomForms.Forms
         /// </summary>
         private void UpdateForTask(DataRow taskRow, bool displayFirst = true)
         {
+            _taskRow = taskRow;
             var userFacilityForm = FacilityFormOptions.GetUserOption(FACILITY_FORM);
             var currentOption = new List<string>();
             if (!string.IsNullOrEmpty(userFacilityForm))

@@ -51,7 +51,7 @@ namespace EDGE.CustomForms.Forms
                     break;
                 case "add_files":
                     DataRow dataDictionaryFileAttachmentRow =
-                        _edgeFormat.Config.GetFileAttachementInfo(SAMPLE_TABLE);
+                        _edgeFormat.Config.GetFileAttachementInfo(SAMPLE_TABLE).FirstOrDefault();
                  
                     if (_sampleRow != null)
                     {

@@ -610,7 +610,7 @@ namespace EDGE.CustomForms.Forms
         {
             // The count stays at its last caption when file rows come back null with a config and
             // sample present.
-            var fileConfig = _edgeFormat.Config.GetFileAttachementInfo(SAMPLE_TABLE);
+            var fileConfig = _edgeFormat.Config.GetFileAttachementInfo(SAMPLE_TABLE).FirstOrDefault();
 
             if (fileConfig != null && _sampleRow != null)
             {

@@ -230,7 +230,7 @@ namespace EDGE.CustomForms.Forms {
 
             // Without file attachment info for the sample table, adding files is turned off and
             // the caption says why.
-            if (_edgeFormat.Config.GetFileAttachementInfo(SAMPLE_TABLE) == null)
+            if (_edgeFormat.Config.GetFileAttachementInfo(SAMPLE_TABLE).FirstOrDefault() == null)
             {
                 this.ultraToolbarsManager1.Tools["add_files"].SharedProps.Enabled = false;
                 this.ultraToolbarsManager1.Tools["add_files"].CustomizedCaption = "Please enable file attachment in EDGE Configuration to allow adding files.";

@@ -280,6 +280,11 @@ namespace EDGE.CustomForms.Forms
             ultraToolbarsManager1.Toolbars[1].Visible = enableFlag;
         }
 
+        void ITabExporterLite.Handler_Form_LiteToolbar_AddItemsToExport(object sender)
+        {
+            UltraToolbarsManagerToolClick(sender, new Infragistics.Win.UltraWinToolbars.ToolClickEventArgs(ultraToolbarsManager1.Tools["edef.export"]));
+        }
+
         public void ExportFormDefinition(List<LiteForm> liteFormList)
         {
             liteManager.AddToExport(liteFormList);

@@ -46,6 +46,7 @@ namespace EDGE.CustomForms.Forms
         private const string COLUMN_SAMPLE_DATE = "sample_date";
         private const string COLUMN_RECORD_OWNER = "record_owner";
         private const string COLUMN_VOL_UNIT = "vol_unit";
+        private const string COLUMN_PURGE_MEASUREMENT = "purge_measurement";
         #endregion
 
         #region Section Data Keys

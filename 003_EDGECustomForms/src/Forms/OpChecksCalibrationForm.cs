@@ -107,11 +107,11 @@ namespace EDGE.CustomForms.Forms
 
             EddTable dtGeneral = dmFormat.Edd.Tables[GENERAL_TABLE_NAME] as EddTable;
 
-            // With zero or one row in the general table the form is cleared. Otherwise the row at
-            // index 1 is displayed.
-            if (dtGeneral.Rows.Count > 1)
+            // With no data row in the general table the form is cleared. Otherwise the first data
+            // row is displayed.
+            if (GetRows(dtGeneral).Count > 0)
             {
-                DisplayData(dtGeneral.Rows[1]);
+                DisplayData(GetRows(dtGeneral)[0]);
             }
             else
 			{
@@ -320,6 +320,10 @@ namespace EDGE.CustomForms.Forms
         public void EnableExportToLite(LiteManager liteManager, bool enableFlag)
         {
             return;
+        }
+
+        public void Handler_Form_LiteToolbar_AddItemsToExport(object sender)
+        {
         }
 
         #region Toolbar Methods

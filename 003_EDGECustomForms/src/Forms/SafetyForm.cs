@@ -1,7 +1,6 @@
 using SyreRa.EDGE;
 using SyreRa.EDGE.Extra.Helpers;
 using SyreRa.EDGE.Forms;
-using SyreRa.EDGE.Forms.Format;
 using SyreRa.EDGE.Validators;
 using SyreRa.EDP;
 using EDGE.CustomForms.Controls;
@@ -172,6 +171,7 @@ namespace EDGE.CustomForms.Forms
             {
                 DisplayData(safetyRows[0]);
                 _currentSafetyRow = safetyRows[0];
+                SetTaskRow(_currentSafetyRow);
             }
             else
             {

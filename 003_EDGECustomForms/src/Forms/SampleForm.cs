@@ -263,10 +263,9 @@ namespace EDGE.CustomForms.Forms
 						// Reset Form
 						UpdateForm(NULL_DATA_ROW);
 
-						// A section option is stored as "table|caption|columns", with the columns
-						// joined by ¬. Here it resets the task section to task_code and task_desc.
-						SampleFormOptions.SetUserOption(SECTION_KEY_TASK, string.Format("{0}|{1}|{2}", TABLE_TASK, "Task details", "task_code¬task_desc"));
-						RefreshDataSections(SECTION_KEY_TASK, _sampleDataSectionControlAutoSize);
+						// The stored sample layout is removed, so the sample section shows its default columns.
+						SampleFormOptions.SetUserOption(SECTION_KEY_SAMPLE, null);
+						RefreshDataSections(SECTION_KEY_SAMPLE, _sampleDataSectionControlAutoSize);
 
 						// Restore Record
 						UpdateForm(sampleRecord);
@@ -800,6 +799,11 @@ namespace EDGE.CustomForms.Forms
 			}
 		}
 
+		private void SaveUltraButton_Click(object sender, EventArgs e)
+		{
+			Main.GetInstance().SaveExistingEdd();
+		}
+
 		private void DeleteUltraButton_Click(object sender, EventArgs e)
 		{
 			Delete();
@@ -893,7 +897,7 @@ namespace EDGE.CustomForms.Forms
 					sampleRecord[COLUMN_TASK] = (sampleTask != null) ? (object)sampleTask.TaskCode : DBNull.Value;
 
 					//pull values from last copy for each field that has it
-					string copyFilter = String.Format("{0} LIKE '%{1}%'", COLUMN_SAMPLE_DATE, today.ToString("d"));
+					string copyFilter = String.Format("Convert({0}, 'System.String') LIKE '%{1}%'", COLUMN_SAMPLE_DATE, today.ToString("d"));
 					DataRow[] prevRecords = fieldSampleTable.Select(copyFilter, COLUMN_SAMPLE_DATE);
 					if (prevRecords.Length > 0)
 					{
@@ -1610,6 +1614,7 @@ namespace EDGE.CustomForms.Forms
 			this._saveUltraButton.Size = new System.Drawing.Size(75, 24);
 			this._saveUltraButton.TabIndex = 112;
 			this._saveUltraButton.Text = "Save";
+			this._saveUltraButton.Click += new System.EventHandler(this.SaveUltraButton_Click);
 			// _newLocationUltraButton
 			this._newLocationUltraButton.AutoSize = true;
 			this._newLocationUltraButton.Location = new System.Drawing.Point(300, 3);

@@ -696,16 +696,16 @@ namespace EDGE.CustomForms.Forms
             {
                 _locationDataSection.SectionTitle = section.DisplayName;
                 _locationDataSection.DisplayColumns = section.Columns;
-                _locationDataSection.SetupControl(true);
             }
+            _locationDataSection.SetupControl(true);
 
             _slugTestDataSection.EdgeFormat = format;
             if (DataSection.Parse(userOptions.get_GetValue(GetFullValueName(TABLE_SLUG)), out section))
             {
                 _slugTestDataSection.SectionTitle = section.DisplayName;
                 _slugTestDataSection.DisplayColumns = section.Columns;
-                _slugTestDataSection.SetupControl(false);
             }
+            _slugTestDataSection.SetupControl(false);
 
             ultraToolbarsManager1.ToolbarSettings.AllowCustomize = DefaultableBoolean.False;
 

@@ -414,7 +414,7 @@ namespace EDGE.CustomForms.Forms
 
                     // Files attach only to a bound reading. The count caption and the signatures
                     // are reloaded once the file manager returns.
-                    DataRow fileEddInfo = _edgeFormat.Config.GetFileAttachementInfo(TABLE_WATER_LEVEL);
+                    DataRow fileEddInfo = _edgeFormat.Config.GetFileAttachementInfo(TABLE_WATER_LEVEL).FirstOrDefault();
 
                     if (_waterLevelRow != null)
                     {
@@ -608,7 +608,6 @@ namespace EDGE.CustomForms.Forms
             {
                 if (waterLevelRow.SPM && waterLevelRow.Row != null)
                 {
-                    waterLevelEnabled = true;
                     // NewRow does not add the row to the table, so this template is never saved.
                     waterLevelDataRow = _edgeFormat.Edd.Tables[TABLE_WATER_LEVEL].NewRow();
                     waterLevelDataRow[COLUMN_TASK] = waterLevelRow.Row[COLUMN_SPM_TASK];
@@ -616,6 +615,7 @@ namespace EDGE.CustomForms.Forms
                 }
                 else
                 {
+                    waterLevelEnabled = true;
                     waterLevelDataRow = waterLevelRow.Row;
                 }
             }
@@ -806,7 +806,7 @@ namespace EDGE.CustomForms.Forms
             UpdateForm(NULL_DATA_ROW);
             // File attachments need configuration for WaterLevel_v1. Without it the tool stays
             // disabled and its caption explains why.
-            if (_edgeFormat.Config.GetFileAttachementInfo(TABLE_WATER_LEVEL) == null)
+            if (_edgeFormat.Config.GetFileAttachementInfo(TABLE_WATER_LEVEL).FirstOrDefault() == null)
             {
                 ultraToolbarsManager1.Tools["add_files"].SharedProps.Enabled = false;
                 ultraToolbarsManager1.Tools["add_files"].CustomizedCaption = "Please enable file attachment in EDGE Configuration to allow adding files.";
@@ -1297,7 +1297,7 @@ namespace EDGE.CustomForms.Forms
         /// </summary>
         private void FileAttachmentUpdate()
         {
-            DataRow fileInfo = _edgeFormat.Config.GetFileAttachementInfo(TABLE_WATER_LEVEL);
+            DataRow fileInfo = _edgeFormat.Config.GetFileAttachementInfo(TABLE_WATER_LEVEL).FirstOrDefault();
             if (fileInfo != null && _waterLevelRow != null)
             {
                 DataRow[] fileRows = PhotoManager.GetFileRows(_edgeFormat, _waterLevelRow.Row, fileInfo);

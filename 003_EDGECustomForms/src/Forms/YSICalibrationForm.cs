@@ -85,11 +85,10 @@ namespace EDGE.CustomForms.Forms
             presSectionTableControl.AfterEddOpen(e);
 
             EddTable dataSet = dmFormat.Edd.Tables[GENERAL_TABLE_NAME] as EddTable;
-            // A record is shown only when the table holds at least two rows, and then it is the
-            // second row. With one row or none, every section is cleared.
-            if (dataSet.Rows.Count > 1)
+            // The first data row is shown. With none, every section is cleared.
+            if (GetRows(dataSet).Count > 0)
             {
-                DisplayData(dataSet.Rows[1]);
+                DisplayData(GetRows(dataSet)[0]);
             }
             else
             {
@@ -268,6 +267,10 @@ namespace EDGE.CustomForms.Forms
         }
 
         public void EnableExportToLite(LiteManager liteManager, bool enableFlag)
+        {
+        }
+
+        public void Handler_Form_LiteToolbar_AddItemsToExport(object sender)
         {
         }
         #endregion

@@ -49,9 +49,9 @@ namespace EDGE.CustomForms.Helpers
             if (eddTaskCodeRequired && selectedTask == null)
             {
                 List<Task> taskList = Main.GetInstance().GetTaskChooser().GetTasks();
-                // The chooser's own task list is passed, so a task created in the selector is
-                // added to that list.
-                selectedTask = TaskHelper.SelectOrCreate(format, true, "Please select or create a task first.", true,  taskList);
+                // The chooser's own task list is passed by reference, so a task created in the
+                // selector may be added to that list.
+                selectedTask = TaskHelper.SelectOrCreate(ref format, true, "Please select or create a task first.", true,  ref taskList);
                 if (selectedTask == null)
                 {//cant continue with out a task
                     return false;
@@ -88,7 +88,7 @@ namespace EDGE.CustomForms.Helpers
             if (eddTaskCodeRequired && !isSpmRow && selectedTask == null)
             {
                 List<Task> taskList = Main.GetInstance().GetTaskChooser().GetTasks();
-                selectedTask = TaskHelper.SelectOrCreate(format, true, "Please select or create a task first.", true,  taskList);
+                selectedTask = TaskHelper.SelectOrCreate(ref format, true, "Please select or create a task first.", true,  ref taskList);
                 if (selectedTask == null)
                 {//cant continue with out a task
                     return false;

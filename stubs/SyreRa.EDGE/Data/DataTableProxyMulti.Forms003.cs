@@ -92,7 +92,8 @@ namespace SyreRa.EDGE.Data
 		public void FilterMasterTable_EddRows(ref List<DataRow> rows)
 		{
 			string column = _master != null && _master.Columns.Contains(FormatInfoEQEDD.EDGE_rowID) ? FormatInfoEQEDD.EDGE_rowID : FormatInfoEQEDD.FIELD_LocationColKey;
-			FilterMasterTable_Master(column, rows.Where(r => r != null).Select(r => r[column]).ToList(), true);
+			List<object> values = rows.Where(r => r != null).Select(r => r[column]).ToList();
+			FilterMasterTable_Master(column, ref values, true);
 		}
 
 		public void SetCurrentMasterRow(DataRow row)

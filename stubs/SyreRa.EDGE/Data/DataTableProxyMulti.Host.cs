@@ -24,7 +24,10 @@ namespace SyreRa.EDGE.Data
 			contract_field_sample,
 			ContractMagSPM_Samples,
 			Location,
-			LocationSample
+			LocationSample,
+			Both,
+			SampleSpm,
+			SPM_ACTIVITY
 		}
 
 		private partial class ShownColumn
@@ -174,7 +177,7 @@ namespace SyreRa.EDGE.Data
 
 		// ---- grid ----
 
-		public void AssignUltraGrid(UltraGrid grid, Form form)
+		public void AssignUltraGrid(ref UltraGrid grid, ref Form form)
 		{
 			_grid = grid;
 			_form = form;
@@ -402,7 +405,9 @@ namespace SyreRa.EDGE.Data
 
 		public void RefreshRows() => RefreshTable(true);
 
-		public DataRow GetEddMasterRow(DataRow proxyRow)
+		public DataRow GetEddMasterRow(ref DataRow proxyRow) => GetEddMasterRow(proxyRow);
+
+		private DataRow GetEddMasterRow(DataRow proxyRow)
 		{
 			DataRow row;
 			return proxyRow != null && _toEdd.TryGetValue(proxyRow, out row) ? row : null;
@@ -461,7 +466,7 @@ namespace SyreRa.EDGE.Data
 		}
 
 		/// <summary>Adds a master row for each parent row (location or sample), with its location, sample and the task.</summary>
-		public List<DataRow> AddRows(List<DataRow> parentRows, object taskCode, string source, bool select, object values) => AddMasterRows(parentRows, taskCode, null);
+		public List<DataRow> AddRows(ref List<DataRow> parentRows, object taskCode, string source, bool select, object values) => AddMasterRows(parentRows, taskCode, null);
 
 		public List<DataRow> AddRows_Master_Activity(List<DataRow> locations, object taskCode, string activityType)
 		{
@@ -556,7 +561,7 @@ namespace SyreRa.EDGE.Data
 				row.Cells[cell.Column].Value = cell.Value;
 		}
 
-		public void FilterMasterTable_Master(string name, List<object> values, bool refresh)
+		public void FilterMasterTable_Master(string name, ref List<object> values, bool refresh)
 		{
 			if (values == null || values.All(v => v == null))
 				_masterFilters.Remove(name);
@@ -565,12 +570,16 @@ namespace SyreRa.EDGE.Data
 			RefreshTable(true);
 		}
 
-		public void FilterMasterTable_SPM(string name, string value) => FilterMasterTable_Master(name, new List<object> { value }, true);
+		public void FilterMasterTable_SPM(string name, string value)
+		{
+			List<object> values = new List<object> { value };
+			FilterMasterTable_Master(name, ref values, true);
+		}
 
 		/// <summary>True when the format's planned (SPM) table for this proxy has rows.</summary>
-		public bool HasSpmData => SpmTable?.Rows.Count > 0;
+		public bool HasSpmData() => SpmTable?.Rows.Count > 0;
 
-		private DataTable SpmTable => TableSpm == SpmTables.None || _format == null ? null : _format.Edd.Tables[TableSpm == SpmTables.Location ? FormatInfoEQEDD.TABLE_Location : FormatInfoEQEDD.TABLE_ContractMagSPM];
+		private DataTable SpmTable => TableSpm == SpmTables.None || _format == null ? null : _format.Edd.Tables[TableSpm == SpmTables.Location ? FormatInfoEQEDD.TABLE_Location : TableSpm == SpmTables.SPM_ACTIVITY ? "ActivitySPM_v1" : FormatInfoEQEDD.TABLE_ContractMagSPM];
 
 		// ---- sync with the EDD ----
 

@@ -26,6 +26,7 @@ namespace SyreRa.EDGE.Forms
 		private readonly LiteManager _liteManager = new LiteManager();
 		private string _eddFile;
 		private bool _maximized;
+		private bool _openingFormat;
 
 		// The other parts plug in here, each in a partial file of its own: the configuration tool and the sensor manager
 		// (Tools menu), the device plug-ins (Devices menu), sign and submit (File menu), the custom forms (tab names
@@ -142,13 +143,16 @@ namespace SyreRa.EDGE.Forms
 			}
 			EventArgsFormat args = new EventArgsFormat { Format = format };
 			info.Handler_AfterFormatOpened(this, args);
+			// A tab sets itself up only while it is visible, so each is shown in turn; the tabs hear of a selection
+			// only once all have the format.
+			_openingFormat = true;
 			foreach (ITabForm tab in Tabs)
 			{
-				// A tab sets itself up only while it is visible, so each is shown in turn.
 				_tabControl.SelectedTab = _pages[tab];
 				tab.Handler_AfterFormatOpened(this, args);
 				tab.Enabled = false;
 			}
+			_openingFormat = false;
 			if (_tabControl.TabCount > 0)
 				_tabControl.SelectedIndex = 0;
 		}
@@ -242,6 +246,7 @@ namespace SyreRa.EDGE.Forms
 			if (_format == null)
 				return;
 			_format.Edd.Clear();
+			_locationChooser.SetLocations(new DataRow[0], null);
 			_eddFile = null;
 			EventArgsEdd args = new EventArgsEdd { Edd = _format.Edd, Rvf = _format.Edd.package };
 			foreach (ITabForm tab in Tabs)
@@ -276,7 +281,7 @@ namespace SyreRa.EDGE.Forms
 		{
 			ITabForm selected = _tabControl.SelectedTab?.Tag as ITabForm;
 			SetSelectedITabForm(selected);
-			if (selected == null || _format == null)
+			if (selected == null || _format == null || _openingFormat)
 				return;
 			foreach (ITabForm tab in Tabs)
 				tab.Handler_AfterTabSelected(this, selected);

@@ -25,7 +25,9 @@ namespace SyreRa.EDGE.GenericForms.Forms
 			Controls.Add(Menu);
 			_proxy.TableNameMaster = tableName;
 			_proxy.TableSpm = spmTable;
-			_proxy.AssignUltraGrid(Grid, this);
+			UltraGrid grid = Grid;
+			Form form = this;
+			_proxy.AssignUltraGrid(ref grid, ref form);
 			Menu.AssignProxyMulti(_proxy);
 		}
 
@@ -140,7 +142,8 @@ namespace SyreRa.EDGE.GenericForms.Forms
 			UltraGrid grid = new UltraGrid { Dock = DockStyle.Bottom, Height = 200 };
 			Controls.Add(grid);
 			_specimens.TableNameMaster = formatInfo.GetTableGeoSampleSpecimen();
-			_specimens.AssignUltraGrid(grid, this);
+			Form form = this;
+			_specimens.AssignUltraGrid(ref grid, ref form);
 		}
 
 		public DataTableProxyMulti GetProxySample() => GetProxy();

@@ -3,6 +3,7 @@
 // LiteActionAddItemsToExport.
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.Linq;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinToolbars;
@@ -84,7 +85,8 @@ namespace SyreRa.EDGE.GenericForms
 				case GridMenuActions.AddLocation:
 				case GridMenuActions.TOOL_NewParent:
 					Main main = Main.GetInstance();
-					_proxy.AddRows(main.GetLocationChooser().GetSelectedLocations(), main.GetTaskChooser().GetTaskCode(), "location", true, null);
+					List<DataRow> locations = main.GetLocationChooser().GetSelectedLocations();
+					_proxy.AddRows(ref locations, main.GetTaskChooser().GetTaskCode(), "location", true, null);
 					break;
 			}
 		}

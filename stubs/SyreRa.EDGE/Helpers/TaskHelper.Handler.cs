@@ -8,7 +8,7 @@ namespace SyreRa.EDGE.Helpers
 {
 	public static partial class TaskHelper
 	{
-		public static Task SelectOrCreate(Format format, bool allowCreate, string prompt, bool modal, List<Task> tasks)
+		public static Task SelectOrCreate(ref Format format, bool allowCreate, string prompt, bool modal, ref List<Task> tasks)
 		{
 			using (Form dialog = new Form { Text = prompt, Width = 320, Height = 120, FormBorderStyle = FormBorderStyle.FixedDialog })
 			{

@@ -6,6 +6,7 @@ using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
+using MessageBox = SyreRa.EDGE.Helpers.MessageBoxHelper;
 using System.Xml;
 using System.Xml.Schema;
 using SyreRa.EDGE;

@@ -5,6 +5,7 @@ using System.Linq;
 using System.Reflection;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
+using MessageBox = SyreRa.EDGE.Helpers.MessageBoxHelper;
 using System.Xml;
 using System.Xml.Schema;
 

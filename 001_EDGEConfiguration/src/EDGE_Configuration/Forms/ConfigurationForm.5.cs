@@ -2,16 +2,13 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using SyreRa.EDGE.Setup;
+using MessageBox = SyreRa.EDGE.Helpers.MessageBoxHelper;
 using SyreRa.EDP;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinTree;
 using SyreRa.EDGE.Helpers;
 using SyreRa.EDGE.Forms;
-using SyreRa.EDGE.WinDatabase;
-using SyreRa.EDP.EddFormatDefinitionTableAdapters;
-using SyreRa.EDP.LOB.SampleTypeTableAdapters;
 using System.IO;
 
 namespace EDGE_Configuration.Forms
@@ -467,6 +464,8 @@ namespace EDGE_Configuration.Forms
         public bool Execute()
         {
             SetEdits();
+            if (_failLoad)
+                return false;
             //reset the format reload flag
             isMigrate = false;
 

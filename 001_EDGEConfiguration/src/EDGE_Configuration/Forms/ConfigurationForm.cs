@@ -3,6 +3,7 @@ using System.IO;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
+using MessageBox = SyreRa.EDGE.Helpers.MessageBoxHelper;
 using System.Data;
 using System.Xml;
 using System.Xml.Schema;
@@ -355,9 +356,9 @@ namespace EDGE_Configuration.Forms
 
             // The format, tab and caption sections are saved before the enumeration file, and each
             // one decides for itself whether it has changes.
-            SaveFormatSection();
             SaveTabSection();
             SaveCaptionSection();
+            SaveFormatSection();
 
             if (_enumChanged)
             {

@@ -1,0 +1,274 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using EDGE.CustomForms.Controls;
+using EDGE.CustomForms.Forms;
+using EDGE.CustomForms.Model;
+using Infragistics.Win.UltraWinToolbars;
+using NUnit.Framework;
+using SyreRa.EDGE;
+using SyreRa.EDGE.Forms;
+
+namespace EDGE.CustomForms.Tests
+{
+    /// <summary>
+    /// The host's main window on the shipped format and an EDD the test writes, with the custom forms created as tabs.
+    /// </summary>
+    [TestFixture, Apartment(System.Threading.ApartmentState.STA)]
+    public class FormsATests
+    {
+        private const string EDD = @"<?xml version=""1.0"" standalone=""yes""?>
+<EDGE>
+  <Task_v1><task_code>T1</task_code><task_desc>Quarterly</task_desc></Task_v1>
+  <Location_v1><sys_loc_code>MW-1</sys_loc_code></Location_v1>
+  <Location_v1><sys_loc_code>MW-2</sys_loc_code></Location_v1>
+  <FieldSample_v1><sys_loc_code>MW-1</sys_loc_code><sys_sample_code>S1</sys_sample_code><EDGE_rowID>R1</EDGE_rowID></FieldSample_v1>
+  <FieldSample_v1><sys_loc_code>MW-2</sys_loc_code><sys_sample_code>S2</sys_sample_code><EDGE_rowID>R2</EDGE_rowID></FieldSample_v1>
+  <FieldResults_v1><sys_loc_code>MW-1</sys_loc_code><sys_sample_code>S1</sys_sample_code><method_analyte_group_code>FIELD_PARAMS</method_analyte_group_code><cas_rn>PH</cas_rn><result_value>7.1</result_value></FieldResults_v1>
+  <FieldResults_v1><sys_loc_code>MW-2</sys_loc_code><sys_sample_code>S2</sys_sample_code><method_analyte_group_code>FIELD_PARAMS</method_analyte_group_code><cas_rn>PH</cas_rn><result_value>6.4</result_value></FieldResults_v1>
+  <LocationParameter_v1><sys_loc_code>MW-2</sys_loc_code><activity_type>LOCK_PRESENT</activity_type><parameter_code>LOCK_PRESENT</parameter_code><measurement_date>2024-05-01</measurement_date><record_owner>ActivityExtraForm2</record_owner></LocationParameter_v1>
+  <LocationParameter_v1><sys_loc_code>MW-2</sys_loc_code><activity_type>LOCK_PRESENT</activity_type><parameter_code>LOCK_PRESENT</parameter_code><measurement_date>2024-06-01</measurement_date><record_owner>ActivityExtraForm2</record_owner></LocationParameter_v1>
+</EDGE>";
+
+        private Main _main;
+        private string _dir;
+        private readonly List<string> _messages = new List<string>();
+
+        [SetUp]
+        public void OpenFormatAndEdd()
+        {
+            _dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(_dir);
+            File.WriteAllText(Path.Combine(_dir, "edd.xml"), EDD);
+            File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "settings.xml"));
+            _messages.Clear();
+        }
+
+        [TearDown]
+        public void CloseEdd()
+        {
+            _main.CloseEdd();
+            Directory.Delete(_dir, true);
+        }
+
+        /// <summary>Opens the format and the EDD in the host (the options set before are read by the forms).</summary>
+        private void Open()
+        {
+            _main = Main.GetInstance();
+            _main.Show();
+            _main.OpenFormat(Path.Combine(TestContext.CurrentContext.TestDirectory, "Formats", "EDGE", "EDGE.xsd"));
+            _main.OpenEdd(Path.Combine(_dir, "edd.xml"));
+            Application.DoEvents();
+        }
+
+        private static void SetOption(Type form, string key, string value) => new FormOptions(form, "EDGE").SetUserOption(key, value);
+
+        private T Show<T>(string name, params string[] locations) where T : Form
+        {
+            _main.ShowTab(name);
+            _main.GetLocationChooser().SelectLocations(locations);
+            Application.DoEvents();
+            return (T)_main.GetTabs().Single(t => t.Name == name).Form;
+        }
+
+        private static T Field<T>(object owner, string name)
+        {
+            Type type = owner.GetType();
+            while (type.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic) == null)
+                type = type.BaseType;
+            return (T)type.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
+        }
+
+        private static void Click(object form, string manager, string key)
+        {
+            UltraToolbarsManager tools = Field<UltraToolbarsManager>(form, manager);
+            tools.Click(tools.Tools[key]);
+            Application.DoEvents();
+        }
+
+        private DataRow[] Rows(string table, string filter) => _main.GetFormat().Edd.Tables[table].Select(filter);
+
+        /// <summary>Answers each modal dialog the action opens: fills it, then presses its button or gives it the result.</summary>
+        private void Answer(Action action, DialogResult result, Action<Form> fill = null, Func<Form, bool> close = null)
+        {
+            using (Timer timer = new Timer { Interval = 100 })
+            {
+                timer.Tick += (s, e) =>
+                {
+                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f != _main).ToList())
+                    {
+                        _messages.Add(form.Text + " " + string.Join(" ", Descendants(form).Select(c => c.Text)));
+                        fill?.Invoke(form);
+                        if (close == null || close(form))
+                            form.DialogResult = result;
+                    }
+                };
+                timer.Start();
+                action();
+            }
+        }
+
+        [Test]
+        public void HostCreatesTheCustomFormsAsTabsInTheFormatsOrder()
+        {
+            Open();
+            List<string> names = _main.GetTabs().Select(t => t.Name).ToList();
+
+            Assert.That(names.IndexOf("FieldSampleForm"), Is.EqualTo(names.IndexOf("TabFieldSamples") + 1));
+            Assert.That(names.IndexOf("ActivityForm"), Is.EqualTo(names.IndexOf("FieldSampleForm") + 1));
+            Assert.That(names, Does.Contain("ActivityExtraForm").And.Contain("ActivityExtraForm2").And.Contain("DepthForm").And.Contain("Boring Log")
+                .And.Contain("FacilityParameterForm").And.Contain("FieldResultsSummary"));
+        }
+
+        [Test]
+        public void FieldSampleFormListsCreatesEditsAndDeletesSamples()
+        {
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            PopupMenuTool samples = (PopupMenuTool)Field<UltraToolbarsManager>(form, "ultraToolbarsManager1").Tools["SampleID"];
+            string listed = samples.SharedProps.Caption;
+
+            Answer(() => Click(form, "ultraToolbarsManager1", "new"), DialogResult.Yes);
+            DataRow created = Rows("FieldSample_v1", "record_owner = 'FieldSampleForm'").Single();
+            List<ProxyControl> fields = Field<DataSectionControl>(form, "_sampleDataSectionControl").GetControls().ToList();
+            fields.Single(c => c.ProxySectionField == "sys_sample_code").ProxyFormControl.Text = "S3";
+            fields.Single(c => c.ProxySectionField == "sample_name").ProxyFormControl.Text = "Pump";
+            string listedAfter = samples.SharedProps.Caption;
+            object[] values = { created["sys_loc_code"], created["sample_name"] };
+            Answer(() => Click(form, "ultraToolbarsManager1", "delete"), DialogResult.Yes);
+
+            Assert.AreEqual("Sample (1)", listed);
+            Assert.AreEqual("Sample (2)", listedAfter);
+            CollectionAssert.AreEqual(new[] { "MW-1", "Pump" }, values);
+            Assert.AreEqual(DataRowState.Detached, created.RowState);
+        }
+
+        [Test]
+        public void FieldSampleFormKeepsTheDefaultLayoutAndCreatesThePurgeRowOnTheFirstEdit()
+        {
+            Open();
+            Answer(() => Click(Show<FieldSampleForm>("FieldSampleForm", "MW-1"), "ultraToolbarsManager1", "default_layout"), DialogResult.Yes);
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            List<string> sample = Field<DataSectionControl>(form, "_sampleDataSectionControl").GetControls().Select(c => c.ProxySectionField).ToList();
+
+            Field<DataSectionControl>(form, "_waterDataSectionControl").GetControls().Single(c => c.ProxySectionField == "water_level_depth").ProxyFormControl.Text = "12.5";
+
+            CollectionAssert.AreEqual(new[] { "sys_sample_code", "sample_name" }, sample.Take(2));
+            DataRow purge = Rows("WaterLevel_Purge", "sys_loc_code = 'MW-1'").Single();
+            Assert.AreEqual("S1", purge["sys_sample_code"]);
+            Assert.AreEqual("12.5", purge["water_level_depth"]);
+        }
+
+        [Test]
+        public void FieldSampleFormCreatesACocAndExportsToLite()
+        {
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+
+            Answer(() => Click(form, "_cocUltraToolbarsManager", "new_coc"), DialogResult.OK, d => d.Controls["cocId"].Text = "COC-9");
+            Answer(() => Click(form, "ultraToolbarsManager1", "edef.export"), DialogResult.OK);
+
+            Assert.AreEqual(1, Rows("COC_v1", "chain_of_custody = 'COC-9'").Length);
+            Assert.AreEqual("MW-1", _main.GetLiteManager().GetExport().Last().Location);
+        }
+
+        [Test]
+        public void ActivityFormAddsAnActivityOfTheLocation()
+        {
+            SetOption(typeof(ActivityForm), "activity_form", "CASING_COND");
+            Open();
+            ActivityForm form = Show<ActivityForm>("ActivityForm", "MW-2");
+
+            Click(form, "ultraToolbarsManager1", "new");
+
+            DataRow activity = Rows("LocationParameter_v1", "parameter_code = 'CASING_COND'").Single();
+            Assert.AreEqual("MW-2", activity["sys_loc_code"]);
+            Assert.AreEqual("ActivityForm", activity["record_owner"]);
+        }
+
+        [Test]
+        public void ActivityExtraFormNewVisitAddsTheDefaultFindingAndPriorities()
+        {
+            SetOption(typeof(ActivityExtraForm), "activity_form_ex", "LOCK_PRESENT");
+            Open();
+            ActivityExtraForm form = Show<ActivityExtraForm>("ActivityExtraForm", "MW-1");
+
+            Click(form, "ultraToolbarsManager1", "newForm");
+
+            Assert.AreEqual(1, Rows("LocationParameter_v1", "parameter_code = 'LOCK_PRESENT' and sys_loc_code = 'MW-1'").Length);
+            Assert.AreEqual(1, Rows("Inspection_Findings", "EDGE_Form_ID = 'F08'").Length);
+            CollectionAssert.AreEqual(new[] { "A", "B" }, Rows("Priority_Categories", "EDGE_parent_rowID = 'MW-1'").Select(r => r["Priority"]));
+        }
+
+        [Test]
+        public void ActivityExtraForm2PagesThroughTheVisitsOfTheLocation()
+        {
+            SetOption(typeof(ActivityExtraForm2), "activity_form_ex", "LOCK_PRESENT");
+            Open();
+            ActivityExtraForm2 form = Show<ActivityExtraForm2>("ActivityExtraForm2", "MW-2");
+            NavigationControl pages = Field<NavigationControl>(form, "navigationControl1");
+            string last = Field<string>(form, "_dateQuery");
+
+            Field<Infragistics.Win.Misc.UltraButton>(pages, "_leftUltraButton").PerformClick();
+
+            Assert.IsTrue(pages.Visible);
+            Assert.AreEqual("2024-06-01", last);
+            Assert.AreEqual("2024-05-01", Field<string>(form, "_dateQuery"));
+        }
+
+        [Test]
+        public void DepthFormAddsAnIntervalThroughDataInputWhichAsksForTheRequiredDepths()
+        {
+            SetOption(typeof(DepthForm), "DEPTH_SECTION", "drilling_parameter_geo");
+            SetOption(typeof(DepthForm), "DEPTH_SECTION_drilling_parameter_geo", "100|drilling_parameter_geo|start_depth|End_Depth|Drilling Parameter|-1|sys_loc_code");
+            Open();
+            DepthForm form = Show<DepthForm>("DepthForm", "MW-1");
+            Control add = Descendants(Field<DepthGridControl>(form, "_depthGridControl"))
+                .OfType<Infragistics.Win.Misc.UltraButton>().First(b => b.Tag is DepthGridControl.FormatSection);
+            int step = 0;
+
+            // The dialog is saved with its depths empty (its message is answered), then closed with Delete.
+            Answer(() => ((Infragistics.Win.Misc.UltraButton)add).PerformClick(), DialogResult.OK, d =>
+            {
+                if (d is DataInput && step++ == 0)
+                    d.BeginInvoke((Action)(() => d.Controls.Find("_closeButton", true).OfType<Button>().Single().PerformClick()));
+                else if (d is DataInput && _messages.Any(m => m.Contains("required")))
+                    d.DialogResult = DialogResult.Abort;
+            }, d => !(d is DataInput));
+
+            Assert.That(_messages, Has.Some.StartsWith("Missing required fields"));
+            Assert.AreEqual(0, Rows("drilling_parameter_geo", "").Length);
+        }
+
+        private static IEnumerable<Control> Descendants(Control control) => control.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(Descendants(c)));
+
+        [Test]
+        public void FacilityParameterFormAddsAParameterOfTheSelectedTask()
+        {
+            Open();
+            _main.GetTaskChooser().SelectTask("T1");
+            FacilityParameterForm form = Show<FacilityParameterForm>("FacilityParameterForm");
+
+            Click(form, "ultraToolbarsManager1", "new");
+
+            DataRow parameter = Rows("Facility_Parameter", "param_code = 'FLOW_METER'").Single();
+            Assert.AreEqual("T1", parameter["task_code"]);
+        }
+
+        [Test]
+        public void FieldResultsSummaryShowsTheResultsOfAllSamples()
+        {
+            Open();
+            FieldResultsSummary form = Show<FieldResultsSummary>("FieldResultsSummary", "MW-1");
+
+            ucFieldChemistry chemistry = Field<ucFieldChemistry>(form, "ucFieldChemistry1");
+
+            CollectionAssert.AreEquivalent(new[] { "7.1", "6.4" }, chemistry.GetChemistryGrid().Rows.Select(r => chemistry.GetProxy().GetValueFromRowMaster(r, "result_value").ToString()));
+        }
+    }
+}
