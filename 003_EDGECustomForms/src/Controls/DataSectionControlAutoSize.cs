@@ -30,7 +30,7 @@ namespace EDGE.CustomForms.Controls
                 _minimized = value;
                 foreach (ProxyControl pc in GetControls())
                 {
-                    pc.Visible = !value;
+                    pc.Visible = value;
                 }
                 LayoutProxyControls();
             }
@@ -53,7 +53,7 @@ namespace EDGE.CustomForms.Controls
 
         protected override void FitHeight(int height)
         {
-            Height = _minimized ? Height - DisplayRectangle.Height + 2 : height;
+            Height = _minimized ? height : Height - DisplayRectangle.Height + 2;
         }
 
         public void SetReadOnly()
