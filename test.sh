@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
-# Builds the solution and runs every test project under Mono and Xvfb.
-# Prints the NUnit totals and one line "N passed, N failed"; exits non-zero when the build or a test fails.
+# Builds the solution and runs every test project under Mono and Xvfb, one project at a time, each under a time limit.
+# Prints each project's NUnit totals and one line "N passed, N failed"; exits non-zero when the build or a test fails.
 set -uo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -9,14 +9,24 @@ dotnet build EDGE.sln -c Release -nologo -v quiet || { echo "build failed"; exit
 shim=$(python3 stubs/Devices/device.py --shim) || { echo "shim build failed"; exit 1; }
 export LD_PRELOAD="$shim"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
-dlls=$(ls tests/*/bin/Release/*.Tests.dll)
 log=$(mktemp)
-xvfb-run -a mono "$runner" $dlls --noresult --noheader 2>&1 | tee "$log"
-rc=${PIPESTATUS[0]}
-summary=$(grep -E '^\s*Test Count:' "$log" | tail -1)
-passed=$(echo "$summary" | sed -n 's/.*Passed: \([0-9]*\).*/\1/p')
-failed=$(echo "$summary" | sed -n 's/.*Failed: \([0-9]*\).*/\1/p')
-echo "${passed:-0} passed, ${failed:-0} failed"
+passed=0; failed=0; rc=0
+for dll in tests/*/bin/Release/*.Tests.dll; do
+  # a crashed Mono process can hang in its crash reporter: the limit ends it; a project with no result runs once more,
+  # then counts as failed
+  for try in 1 2; do
+    timeout -k 30 "${TEST_TIMEOUT:-1200}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
+    r=$?
+    cat "$log"
+    summary=$(grep -E '^\s*Test Count:' "$log" | tail -1)
+    [ -z "$summary" ] || break
+  done
+  p=$(echo "$summary" | sed -n 's/.*Passed: \([0-9]*\).*/\1/p')
+  f=$(echo "$summary" | sed -n 's/.*Failed: \([0-9]*\).*/\1/p')
+  if [ -z "$summary" ]; then echo "$dll: no result (exit $r)"; f=1; r=1; fi
+  passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
+  [ "$r" = 0 ] || rc=1
+done
 rm -f "$log"
-[ -n "$summary" ] || exit 1
+echo "$passed passed, $failed failed"
 exit $rc
