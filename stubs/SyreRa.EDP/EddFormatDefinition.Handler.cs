@@ -33,6 +33,7 @@ namespace SyreRa.EDP
 			EddFormatDefinition efd = new EddFormatDefinition();
 			efd.Filename = Path.GetFullPath(xsdPath);
 			efd.Name = Path.GetFileNameWithoutExtension(xsdPath);
+			efd.DataSetName = efd.Name;
 			using (XmlReader reader = XmlReader.Create(efd.Filename))
 				efd.Schema = XmlSchema.Read(reader, null);
 			XmlSchemaSet set = new XmlSchemaSet();

@@ -51,6 +51,19 @@ namespace EDGE.CustomForms.Tests
             Assert.That(Proxy(section, "multiparameter_id").Text, Is.EqualTo(meter));
         }
 
+        [TestCase(typeof(SafetyForm), "newButton", "SafetyMeeting")]
+        [TestCase(typeof(SampleTableForm), "New", "FieldSample_v1")]
+        [TestCase(typeof(WaterLevelTableForm), "New", "WaterLevel_v1")]
+        public void NewRecordWithNoTaskChosenWhereNoneIsRequired_HasAnEmptyTaskCode(System.Type type, string tool, string table)
+        {
+            Form form = (Form)typeof(FormsBHost).GetMethod("Show", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).MakeGenericMethod(type).Invoke(this, null);
+            Main.GetLocationChooser().FilterBySelection = true;
+            SelectLocations("MW-2");
+            Click(form, tool);
+
+            Assert.That(Rows(table, "task_code = ''").Length, Is.EqualTo(1));
+        }
+
         [Test]
         public void Safety_ShowsTheRecordWithItsTask_NewRecordTakesTheChosenTask()
         {
@@ -166,6 +179,18 @@ namespace EDGE.CustomForms.Tests
 
             DataRow[] saved = Saved().Tables["WaterLevel_v1"].Select("", "sys_loc_code");
             Assert.That(saved.Select(r => r["sys_loc_code"] + " " + r["water_level_depth"] + " " + r["measured_by"]), Is.EqualTo(new[] { "MW-1 12.5 JD", "MW-2 14.1 JD" }));
+        }
+
+        [Test]
+        public void WaterLevelTable_ReadingsCreatedTogetherKeepTheirOwnRowIds()
+        {
+            WaterLevelTableForm form = Show<WaterLevelTableForm>();
+            SelectLocations("MW-1", "MW-2");
+            Answering(DialogResult.Yes, () => Click(form, "Delete"));
+            Answer<EDGE.CustomForms.Forms.Dialogs.MessageDialog>(d => ((Button)d.Controls.Find("All", true)[0]).PerformClick());
+            Click(form, "New");
+
+            Assert.That(Rows("WaterLevel_v1").Select(r => r["EDGE_rowID"]).Distinct().Count(), Is.EqualTo(2));
         }
 
         [Test]

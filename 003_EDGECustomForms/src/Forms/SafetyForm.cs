@@ -405,13 +405,13 @@ namespace EDGE.CustomForms.Forms
                 
                 // task_code must be set before adding, since SetTaskRow and printing look the task
                 // up through this column.
-                safetyRowNew["task_code"] = task.TaskCode.ToString();
+                safetyRowNew["task_code"] = task?.TaskCode + "";
 
                 safetyDataTable.Rows.Add(safetyRowNew);
                 facilityDataTable.Rows.Add(facilityRowNew);
 
                 _currentSafetyRow = safetyRowNew;
-                _currentTaskRow = task.DataRow;
+                _currentTaskRow = task?.DataRow;
                                
                 // Traverse through merged property strings and do a default setups based on previous users settings.
                 List<String> propsStrList = new List<string>()

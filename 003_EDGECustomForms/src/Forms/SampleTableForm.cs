@@ -828,7 +828,7 @@ namespace EDGE.CustomForms.Forms
                     DateTime dateTime = DateTime.Now;
                     foreach (DataRow dr in selectedLocations)
                     {
-                        CreateMultiSampleRow(dr[COLUMN_SYS_LOC_CODE].ToString(), selectedTask.TaskCode.ToString(), dateTime, headerRow);
+                        CreateMultiSampleRow(dr[COLUMN_SYS_LOC_CODE].ToString(), selectedTask?.TaskCode + "", dateTime, headerRow);
                     }
                     // With no header row there was no active record, so the whole form is
                     // refreshed to pick one. Otherwise only the grid height changes and the

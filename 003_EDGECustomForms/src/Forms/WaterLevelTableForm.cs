@@ -873,7 +873,7 @@ namespace EDGE.CustomForms.Forms
                     }
                     foreach (DataRow location in locationRows)
                     {
-                        CreateWaterLevelRow(location[COLUMN_SYS_LOC_CODE].ToString(), md, task.TaskCode.ToString(), copyLogRow);
+                        CreateWaterLevelRow(location[COLUMN_SYS_LOC_CODE].ToString(), md, task?.TaskCode + "", copyLogRow);
                     }
                     // With no row shown before, the form must be reloaded to pick up the new first
                     // row; otherwise only the grid height needs to grow.
@@ -1077,9 +1077,8 @@ namespace EDGE.CustomForms.Forms
                         }
                     }
                 }
+                Updating = false;
             }
-
-            Updating = false;
         }
 
         private void ActivityForm_Fill_Panel_SizeChanged(object sender, EventArgs e)
