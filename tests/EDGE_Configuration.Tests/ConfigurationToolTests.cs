@@ -244,6 +244,95 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
+        public void Job6_MigrateAnOldInstallationFromTheToolsMenu()
+        {
+            string old = FilePath("old"), formats = Path.Combine(old, "Formats", "EDGE"), host = FilePath("EDGE");
+            Directory.CreateDirectory(formats);
+            File.WriteAllText(Path.Combine(old, "settings.xml"), "<settings version=\"6.2\"><SyreRa.EDGE.Forms.Main><Node id=\"EDGEFormatFile\" value=\"Old.xsd\" /><Node id=\"Old|FormatTabOrder\" value=\"Field Samples|TabB\" /></SyreRa.EDGE.Forms.Main><SyreRa.EDGE.Format><Node id=\"Old|MRURVF\" value=\"Old.rvf\" /></SyreRa.EDGE.Format><EDGE.CustomForms.SampleForm /></settings>");
+            File.WriteAllText(Path.Combine(formats, "TestFmt-enum.xml"), FormatFolder.Enums.Replace("\"red\"", "\"pink\""));
+            File.WriteAllText(Path.Combine(formats, "TestFmt_Config.xml"), "<Config version=\"6.3\"><ITab><name>Field Samples</name><caption>Samples</caption><visible>false</visible></ITab></Config>");
+            File.WriteAllText(Path.Combine(formats, "TestFmt.rvf"), FormatFolder.Rvf.Replace("SB", "PZ"));
+            // The new installation: the host program EDGE.exe with its assemblies and its settings; it runs as the program
+            // (the entry assembly) in a domain of its own, and the migration runs from its Tools menu.
+            Directory.CreateDirectory(host);
+            foreach (string file in Directory.GetFiles(TestContext.CurrentContext.TestDirectory).Where(f => f.EndsWith(".dll") || f.EndsWith(".exe")))
+                File.Copy(file, Path.Combine(host, Path.GetFileName(file)));
+            File.WriteAllText(Path.Combine(host, "settings.xml"), "<settings />");
+            AppDomain domain = AppDomain.CreateDomain("EDGE.exe", null, new AppDomainSetup { ApplicationBase = host });
+            domain.SetData("old", old);
+            domain.DoCallBack(MigrateFromToolsMenu);
+            domain.ExecuteAssembly(Path.Combine(host, "EDGE.exe"), new[] { _schema });
+            string messages = (string)domain.GetData("messages");
+            AppDomain.Unload(domain);
+
+            StringAssert.Contains(My.Resources.msg_ConfigMergeSuccess, messages);
+            XDocument settings = XDocument.Load(Path.Combine(host, "settings.xml"));
+            Assert.AreEqual("6.5", (string)settings.Root.Attribute("version"));
+            XElement main = settings.Root.Element("SyreRa.EDGE.Forms.Main");
+            Assert.AreEqual("TestFmt|FormatTabOrder", (string)main.Element("Node").Attribute("id"));
+            Assert.AreEqual("TabFieldSamples|TabB", (string)main.Element("Node").Attribute("value"));
+            Assert.AreEqual(1, main.Elements().Count(), "the format file entry is removed");
+            Assert.IsNotNull(settings.Root.Element("SyreRa.EDGE.BaseForms.SampleForm"));
+            Assert.AreEqual("<settings />", File.ReadAllText(Path.Combine(host, "settings.xml.old")));
+            StringAssert.Contains("PZ", File.ReadAllText(FilePath("TestFmt.rvf")));
+            Assert.AreEqual(FormatFolder.Rvf, File.ReadAllText(FilePath("TestFmt.rvf.bak")));
+            StringAssert.Contains("pink", File.ReadAllText(FilePath("TestFmt-enum.xml")));
+            Assert.AreEqual(FormatFolder.Enums, File.ReadAllText(FilePath("TestFmt-enum.xml.old")));
+            Assert.AreEqual("TabFieldSamples", XDocument.Load(FilePath("TestFmt_Config.xml")).Root.Element("ITab").Element("name").Value);
+            Assert.AreEqual(FormatFolder.Config, File.ReadAllText(FilePath("TestFmt_Config.xml.old")));
+        }
+
+        // In the host's domain: picks Tools > Migrate Settings and Format..., chooses the old installation in the folder
+        // dialog, answers Yes to the questions, keeps the messages and closes the host.
+        private static void MigrateFromToolsMenu()
+        {
+            List<string> messages = new List<string>();
+            MessageBoxHelper.Answer = (text, buttons) =>
+            {
+                messages.Add(text);
+                return buttons == MessageBoxButtons.YesNo ? DialogResult.Yes : DialogResult.OK;
+            };
+            bool started = false;
+            Application.Idle += (s, e) =>
+            {
+                Form dialog = FolderDialog();
+                if (dialog != null)
+                {
+                    ((FolderBrowserDialog)dialog.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog)).SelectedPath = (string)AppDomain.CurrentDomain.GetData("old");
+                    dialog.DialogResult = DialogResult.OK;
+                }
+                else if (!started && Main.GetInstance().GetFormat() != null)
+                {
+                    started = true;
+                    ToolsMenuItem("&Migrate Settings and Format...").PerformClick();
+                    AppDomain.CurrentDomain.SetData("messages", string.Join("\n", messages));
+                    Main.GetInstance().Close();
+                }
+            };
+        }
+
+        [Test]
+        public void MigrationIsRefusedWhileTheEddHasUnsavedChanges()
+        {
+            Main.GetInstance().GetFormat().Edd.Tables["FieldSample"].Rows.Add("S-1");
+            bool asked = false;
+            EventHandler idle = (s, e) =>
+            {
+                Form dialog = FolderDialog();
+                if (dialog != null)
+                {
+                    asked = true;
+                    dialog.DialogResult = DialogResult.Cancel;
+                }
+            };
+            Application.Idle += idle;
+            ToolsMenuItem("&Migrate Settings and Format...").PerformClick();
+            Application.Idle -= idle;
+            CollectionAssert.AreEqual(new[] { My.Resources.msg_MustSaveEddBeforeConfig }, _messages);
+            Assert.IsFalse(asked, "no folder is asked for");
+        }
+
+        [Test]
         public void Job7_EdpExportLiveDataAndUpperCaseToggles()
         {
             Run(f =>
@@ -391,12 +480,20 @@ namespace EDGE_Configuration.Tests
                 catch (Exception ex) { error = ex; form.DialogResult = DialogResult.Cancel; }
             };
             Application.Idle += idle;
-            ToolStripMenuItem tools = (ToolStripMenuItem)typeof(Main).GetField("_menuTools", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(Main.GetInstance());
-            tools.DropDownItems.Cast<ToolStripItem>().Single(i => i.Text == "&Configuration...").PerformClick();
+            ToolsMenuItem("&Configuration...").PerformClick();
             Application.Idle -= idle;
             if (error != null)
                 ExceptionDispatchInfo.Capture(error).Throw();
         }
+
+        private static ToolStripItem ToolsMenuItem(string text)
+        {
+            ToolStripMenuItem tools = (ToolStripMenuItem)typeof(Main).GetField("_menuTools", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(Main.GetInstance());
+            return tools.DropDownItems.Cast<ToolStripItem>().Single(i => i.Text == text);
+        }
+
+        // The open folder dialog: under Mono a common dialog shows as a form of CommonDialog's own.
+        private static Form FolderDialog() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().DeclaringType == typeof(CommonDialog));
 
         private static T Field<T>(ConfigurationForm form, string name)
         {

@@ -400,6 +400,8 @@ namespace EDGE_Configuration.Forms
             if (_edgeFormat == null)
             {
                 SetEdits();
+                if (_failLoad)
+                    return;
                 fromdialog = true;
             }
             var folderSelect = new FolderBrowserDialog();
