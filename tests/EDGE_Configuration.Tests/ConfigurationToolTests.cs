@@ -304,7 +304,8 @@ namespace EDGE_Configuration.Tests
                 else if (!started && Main.GetInstance().GetFormat() != null)
                 {
                     started = true;
-                    ToolsMenuItem("&Migrate Settings and Format...").PerformClick();
+                    try { ToolsMenuItem("&Migrate Settings and Format...").PerformClick(); }
+                    catch (Exception ex) { messages.Add(ex.ToString()); }
                     AppDomain.CurrentDomain.SetData("messages", string.Join("\n", messages));
                     Main.GetInstance().Close();
                 }
