@@ -8,6 +8,7 @@ using System.Windows.Forms;
 using EDGE.CustomForms.Controls;
 using EDGE.CustomForms.Forms;
 using EDGE.CustomForms.Model;
+using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinToolbars;
 using NUnit.Framework;
 using SyreRa.EDGE;
@@ -54,6 +55,14 @@ namespace EDGE.CustomForms.Tests
             _main.CloseEdd();
             Directory.Delete(_dir, true);
         }
+
+        private const string COC = @"<COC_v1><chain_of_custody>COC-1</chain_of_custody></COC_v1>
+  <SampleCOCSPM_v1><sys_sample_code>S1</sys_sample_code><chain_of_custody>COC-1</chain_of_custody><method_analyte_group_code>VOC</method_analyte_group_code><number_of_containers>2</number_of_containers></SampleCOCSPM_v1>
+  <ContractMagSPM_Bottles><sys_sample_code>S1</sys_sample_code><chain_of_custody>COC-1</chain_of_custody><method_analyte_group_code>VOC</method_analyte_group_code><container_code>VOA40</container_code><nbofCont>2</nbofCont><barcode>B-1</barcode></ContractMagSPM_Bottles>
+  <Location_v1><sys_loc_code>MW-3</sys_loc_code><alert_purge_criteria>LOWFLOW</alert_purge_criteria></Location_v1>";
+
+        /// <summary>Adds rows to the EDD the next Open reads.</summary>
+        private void AddToEdd(string rows) => File.WriteAllText(Path.Combine(_dir, "edd.xml"), EDD.Replace("</EDGE>", rows + "</EDGE>"));
 
         /// <summary>Opens the format and the EDD in the host (the options set before are read by the forms).</summary>
         private void Open()
@@ -175,6 +184,109 @@ namespace EDGE.CustomForms.Tests
 
             Assert.AreEqual(1, Rows("COC_v1", "chain_of_custody = 'COC-9'").Length);
             Assert.AreEqual("MW-1", _main.GetLiteManager().GetExport().Last().Location);
+        }
+
+        [Test]
+        public void FieldSampleFormListsTheContainersOfTheSelectedSample()
+        {
+            AddToEdd(COC);
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+
+            UltraGrid containers = Field<UltraGrid>(Field<SyreRa.EDGE.Extra.COC.COCContainerControl>(form, "cocContainerControl1"), "ultraGrid1");
+
+            Assert.That(containers.Rows.Select(r => r.Cells["barcode"].Value.ToString()), Has.Member("B-1"));
+            Assert.That(containers.Rows.Select(r => r.Cells["method_analyte_group"].Value.ToString()), Has.All.EqualTo("VOC"));
+        }
+
+        [Test]
+        public void FieldSampleFormClearsTheContainersAtALocationWithoutSamples()
+        {
+            AddToEdd(COC);
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            Show<FieldSampleForm>("FieldSampleForm", "MW-3");
+
+            Assert.IsEmpty(Field<UltraGrid>(Field<SyreRa.EDGE.Extra.COC.COCContainerControl>(form, "cocContainerControl1"), "ultraGrid1").Rows);
+        }
+
+        [Test]
+        public void FieldSampleFormKeepsTheBatchPartnersOfTheSelectedSample()
+        {
+            AddToEdd(@"<FieldBatchPartner><qc_sys_sample_code>S1</qc_sys_sample_code><sys_sample_code>S1-FD</sys_sample_code><EDGE_parent_rowID>R1</EDGE_parent_rowID></FieldBatchPartner>
+  <FieldBatchPartner><qc_sys_sample_code>S2</qc_sys_sample_code><sys_sample_code>S2-FD</sys_sample_code><EDGE_parent_rowID>R2</EDGE_parent_rowID></FieldBatchPartner>");
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            UltraGrid partners = Field<UltraGrid>(form, "_fieldBatchGrid");
+            Infragistics.Win.Misc.UltraExpandableGroupBox box = Field<Infragistics.Win.Misc.UltraExpandableGroupBox>(form, "ultraExpandableGroupBox5");
+            List<object> shown = partners.Rows.Where(r => !r.Hidden).Select(r => r.Cells["sys_sample_code"].Value).ToList();
+
+            UltraGridRow added = partners.AddNewRow();
+            Answer(() => partners.Rows.Single(r => "S1-FD".Equals(r.Cells["sys_sample_code"].Value)).Delete(), DialogResult.No);
+            QuestionDialog.Answer = m => "Duplicates";
+            try { typeof(Control).GetMethod("OnDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(box, new object[] { EventArgs.Empty }); }
+            finally { QuestionDialog.Answer = null; }
+
+            CollectionAssert.AreEqual(new[] { "S1-FD" }, shown);
+            CollectionAssert.AreEqual(new object[] { "S1", "R1" }, new[] { added.Cells["qc_sys_sample_code"].Value, added.Cells["EDGE_parent_rowID"].Value });
+            CollectionAssert.AreEquivalent(new[] { "S2-FD", "" }, Rows("FieldBatchPartner", "").Select(r => r["sys_sample_code"].ToString()));
+            Assert.AreEqual("Duplicates", box.Text);
+            Assert.AreEqual("Duplicates", new FormOptions(typeof(FieldSampleForm), "EDGE").GetUserOption("BATCH_TITLE"));
+        }
+
+        [Test]
+        public void FieldSampleFormPreviewsItsPrintDocumentWithoutTheSpmBox()
+        {
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            Control spm = Field<Control>(form, "_spmWorkUltraExpandableGroupBox");
+            spm.Visible = true;
+            PrintPreviewDialog preview = null;
+            bool spmShown = true;
+
+            Answer(() => Click(form, "ultraToolbarsManager1", "print"), DialogResult.OK, d =>
+            {
+                preview = preview ?? d as PrintPreviewDialog;
+                spmShown = spm.Visible;
+            });
+
+            Assert.AreSame(Field<Control>(form, "_mainFlowLayoutPanel"), ((SyreRa.EDGE.Extra.Controls.EDGEPrintDocument)preview.Document).Control);
+            Assert.IsFalse(spmShown);
+            Assert.IsTrue(spm.Visible);
+        }
+
+        [Test]
+        public void ActivityFormAddsTheSectionsOfTheLocationsCategory()
+        {
+            AddToEdd(COC);
+            SetOption(typeof(ActivityForm), "activity_form", "CASING_COND");
+            Open();
+            ActivityForm form = Show<ActivityForm>("ActivityForm", "MW-3");
+            Control sections = Field<Control>(form, "flowLayoutPanel2");
+            List<string> category = sections.Controls.OfType<ActivityControl>().Select(a => a.Activity).ToList();
+
+            Show<ActivityForm>("ActivityForm", "MW-1");
+
+            CollectionAssert.AreEqual(new[] { "CASING_COND", "PURGE_CHECK" }, category);
+            CollectionAssert.AreEqual(new[] { "CASING_COND" }, sections.Controls.OfType<ActivityControl>().Select(a => a.Activity));
+        }
+
+        [Test]
+        public void ActivityFormSignsTheShownRecordWithAnAddedSignature()
+        {
+            AddToEdd(@"<LocationParameter_v1><sys_loc_code>MW-1</sys_loc_code><activity_type>CASING_COND</activity_type><parameter_code>CASING_COND</parameter_code><measurement_date>05/01/2024 10:00:00</measurement_date><record_owner>ActivityForm</record_owner><EDGE_rowID>A1</EDGE_rowID></LocationParameter_v1>");
+            SetOption(typeof(ActivityForm), "activity_form", "CASING_COND");
+            Open();
+            ActivityForm form = Show<ActivityForm>("ActivityForm", "MW-1");
+
+            Click(form, "ultraToolbarsManager1", "addSignature");
+            ucSignature signature = Field<List<ucSignature>>(form, "signatureList").Single();
+            Descendants(signature).OfType<Button>().Single(b => b.Name == "Sign").PerformClick();
+            Show<ActivityForm>("ActivityForm", "MW-2");
+            Show<ActivityForm>("ActivityForm", "MW-1");
+
+            Assert.AreSame(Rows("LocationParameter_v1", "EDGE_rowID = 'A1'").Single(), signature.DataRow);
+            Assert.IsTrue(signature.IsSigned);
         }
 
         [Test]

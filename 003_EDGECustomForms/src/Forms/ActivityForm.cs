@@ -300,6 +300,7 @@ namespace EDGE.CustomForms.Forms
                     break;
                 case "addsignature":
                     AddSignature();
+                    UpdateForm(_locationRow, _headerActivityRow, _dateQuery);
                     break;
                 // Listed columns are excluded from the chooser. The form is cleared, the section
                 // rebuilt from the new option, then reloaded for the current location selection.

@@ -388,6 +388,7 @@ namespace EDGE.CustomForms.Forms
             this.ultraExpandableGroupBoxPanel10.Dock = System.Windows.Forms.DockStyle.Fill;
             this.ultraExpandableGroupBoxPanel10.Name = "ultraExpandableGroupBoxPanel10";
             this._fieldBatchGrid.DisplayLayout.Override.AllowAddNew = Infragistics.Win.UltraWinGrid.AllowAddNew.TemplateOnBottom;
+            this._fieldBatchGrid.DisplayLayout.Override.RowSelectors = Infragistics.Win.DefaultableBoolean.True;
             this._fieldBatchGrid.DisplayLayout.Override.CellAppearance = appearance1;
             this._fieldBatchGrid.Dock = System.Windows.Forms.DockStyle.Fill;
             this._fieldBatchGrid.Name = "_fieldBatchGrid";

@@ -1062,8 +1062,8 @@ namespace SyreRa.EDGE.Extra.COC
         /// <param name="filteredSysSampleCodes"></param>
         public void FilterSamples(List<string> filteredSysSampleCodes)
         {
-            //If there are filtered codes then refresh the data based upon the input
-            if (filteredSysSampleCodes != null && filteredSysSampleCodes.Count > 0)
+            //If there are filtered codes then refresh the data based upon the input (none shows no sample)
+            if (filteredSysSampleCodes != null)
             {
                 AddFilter();
                 InitialiseData(_edpData, filteredSysSampleCodes);
