@@ -284,9 +284,15 @@ namespace EDGE.CustomForms.Tests
             Descendants(signature).OfType<Button>().Single(b => b.Name == "Sign").PerformClick();
             Show<ActivityForm>("ActivityForm", "MW-2");
             Show<ActivityForm>("ActivityForm", "MW-1");
+            bool bound = signature.DataRow == Rows("LocationParameter_v1", "EDGE_rowID = 'A1'").Single();
+            bool signed = signature.IsSigned;
+            Open();
+            ucSignature reopened = Field<List<ucSignature>>(Show<ActivityForm>("ActivityForm", "MW-1"), "signatureList").Single();
 
-            Assert.AreSame(Rows("LocationParameter_v1", "EDGE_rowID = 'A1'").Single(), signature.DataRow);
-            Assert.IsTrue(signature.IsSigned);
+            Assert.IsTrue(bound);
+            Assert.IsTrue(signed);
+            Assert.IsTrue(reopened.IsSigned);
+            Assert.IsTrue(reopened.Parent.Parent.Visible);
         }
 
         [Test]

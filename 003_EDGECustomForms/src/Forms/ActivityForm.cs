@@ -300,6 +300,7 @@ namespace EDGE.CustomForms.Forms
                     break;
                 case "addsignature":
                     AddSignature();
+                    SignatureOptions.setSignatureVisible(signatureList.Count - 1, true);
                     UpdateForm(_locationRow, _headerActivityRow, _dateQuery);
                     break;
                 // Listed columns are excluded from the chooser. The form is cleared, the section
