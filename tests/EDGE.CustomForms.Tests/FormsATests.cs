@@ -291,7 +291,7 @@ namespace EDGE.CustomForms.Tests
 
             Assert.IsTrue(bound);
             Assert.IsTrue(signed);
-            Assert.IsTrue(reopened.IsSigned);
+            Assert.IsTrue(reopened.IsSigned && reopened.Enabled);
             Assert.IsTrue(reopened.Parent.Parent.Visible);
         }
 

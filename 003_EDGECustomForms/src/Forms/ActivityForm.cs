@@ -635,6 +635,7 @@ namespace EDGE.CustomForms.Forms
                     // "Sig_dmyhm".
                     s.SignatureName = string.Format("{1}_{0}", dateQuery.Replace("/", string.Empty).Replace(" ", string.Empty).Replace(":", string.Empty), SignatureOptions.getSignatureName(key));
                     s.DataRow = this._headerActivityRow;
+                    s.Enabled = true;
                 }
             }
             else
