@@ -272,6 +272,19 @@ namespace EDGE.CustomForms.Tests
         }
 
         [Test]
+        public void ActivityFormShowsANewRecordOfTheCategorySectionsAsItsPage()
+        {
+            AddToEdd(COC);
+            Open();
+            ActivityForm form = Show<ActivityForm>("ActivityForm", "MW-3");
+
+            Click(form, "ultraToolbarsManager1", "new");
+
+            DataRow created = Rows("LocationParameter_v1", "activity_type = 'PURGE_CHECK'").Single();
+            Assert.AreSame(created, Field<DataRow>(form, "_headerActivityRow"));
+        }
+
+        [Test]
         public void ActivityFormSignsTheShownRecordWithAnAddedSignature()
         {
             AddToEdd(@"<LocationParameter_v1><sys_loc_code>MW-1</sys_loc_code><activity_type>CASING_COND</activity_type><parameter_code>CASING_COND</parameter_code><measurement_date>05/01/2024 10:00:00</measurement_date><record_owner>ActivityForm</record_owner><EDGE_rowID>A1</EDGE_rowID></LocationParameter_v1>");
@@ -304,7 +317,7 @@ namespace EDGE.CustomForms.Tests
 
             Click(form, "ultraToolbarsManager1", "new");
 
-            DataRow activity = Rows("LocationParameter_v1", "parameter_code = 'CASING_COND'").Single();
+            DataRow activity = Rows("LocationParameter_v1", "parameter_code = 'CASING_COND' and activity_type = 'CASING_COND'").Single();
             Assert.AreEqual("MW-2", activity["sys_loc_code"]);
             Assert.AreEqual("ActivityForm", activity["record_owner"]);
         }

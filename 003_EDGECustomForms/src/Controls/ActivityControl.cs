@@ -25,6 +25,7 @@ namespace EDGE.CustomForms.Controls
         private const string COLUMN_TASK_CODE = "task_code";
         private const string COLUMN_RECORD_OWNER = "record_owner";
         private const string COLUMN_ROW_ID = "EDGE_rowID";
+        private const string COLUMN_ACTIVITY_TYPE = "activity_type";
 
         private readonly string _tableName;
         private readonly FlowLayoutPanel _panel = new FlowLayoutPanel { Dock = DockStyle.Fill };
@@ -200,9 +201,10 @@ namespace EDGE.CustomForms.Controls
             DataRow row = EDDHelper.CreateEDDRow(EdgeFormat, _tableName);
             row[COLUMN_SYS_LOC_CODE] = _locationRow[COLUMN_SYS_LOC_CODE];
             row[CodeColumn] = Activity;
+            SetIfPresent(row, COLUMN_ACTIVITY_TYPE, Activity);
             SetIfPresent(row, COLUMN_TASK_CODE, taskCode);
             SetIfPresent(row, COLUMN_MEASUREMENT_DATE, measurementDate);
-            SetIfPresent(row, COLUMN_RECORD_OWNER, FormName);
+            SetIfPresent(row, COLUMN_RECORD_OWNER, FormName ?? string.Empty);
             if (newRowId != null)
             {
                 SetIfPresent(row, COLUMN_ROW_ID, newRowId);
