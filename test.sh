@@ -15,7 +15,7 @@ for dll in tests/*/bin/Release/*.Tests.dll; do
   # a crashed Mono process can hang in its crash reporter: the limit ends it; a project with no result runs once more,
   # then counts as failed
   for try in 1 2; do
-    timeout -k 30 "${TEST_TIMEOUT:-1200}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
+    timeout -k 30 "${TEST_TIMEOUT:-1800}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
     r=$?
     cat "$log"
     summary=$(grep -E '^\s*Test Count:' "$log" | tail -1)

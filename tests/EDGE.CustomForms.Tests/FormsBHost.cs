@@ -30,16 +30,23 @@ namespace EDGE.CustomForms.Tests
         /// <summary>The EDD rows the test adds to the two tasks and locations.</summary>
         protected virtual string EddRows => "";
 
-        [SetUp]
-        public void OpenFormatAndEdd()
+        /// <summary>The format is opened once for the fixture (Mono keeps the windows of closed tabs, which slows each
+        /// later opening); each test opens its own EDD in it, as a user opens one EDD after another.</summary>
+        [OneTimeSetUp]
+        public void OpenFormat()
         {
-            EddFile = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".xml");
-            File.WriteAllText(EddFile, EDD_START + EddRows + "</EDGE>");
             File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "settings.xml"));
-            SyreRa.Common.Message.Answer = (text, buttons) => DialogResult.Yes;
             Main = Main.GetInstance();
             Main.Show();
             Main.OpenFormat(Path.Combine(TestContext.CurrentContext.TestDirectory, "Formats", "EDGE", "EDGE.xsd"));
+        }
+
+        [SetUp]
+        public void OpenEdd()
+        {
+            EddFile = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".xml");
+            File.WriteAllText(EddFile, EDD_START + EddRows + "</EDGE>");
+            SyreRa.Common.Message.Answer = (text, buttons) => DialogResult.Yes;
             Main.OpenEdd(EddFile);
             Application.DoEvents();
         }
