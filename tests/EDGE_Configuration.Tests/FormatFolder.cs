@@ -1,6 +1,5 @@
 using System;
 using System.IO;
-using System.Linq;
 
 namespace EDGE_Configuration.Tests
 {
@@ -41,17 +40,32 @@ namespace EDGE_Configuration.Tests
 </xs:schema>
 ";
 
-        public static readonly string Enums = @"<?xml version=""1.0"" encoding=""utf-8""?>
+        public const string Enums = @"<?xml version=""1.0"" encoding=""utf-8""?>
 <xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema"" xmlns:edd=""http://www.syrera.com/support/edp/ff"">
-" + SimpleType("yes_no", 1, "Y", "N") + SimpleType("colour", 10, "red", "green", "blue") + SimpleType("ConvertKeyFieldsToUpper", 1, "Y", "N") + @"</xs:schema>
+  <xs:simpleType name=""yes_no"">
+    <xs:restriction base=""xs:string"">
+      <xs:maxLength value=""1"" />
+      <xs:enumeration value=""Y"" />
+      <xs:enumeration value=""N"" />
+    </xs:restriction>
+  </xs:simpleType>
+  <xs:simpleType name=""colour"">
+    <xs:restriction base=""xs:string"">
+      <xs:maxLength value=""10"" />
+      <xs:enumeration value=""red"" />
+      <xs:enumeration value=""green"" />
+      <xs:enumeration value=""blue"" />
+    </xs:restriction>
+  </xs:simpleType>
+  <xs:simpleType name=""ConvertKeyFieldsToUpper"">
+    <xs:restriction base=""xs:string"">
+      <xs:maxLength value=""1"" />
+      <xs:enumeration value=""Y"" />
+      <xs:enumeration value=""N"" />
+    </xs:restriction>
+  </xs:simpleType>
+</xs:schema>
 ";
-
-        // One type of the enumeration file: a string restriction with its maximum length and values, one line each.
-        private static string SimpleType(string name, int maxLength, params string[] values)
-        {
-            return "  <xs:simpleType name=\"" + name + "\">\n    <xs:restriction base=\"xs:string\">\n      <xs:maxLength value=\"" + maxLength + "\" />\n"
-                + string.Concat(values.Select(v => "      <xs:enumeration value=\"" + v + "\" />\n")) + "    </xs:restriction>\n  </xs:simpleType>\n";
-        }
 
         public const string Config = @"<Config version=""6.5""><ITab><name>TabA</name><caption>Tab A</caption><visible>true</visible></ITab></Config>";
 
