@@ -4,6 +4,8 @@
 set -uo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# a native crash (e.g. libgdiplus aborting) ends the process at once: no gdb backtrace, no crash file
+export MONO_DEBUG=no-gdb-backtrace MONO_CRASH_NOFILE=1
 dotnet build EDGE.sln -c Release -nologo -v quiet || { echo "build failed"; exit 1; }
 # Mono cannot open a pseudo-terminal as a serial port: the device tests run with stubs/Devices/ptymodem.c preloaded.
 shim=$(python3 stubs/Devices/device.py --shim) || { echo "shim build failed"; exit 1; }
@@ -12,10 +14,9 @@ runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tool
 log=$(mktemp)
 passed=0; failed=0; rc=0
 for dll in tests/*/bin/Release/*.Tests.dll; do
-  # a crashed Mono process can hang in its crash reporter: the limit ends it; a project with no result runs once more,
-  # then counts as failed
+  # the limit ends a project that hangs; a project with no result (a crash) runs once more, then counts as failed
   for try in 1 2; do
-    timeout -k 30 "${TEST_TIMEOUT:-1800}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
+    timeout -k 30 "${TEST_TIMEOUT:-900}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
     r=$?
     cat "$log"
     summary=$(grep -E '^\s*Test Count:' "$log" | tail -1)
