@@ -23,7 +23,7 @@ namespace Infragistics.Win.UltraWinEditors
 		protected override void OnDropDown(EventArgs e)
 		{
 			string text = Text;
-			var items = Items.Select(i => i.DisplayText);
+			var items = Items.Select(i => i.DisplayText ?? string.Empty);
 			if (SortStyle == ValueListSortStyle.Ascending)
 				items = items.OrderBy(t => t);
 			else if (SortStyle == ValueListSortStyle.Descending)
