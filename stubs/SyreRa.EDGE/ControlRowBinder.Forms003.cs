@@ -15,7 +15,7 @@ namespace SyreRa.EDGE
 	{
 		private readonly EddFormatDefinition _edd;
 		private DataRow[] _rows = new DataRow[0];
-		private bool _displaying;
+		private static readonly HashSet<Control> _displaying = new HashSet<Control>();
 
 		public event IControlRowBinder.NoRowPresentForDataEntryEventHandler NoRowPresentForDataEntry;
 
@@ -91,14 +91,14 @@ namespace SyreRa.EDGE
 
 		private void Show(object value)
 		{
-			_displaying = true;
+			_displaying.Add(Control);
 			try
 			{
 				WriteValue(value == DBNull.Value ? null : value);
 			}
 			finally
 			{
-				_displaying = false;
+				_displaying.Remove(Control);
 			}
 		}
 
@@ -134,7 +134,7 @@ namespace SyreRa.EDGE
 
 		protected void ControlValueChanged(object sender, EventArgs e)
 		{
-			if (_displaying)
+			if (_displaying.Contains(Control))
 				return;
 			DataRow[] rows = _rows.Where(r => r != null && r.RowState != DataRowState.Deleted && r.RowState != DataRowState.Detached).ToArray();
 			if (rows.Length > 0)
@@ -145,7 +145,9 @@ namespace SyreRa.EDGE
 			else if (AllowNoRowDataEntry && NoRowPresentForDataEntry != null)
 			{
 				IControlRowBinder sender2 = this;
+				int count = _edd.Tables[TableName].Rows.Count;
 				NoRowPresentForDataEntry(ref sender2, Convert.ToString(ReadValue()));
+				_rows = _edd.Tables[TableName].Rows.Cast<DataRow>().Skip(count).Where(Meets).Take(1).ToArray();
 			}
 		}
 	}
