@@ -40,6 +40,8 @@ namespace Infragistics.Win.UltraWinGrid
 			_view.CellEnter += View_CellEnter;
 			_view.UserDeletingRow += View_UserDeletingRow;
 			_view.ColumnHeaderMouseClick += View_ColumnHeaderMouseClick;
+			// Mono raises no RowHeaderMouseClick: a click on a row selector makes its row the active row here.
+			_view.MouseClick += (s, e) => { DataGridView.HitTestInfo hit = _view.HitTest(e.X, e.Y); if (hit.Type == DataGridViewHitTestType.RowHeader) ActiveRow = _view.Rows[hit.RowIndex].Tag as UltraGridRow; };
 			// Bad text in a cell is dropped; an exception from a handler of the grid's events goes on to the caller.
 			_view.DataError += (s, e) => e.ThrowException = !(e.Exception is FormatException || e.Exception is ArgumentException || e.Exception is InvalidCastException);
 			// Its own binding context: Mono creates one lazily on the first drop-down edit and then moves the current cell to the first row.

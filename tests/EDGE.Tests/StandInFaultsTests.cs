@@ -1,0 +1,80 @@
+using System;
+using System.Data;
+using System.Drawing;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Infragistics.Win.UltraWinEditors;
+using Infragistics.Win.UltraWinGrid;
+using Infragistics.Win.UltraWinToolbars;
+using NUnit.Framework;
+using SyreRa.EDGE.GenericForms;
+
+namespace EDGE.Tests
+{
+	/// <summary>The jobs of the 002 tabs that rest on the host and Infragistics stand-ins (issue 17).</summary>
+	[TestFixture]
+	public class StandInFaultsTests : HostFixture
+	{
+		private static string Key(string table, string column) => "master|" + table + "|" + column;
+
+		[Test]
+		public void Inspection_ActivityTypeDropDownOpensAndTheChoiceFiltersTheGrid()
+		{
+			Form tab = Show<Form>("TabInspection");
+			UltraComboEditor activity = Find<UltraComboEditor>(tab, "ddlActivityType");
+			activity.DroppedDown = true;
+			ComboBox list = activity;
+			list.SelectedIndex = list.Items.IndexOf(activity.Items.Single(i => Equals(i.DataValue, "GAUGE")).DisplayText);
+			activity.DroppedDown = false;
+			Application.DoEvents();
+			Assert.That(Find<UltraGrid>(tab, "grid").Rows.Count, Is.EqualTo(0));
+			list.SelectedIndex = list.Items.IndexOf(activity.Items.Single(i => Equals(i.DataValue, "INSPECT")).DisplayText);
+			Assert.That(Find<UltraGrid>(tab, "grid").Rows.Count, Is.EqualTo(1));
+		}
+
+		[Test]
+		public void WellConstruction_TypingADepthCreatesOneSegmentRow()
+		{
+			Form tab = Show<Form>("TabWellConstruction");
+			SelectLocations("MW-1");
+			TextBox grout = Find<UltraTextEditor>(tab, "txtTopOfGrout");
+			foreach (char key in "3.5")
+				grout.SelectedText = key.ToString();
+			Assert.That(Rows(Table("WellConstruction_v1"), "segment_type = 'GROUTED_ANNULUS'").Select(r => r["start_depth"]), Is.EqualTo(new[] { "3.5" }));
+		}
+
+		[Test]
+		public void WellConstruction_PasteOnAnotherWellTakesTheCopiedTotalDepth()
+		{
+			Table("Well_v1").Rows.Add("MW-2");
+			Rows(Table("Location_v1"), "sys_loc_code = 'MW-2'").Single()["total_depth"] = "25";
+			Form tab = Show<Form>("TabWellConstruction");
+			UltraToolbarsManager tools = Field<UltraToolbarsManager>(tab, "_ultraToolbarsManager");
+			SelectLocations("MW-1");
+			AnswerMessageBoxes(() => tools.Click(tools.Tools["Copy"]));
+			SelectLocations("MW-2");
+			AnswerMessageBoxes(() => tools.Click(tools.Tools["Paste"]));
+			Assert.That(Rows(Table("WellConstruction_v1"), "sys_loc_code = 'MW-2'").Single()["segment_type"], Is.EqualTo("SCREEN"));
+			Assert.That(Rows(Table("Location_v1"), "sys_loc_code = 'MW-2'").Single()["total_depth"], Is.EqualTo("30"));
+			Assert.That(Find<UltraTextEditor>(tab, "txtBottomOfBoring").Text, Is.EqualTo("30"));
+		}
+
+		[Test]
+		public void FieldSamples_RowSelectorClickMakesTheRowActiveForAddLine()
+		{
+			Form tab = Show<Form>("TabFieldSamples");
+			UltraGrid samples = Find<UltraGrid>(tab, "gridSamples");
+			Select(samples, r => r.Cells[Key("FieldSample_v1", "sys_sample_code")].Text == "S1");
+			DataGridView view = samples.Controls.OfType<DataGridView>().Single();
+			int index = view.Rows.Cast<DataGridViewRow>().Single(r => ((UltraGridRow)r.Tag).Cells[Key("FieldSample_v1", "sys_sample_code")].Text == "S2").Index;
+			Rectangle header = view.GetCellDisplayRectangle(-1, index, false);
+			MouseEventArgs click = new MouseEventArgs(MouseButtons.Left, 1, header.X + header.Width / 2, header.Y + header.Height / 2, 0);
+			foreach (string method in new[] { "OnMouseDown", "OnMouseUp", "OnMouseClick" })
+				typeof(DataGridView).GetMethod(method, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(view, new object[] { click });
+			Application.DoEvents();
+			Find<ucGridMenu>(tab, "UcGridMenu2").Run(ucGridMenu.GridMenuActions.AddLine);
+			Assert.That(Rows(Table("WaterLevel_Purge"), "sys_sample_code = 'S2'").Single()["task_code"], Is.EqualTo("T2"));
+		}
+	}
+}
