@@ -162,7 +162,7 @@ namespace SyreRa.EDGE.Helpers
 			HashSet<string> used = new HashSet<string>(edd.Tables.Cast<DataTable>().Where(t => t.Columns.Contains(task) && t.Columns.Contains(location))
 				.SelectMany(t => t.Rows.Cast<DataRow>()).Where(r => r.RowState != DataRowState.Deleted).Select(r => Convert.ToString(r[location])));
 			foreach (DataTable table in edd.Tables.Cast<DataTable>().Where(t => !t.Columns.Contains(task) && t.Columns.Contains(location)))
-				foreach (DataRow row in table.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && !used.Contains(Convert.ToString(r[location]))).ToList())
+				foreach (DataRow row in table.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && !r.IsNull(location) && !used.Contains(Convert.ToString(r[location]))).ToList())
 					row.Delete();
 		}
 	}

@@ -76,5 +76,37 @@ namespace EDGE.Tests
 			Find<ucGridMenu>(tab, "UcGridMenu2").Run(ucGridMenu.GridMenuActions.AddLine);
 			Assert.That(Rows(Table("WaterLevel_Purge"), "sys_sample_code = 'S2'").Single()["task_code"], Is.EqualTo("T2"));
 		}
+
+		[Test]
+		public void SignSubmit_PreparedByTaskOffersTheFacility()
+		{
+			DataRow facility = Table("Facility_ReadOnly").NewRow();
+			facility["facility_code"] = "FAC1";
+			Table("Facility_ReadOnly").Rows.Add(facility);
+			Rows(Table("Task_v1"), "task_code = 'T1'").Single()["sys_loc_code"] = "MW-1";
+			string[] shown = null;
+			using (Timer timer = new Timer { Interval = 100 })
+			{
+				timer.Tick += (s, e) =>
+				{
+					Form top = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
+					if (top is SyreRa.EDGE.Forms.SignSubmitPrepare)
+					{
+						CheckedListBox tasks = top.Controls.OfType<CheckedListBox>().Single();
+						for (int i = 0; i < tasks.Items.Count; i++)
+							tasks.SetItemChecked(i, tasks.GetItemText(tasks.Items[i]).StartsWith("T1"));
+						top.BeginInvoke(new Action(() => ((Button)top.AcceptButton).PerformClick()));
+					}
+					else if (top != null)
+					{
+						shown = Find<UltraCombo>(top, "cmbFacility").Rows.Cast<UltraGridRow>().Select(r => r.Cells["facility_code"].Text).ToArray();
+						top.BeginInvoke(new Action(top.Close));
+					}
+				};
+				timer.Start();
+				Main.SignAndSubmit();
+			}
+			Assert.That(shown, Is.EqualTo(new[] { "FAC1" }));
+		}
 	}
 }
