@@ -32,7 +32,7 @@ namespace EDGE.Plugins.Devices.Tests
     }
 
     [TestFixture]
-    public class DeviceTests
+    public partial class DeviceTests
     {
         private static string SettingsPath => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "settings.xml");
         private readonly ConcurrentQueue<string> _barcodeEvents = new ConcurrentQueue<string>();
@@ -145,8 +145,8 @@ namespace EDGE.Plugins.Devices.Tests
             ScanBarcode("ABC123", "\\r\\n");
 
             WaitFor(() => _barcodeEvents.Count == 1);
-            Assert.That(_tab.Barcodes, Is.EqualTo(new[] { "ABC123\r\n" }));
-            Assert.That(_barcodeEvents, Is.EqualTo(new[] { "ABC123\r\n" }));
+            Assert.That(_tab.Barcodes, Is.EqualTo(new[] { "ABC123" }));
+            Assert.That(_barcodeEvents, Is.EqualTo(new[] { "ABC123" }));
         }
 
         [Test]
@@ -159,7 +159,7 @@ namespace EDGE.Plugins.Devices.Tests
             _device.StandardInput.Flush();
 
             WaitFor(() => _rangeEvents.Count == 1);
-            Assert.That(_tab.Ranges, Is.EqualTo(new[] { "12.5 M\r\n" }));
+            Assert.That(_tab.Ranges, Is.EqualTo(new[] { "12.5 M" }));
             Assert.That(_tab.Barcodes, Is.Empty);
         }
 

@@ -195,7 +195,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
         private void SerialPortDataReceived(object sender, SerialDataReceivedEventArgs e)
         {
             ComCommunicationValues.Pause();
-            string scan = SerialPort.ReadExisting();
+            string scan = SerialPort.ReadExisting().TrimEnd('\r', '\n');
             if (ReadingTypeValue.Equals(ScannedReadingType.multiMapping))
             {
                 Mapping(scan);
