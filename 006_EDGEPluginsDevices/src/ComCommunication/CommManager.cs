@@ -385,7 +385,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
                         System.Threading.Thread.Sleep(50);
                 }
             }
-            catch (InvalidOperationException)
+            catch (Exception e) when (e is InvalidOperationException || e is IOException)
             {
                 //port closed
             }
