@@ -94,7 +94,7 @@ namespace EDGE.CustomForms.Controls
             Text = IncludeCodeInTitle && description != Activity ? Activity + " - " + description : description;
             _panel.Controls.Clear();
             _proxyControls.Clear();
-            List<string> columns = new List<string> { Column("parameter_value", "standard_unit") };
+            List<string> columns = new List<string> { Column("parameter_value", "param_value") };
             if (ShowUnit)
             {
                 columns.Add(Column("parameter_unit", "param_unit"));
@@ -200,6 +200,10 @@ namespace EDGE.CustomForms.Controls
             }
             DataRow row = EDDHelper.CreateEDDRow(EdgeFormat, _tableName);
             row[COLUMN_SYS_LOC_CODE] = _locationRow[COLUMN_SYS_LOC_CODE];
+            if (_tableName == TABLE_FAC_PARAM)
+            {
+                SetIfPresent(row, "facility_code", EdgeFormat.Edd.Tables["Facility_ReadOnly"].Select("facility_code <> ''").Select(r => r["facility_code"]).LastOrDefault());
+            }
             row[CodeColumn] = Activity;
             SetIfPresent(row, COLUMN_ACTIVITY_TYPE, Activity);
             SetIfPresent(row, COLUMN_TASK_CODE, taskCode);
