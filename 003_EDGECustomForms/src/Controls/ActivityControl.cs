@@ -207,7 +207,7 @@ namespace EDGE.CustomForms.Controls
             row[CodeColumn] = Activity;
             SetIfPresent(row, COLUMN_ACTIVITY_TYPE, Activity);
             SetIfPresent(row, COLUMN_TASK_CODE, taskCode);
-            SetIfPresent(row, COLUMN_MEASUREMENT_DATE, measurementDate);
+            SetIfPresent(row, COLUMN_MEASUREMENT_DATE, measurementDate.ToString("yyyy-MM-dd HH:mm:ss"));
             SetIfPresent(row, COLUMN_RECORD_OWNER, FormName ?? string.Empty);
             if (newRowId != null)
             {

@@ -1,0 +1,54 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using EDGE.CustomForms.Controls;
+using EDGE.CustomForms.Forms;
+using NUnit.Framework;
+
+namespace EDGE.CustomForms.Tests
+{
+    /// <summary>Issue 18: faults in the forms' own code, each tried through the host as a user would.</summary>
+    [TestFixture]
+    public class CodeFaultsTests : FormsBHost
+    {
+        protected override string EddRows => @"
+  <Facility_ReadOnly><facility_code>FAC1</facility_code></Facility_ReadOnly>
+  <Facility_Parameter><param_code>FLOW_METER</param_code><activity_type>FLOW_METER</activity_type><task_code>T1</task_code><measurement_date>2024-05-01 09:00:00</measurement_date><param_value>1234</param_value><facility_code>FAC1</facility_code></Facility_Parameter>
+";
+
+        private static IEnumerable<Control> Descendants(Control control) => control.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(Descendants(c)));
+
+        private static Control Proxy(Control parent, string field) => Descendants(parent).OfType<ProxyControl>().Single(p => p.ProxySectionField == field).ProxyFormControl;
+
+        [Test]
+        public void FacilityParameter_ValueShowsAndSaves_NewIsARowOfTheFacility()
+        {
+            Main.GetTaskChooser().SelectTask("T1");
+            FacilityParameterForm form = Show<FacilityParameterForm>();
+            ActivityControl section = Descendants(form).OfType<ActivityControl>().Single();
+            Assert.That(Proxy(section, "param_value").Text, Is.EqualTo("1234"));
+
+            Proxy(section, "param_value").Text = "1250";
+            Assert.That(Rows("Facility_Parameter").Single()["param_value"], Is.EqualTo("1250"));
+
+            Click(form, "new");
+            DataRow created = Rows("Facility_Parameter", "param_value IS NULL").Single();
+            Assert.That(created["facility_code"], Is.EqualTo("FAC1"));
+        }
+
+        [Test]
+        public void FacilityParameter_NewRecordIsDatedAsTheOthersAndOpensOnItsPage()
+        {
+            Main.GetTaskChooser().SelectTask("T1");
+            FacilityParameterForm form = Show<FacilityParameterForm>();
+
+            Click(form, "new");
+
+            DataRow created = Rows("Facility_Parameter", "param_value IS NULL").Single();
+            Assert.That(created["measurement_date"], Does.Match(@"^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d$"));
+            Assert.That(Proxy(Descendants(form).OfType<ActivityControl>().Single(), "param_value").Text, Is.Empty);
+        }
+    }
+}
