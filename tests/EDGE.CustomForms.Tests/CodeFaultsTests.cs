@@ -1,10 +1,12 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
+using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using EDGE.CustomForms.Controls;
 using EDGE.CustomForms.Forms;
+using EDGE.CustomForms.Forms.Dialogs;
 using NUnit.Framework;
 
 namespace EDGE.CustomForms.Tests
@@ -49,6 +51,38 @@ namespace EDGE.CustomForms.Tests
             DataRow created = Rows("Facility_Parameter", "param_value IS NULL").Single();
             Assert.That(created["measurement_date"], Does.Match(@"^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d$"));
             Assert.That(Proxy(Descendants(form).OfType<ActivityControl>().Single(), "param_value").Text, Is.Empty);
+        }
+
+        [Test]
+        public void WaterLevelTable_NewLocationDialogInALargeFont_SizesItsButtonsToTheirText()
+        {
+            WaterLevelTableForm form = Show<WaterLevelTableForm>();
+            for (int i = 0; i < 8; i++)
+                Click(form, "font_size_increase");
+            List<string> seen = new List<string>(), tooSmall = new List<string>();
+            Answer<InputDialog>(dialog =>
+            {
+                foreach (Button button in Descendants(dialog).OfType<Button>())
+                {
+                    Size text = TextRenderer.MeasureText(button.Text, button.Font);
+                    seen.Add(button.Text);
+                    if (button.Width < text.Width || button.Height < text.Height)
+                        tooSmall.Add(button.Text + " " + button.Size + " for text " + text);
+                }
+                dialog.DialogResult = DialogResult.Cancel;
+            });
+            try
+            {
+                Find<Button>(form, "_newLocationUltraButton").PerformClick();
+            }
+            finally
+            {
+                for (int i = 0; i < 8; i++)
+                    Click(form, "fonts_size_decrease");
+            }
+
+            Assert.That(seen, Is.EquivalentTo(new[] { "OK", "Cancel" }));
+            Assert.That(tooSmall, Is.Empty);
         }
     }
 }

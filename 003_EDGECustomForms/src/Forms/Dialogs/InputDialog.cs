@@ -28,8 +28,8 @@ namespace EDGE.CustomForms.Forms.Dialogs
             }
             _input.Text = initial ?? string.Empty;
             FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, AutoSize = true };
-            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel };
-            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
+            Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, AutoSize = true };
+            Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, AutoSize = true };
             buttons.Controls.Add(cancel);
             buttons.Controls.Add(ok);
             Controls.Add(_input);
