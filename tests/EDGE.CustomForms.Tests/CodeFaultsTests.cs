@@ -16,6 +16,8 @@ namespace EDGE.CustomForms.Tests
     public class CodeFaultsTests : FormsBHost
     {
         protected override string EddRows => @"
+  <Op_Check_General><EDGE_rowID>G1</EDGE_rowID><multiparameter_id>M1</multiparameter_id></Op_Check_General>
+  <Op_Check_PH_ORP_COND><EDGE_parent_rowID>G1</EDGE_parent_rowID><Field>pH</Field></Op_Check_PH_ORP_COND>
   <Facility_ReadOnly><facility_code>FAC1</facility_code></Facility_ReadOnly>
   <Facility_Parameter><param_code>FLOW_METER</param_code><activity_type>FLOW_METER</activity_type><task_code>T1</task_code><measurement_date>2024-05-01 09:00:00</measurement_date><param_value>1234</param_value><facility_code>FAC1</facility_code></Facility_Parameter>
 ";
@@ -83,6 +85,16 @@ namespace EDGE.CustomForms.Tests
 
             Assert.That(seen, Is.EquivalentTo(new[] { "OK", "Cancel" }));
             Assert.That(tooSmall, Is.Empty);
+        }
+
+        [Test]
+        public void OpChecks_OneRowGridShowsItsRow()
+        {
+            OpChecksCalibrationForm form = Show<OpChecksCalibrationForm>();
+            DataGridView rows = Descendants(Find<DataSectionTableControl>(form, "phSectionTableControl")).OfType<DataGridView>().Single();
+
+            Assert.That(rows.RowCount, Is.EqualTo(1));
+            Assert.That(rows.DisplayedRowCount(false), Is.EqualTo(1));
         }
     }
 }

@@ -176,7 +176,7 @@ namespace EDGE.CustomForms.Controls
             if (AutoSizeHeight && Expanded)
             {
                 int height = SyreRa.EDGE.Extra.Helpers.GridSizer.GetGridSize(Grid);
-                ExpandedSize = new System.Drawing.Size(Width, height + (Height - DisplayRectangle.Height) + 4);
+                ExpandedSize = new System.Drawing.Size(Width, height + SystemInformation.HorizontalScrollBarHeight + (Height - DisplayRectangle.Height) + 4);
             }
         }
 
