@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using EDGE.CustomForms.Controls;
 using EDGE.CustomForms.Forms;
 using EDGE.CustomForms.Forms.Dialogs;
+using Infragistics.Win.UltraWinGrid;
 using NUnit.Framework;
 
 namespace EDGE.CustomForms.Tests
@@ -18,6 +19,9 @@ namespace EDGE.CustomForms.Tests
         protected override string EddRows => @"
   <Op_Check_General><EDGE_rowID>G1</EDGE_rowID><multiparameter_id>M1</multiparameter_id></Op_Check_General>
   <Op_Check_PH_ORP_COND><EDGE_parent_rowID>G1</EDGE_parent_rowID><Field>pH</Field></Op_Check_PH_ORP_COND>
+  <WaterLevel_v1><sys_loc_code>MW-1</sys_loc_code><task_code>T1</task_code><measurement_date>2024-05-01 09:00:00</measurement_date><water_level_depth>12.5</water_level_depth></WaterLevel_v1>
+  <WaterLevel_v1><sys_loc_code>MW-2</sys_loc_code><task_code>T1</task_code><measurement_date>2024-05-01 09:00:00</measurement_date><water_level_depth>13.0</water_level_depth></WaterLevel_v1>
+  <LocationParameter_v1><sys_loc_code>MW-1</sys_loc_code><parameter_code>PH</parameter_code><measurement_date>2024-05-01 09:00:00</measurement_date><parameter_value>7.1</parameter_value></LocationParameter_v1>
   <Facility_ReadOnly><facility_code>FAC1</facility_code></Facility_ReadOnly>
   <Facility_Parameter><param_code>FLOW_METER</param_code><activity_type>FLOW_METER</activity_type><task_code>T1</task_code><measurement_date>2024-05-01 09:00:00</measurement_date><param_value>1234</param_value><facility_code>FAC1</facility_code></Facility_Parameter>
 ";
@@ -95,6 +99,31 @@ namespace EDGE.CustomForms.Tests
 
             Assert.That(rows.RowCount, Is.EqualTo(1));
             Assert.That(rows.DisplayedRowCount(false), Is.EqualTo(1));
+        }
+
+        [Test]
+        public void WaterLevelTable_WithNoSavedLayout_HeaderDateReachesEveryReading_DepthStaysPerReading()
+        {
+            WaterLevelTableForm form = Show<WaterLevelTableForm>();
+            Main.GetTaskChooser().SelectTask("T1");
+            DataSectionControlAutoSize header = Field<DataSectionControlAutoSize>(form, "_waterLevelDataSectionControlAutoSize");
+            Assert.That(header.GetControls().Select(p => p.ProxySectionField), Is.EqualTo(new[] { "measurement_date", "measured_by", "equipment_code", "task_code" }));
+
+            header.GetControls().First().ProxyFormControl.Text = "2024-05-02 09:00:00";
+            UltraGrid grid = Find<DataSectionTableControl>(form, "_dataSectionTableControl").Grid;
+            grid.Rows.Single(r => r.Cells["sys_loc_code"].Value.Equals("MW-2")).Cells["water_level_depth"].Value = "14.1";
+
+            Assert.That(Rows("WaterLevel_v1").OrderBy(r => r["sys_loc_code"]).Select(r => r["measurement_date"] + " " + r["water_level_depth"]), Is.EqualTo(new[] { "2024-05-02 09:00:00 12.5", "2024-05-02 09:00:00 14.1" }));
+        }
+
+        [Test]
+        public void LocationParam_WithNoSavedLayout_ParametersGridShowsItsColumns()
+        {
+            LocationParamForm form = Show<LocationParamForm>();
+            SelectLocations("MW-1");
+            UltraGrid grid = Field<UltraGrid>(form, "_resultUltraGrid");
+
+            Assert.That(grid.DisplayLayout.Bands[0].Columns.Cast<UltraGridColumn>().Where(c => !c.Hidden).Select(c => c.Header.Caption), Is.EquivalentTo(new[] { "Parameter", "Value", "Unit", "Date", "Remark" }));
         }
     }
 }

@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using SyreRa.Common;
 using SyreRa.EDGE;
 
@@ -22,12 +23,16 @@ namespace EDGE.CustomForms.Model
         }
 
         /// <summary>
-        /// An unknown key gives an empty string.
+        /// A key the user has no value for gives the forms' default (EDGE.CustomForms.options.xml beside the assembly,
+        /// kept as the user settings are), else an empty string.
         /// </summary>
         public string GetUserOption(string key)
         {
-            return new UserOptions(_name, CurrentUser.GetCurrentUser()).GetValue(key) ?? string.Empty;
+            string value = new UserOptions(_name, CurrentUser.GetCurrentUser()).GetValue(key);
+            return string.IsNullOrEmpty(value) ? new UserOptions(_name, CurrentUser.GetCurrentUser(DefaultsFile)).GetValue(key) ?? string.Empty : value;
         }
+
+        private static readonly string DefaultsFile = Path.Combine(Path.GetDirectoryName(typeof(FormOptions).Assembly.Location), "EDGE.CustomForms.options.xml");
 
         /// <summary>
         /// A null value removes the key.
