@@ -195,7 +195,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
         private void SerialPortDataReceived(object sender, SerialDataReceivedEventArgs e)
         {
             ComCommunicationValues.Pause();
-            string scan = SerialPort.ReadExisting();
+            string scan = SerialPort.ReadExisting().TrimEnd('\r', '\n');
             if (ReadingTypeValue.Equals(ScannedReadingType.multiMapping))
             {
                 Mapping(scan);
@@ -385,7 +385,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
                         System.Threading.Thread.Sleep(50);
                 }
             }
-            catch (InvalidOperationException)
+            catch (Exception e) when (e is InvalidOperationException || e is IOException)
             {
                 //port closed
             }
