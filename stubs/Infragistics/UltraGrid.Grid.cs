@@ -221,6 +221,7 @@ namespace Infragistics.Win.UltraWinGrid
 				object value = cell.Hidden ? "" : columns[j].IsCheckBox ? (object)(cell.Value is bool b && b) : cell.Text;
 				if (!Equals(viewCell.Value, value))
 					viewCell.Value = value;
+				viewCell.ErrorText = cell.Hidden || !(row.ListObject is System.Data.DataRowView view) || !view.Row.Table.Columns.Contains(columns[j].Key) ? "" : view.Row.GetColumnError(columns[j].Key);
 				Activation activation = cell.ActivationResolved;
 				viewCell.ReadOnly = cell.Hidden || activation != Activation.AllowEdit;
 				Appearance cellAppearance = cell.HasAppearance ? cell.Appearance : null;

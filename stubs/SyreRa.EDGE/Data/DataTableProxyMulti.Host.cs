@@ -370,6 +370,19 @@ namespace SyreRa.EDGE.Data
 			_toProxy[eddRow] = proxyRow;
 			_table.Rows.Add(proxyRow);
 			proxyRow.AcceptChanges();
+			CopyErrors(eddRow, proxyRow);
+		}
+
+		/// <summary>Gives each proxy column the EDD column's errors, as the text of the format handler's ErrorMessage.</summary>
+		private void CopyErrors(DataRow eddRow, DataRow proxyRow)
+		{
+			EddCustomHandler handler = _format.Edd.CustomHandler;
+			foreach (DataColumn column in _table.Columns.Cast<DataColumn>().Where(c => !c.ColumnName.StartsWith(REF)))
+			{
+				string name = EddName(NameOfKey(column.ColumnName));
+				string error = eddRow.Table.Columns.Contains(name) ? eddRow.GetColumnError(name) : "";
+				proxyRow.SetColumnError(column, string.Join("; ", new EddError(error).Errors.Select(e => handler == null ? e.ToString() : handler.ErrorMessage(e))));
+			}
 		}
 
 		private object RefValue(DataRow eddRow, string keyColumn)
@@ -661,6 +674,9 @@ namespace SyreRa.EDGE.Data
 
 		private void Master_RowChanged(object sender, DataRowChangeEventArgs e)
 		{
+			DataRow proxyRow;
+			if (!_loading && e.Action == DataRowAction.Change && _toProxy.TryGetValue(e.Row, out proxyRow))
+				CopyErrors(e.Row, proxyRow);
 			if (_loading || e.Action != DataRowAction.Add || _toProxy.ContainsKey(e.Row) || !Passes(e.Row))
 				return;
 			_loading = true;
