@@ -1,9 +1,13 @@
 using System;
 using System.Data;
+using System.IO;
 using System.Linq;
+using System.Xml.Linq;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinGrid;
 using NUnit.Framework;
+using SyreRa.EDGE.Forms;
+using SyreRa.EDGE.GenericForms.Forms;
 
 namespace EDGE.Tests
 {
@@ -26,6 +30,52 @@ namespace EDGE.Tests
 			DataGridViewRow row = view.Rows.Cast<DataGridViewRow>().First(r => s1((UltraGridRow)r.Tag));
 			Assert.That(row.Cells[Key("FieldSample_v1", "parent_sample_code")].ErrorText, Is.EqualTo("ParentSampleCodeIsNull"));
 			Assert.That(row.Cells[Key("FieldSample_v1", "sample_type_code")].ErrorText, Is.Empty);
+		}
+
+		[Test]
+		public void LoggerImport_YsiSolinstToa5Files_RowsInTheirTablesTabAndSavedEdd()
+		{
+			File.WriteAllText(Path.Combine(Dir, "ysi.csv"), "Model,YSI 556 MPS\nTIMESTAMP,SITE,Temp (C),pH (pH)\n01/02/2020 10:00:00,MW-1,12.3,7.1\n01/02/2020 10:05:00,MW-1,12.4,7.2\n");
+			File.WriteAllText(Path.Combine(Dir, "level.xle"), "<?xml version=\"1.0\" encoding=\"windows-1250\"?><Body_xle><Instrument_info><Serial_number>1012345</Serial_number></Instrument_info>"
+				+ "<Instrument_info_data_header><Location>MW-2</Location></Instrument_info_data_header>"
+				+ "<Ch1_data_header><Identification>LEVEL</Identification><Unit>m</Unit><Parameters><Offset Val=\"0.5\" Unit=\"m\"></Offset></Parameters></Ch1_data_header>"
+				+ "<Ch2_data_header><Identification>TEMPERATURE</Identification><Unit>Deg C</Unit></Ch2_data_header>"
+				+ "<Data><Log id=\"1\"><Date>2020/01/02</Date><Time>10:00:00</Time><ch1>1.23</ch1><ch2>10.5</ch2></Log><Log id=\"2\"><Date>2020/01/02</Date><Time>10:15:00</Time><ch1>1.25</ch1><ch2>10.4</ch2></Log></Data></Body_xle>");
+			File.WriteAllText(Path.Combine(Dir, "station.dat"), "\"TOA5\",\"STN-1\",\"CR1000\",\"1234\"\n\"TIMESTAMP\",\"RECORD\",\"BattV\",\"PTemp_C\"\n\"TS\",\"RN\",\"Volts\",\"Deg C\"\n\"\",\"\",\"Smp\",\"Smp\"\n"
+				+ "\"2020-01-02 10:00:00\",1,12.5,21.3\n\"2020-01-02 10:15:00\",2,12.4,21.5\n");
+			// The handler imports logger files only in the host program, whose domain name starts with "EDGE".
+			AppDomain domain = AppDomain.CreateDomain("EDGE", null, AppDomain.CurrentDomain.SetupInformation);
+			domain.SetData("dir", Dir);
+			domain.DoCallBack(ImportInTheHost);
+			string shown = (string)domain.GetData("shown");
+			AppDomain.Unload(domain);
+
+			Assert.That(shown, Is.EqualTo("MW-1 12.3 7.1|MW-1 12.4 7.2"));
+			XElement saved = XElement.Load(Path.Combine(Dir, "imported.xml"));
+			Func<string, string[]> rows = table => saved.Elements(table).Where(e => !((string)e.Elements().First()).StartsWith("#")).Select(e => string.Join(" ", e.Elements().Select(v => v.Value))).ToArray();
+			Assert.That(rows("field_logger_data").Length, Is.EqualTo(2));
+			Assert.That(rows("Solinst_GoldLevel"), Is.EqualTo(new[] { "2020/01/02 10:00:00 1.23 10.5", "2020/01/02 10:15:00 1.25 10.4" }));
+			Assert.That(rows("Live_Logger_Data"), Is.EqualTo(new[] { "2020-01-02 10:00:00 12.5 21.3", "2020-01-02 10:15:00 12.4 21.5" }));
+		}
+
+		// In the host's domain: the format and a new EDD, each file imported as its logger table, the YSI rows as the
+		// field_logger_data tab shows them, the EDD saved.
+		private static void ImportInTheHost()
+		{
+			string dir = (string)AppDomain.CurrentDomain.GetData("dir");
+			Main main = Main.GetInstance();
+			main.Show();
+			main.OpenFormat(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Formats", "EDGE", "EDGE.xsd"));
+			main.NewEdd();
+			main.ImportLoggerFile(Path.Combine(dir, "ysi.csv"), "YSI_556");
+			main.ImportLoggerFile(Path.Combine(dir, "level.xle"), "Solinst_GoldLevel");
+			main.ImportLoggerFile(Path.Combine(dir, "station.dat"), "TOA5");
+			main.ShowTab("field_logger_data");
+			Application.DoEvents();
+			FieldLoggerDataForm tab = (FieldLoggerDataForm)main.GetTabs().Single(t => t.Name == "field_logger_data");
+			AppDomain.CurrentDomain.SetData("shown", string.Join("|", tab.Grid.Rows.Select(r => r.Cells[Key("field_logger_data", "sys_loc_code")].Text + " " + r.Cells[Key("field_logger_data", "field1")].Text + " " + r.Cells[Key("field_logger_data", "field2")].Text)));
+			main.SaveEdd(Path.Combine(dir, "imported.xml"));
+			main.Close();
 		}
 	}
 }

@@ -1,0 +1,38 @@
+// Stand-in for the host's main window (SyreRa.EDGE.Forms.Main): the entries that reach the format's own calls of a
+// data-logger file import (the handler's Open, by logger table).
+using System.Windows.Forms;
+using SyreRa.EDP;
+
+namespace SyreRa.EDGE.Forms
+{
+	public partial class Main
+	{
+		/// <summary>The logger tables the format handler's Open routes a file to (by its extension).</summary>
+		private static readonly string[] LoggerTables =
+		{
+			"YSI_556", "YSI_ProPlus", "YSI_6600V2", "YSI_6920", "YSI_EXO1", "Hydrolab_MS5", "Horiba_U", "In-Situ_SmarTroll", "In-Situ_Level500",
+			"In-Situ_LevelTroll", "In-Situ_Troll9500", "Solinst_GoldLevel", "Solinst_Barologger", "QED_MP20", "Landtec_GEM2000_GA2000", "RST", "Geokon_4500",
+			"TOA5", "Generic_Field_Results", "Live_Logger_Data"
+		};
+
+		partial void AddHostJoinEntries(ToolStripMenuItem file, ToolStripMenuItem tools)
+		{
+			ToolStripMenuItem import = new ToolStripMenuItem("&Import Logger File");
+			foreach (string table in LoggerTables)
+				import.DropDownItems.Add(table + "...", null, (s, e) => Ask(new OpenFileDialog { Filter = "Logger files (*.csv;*.xle;*.txt;*.dat;*.xls;*.xlsx)|*.csv;*.xle;*.txt;*.dat;*.xls;*.xlsx|All files|*.*" }, f => ImportLoggerFile(f, table)));
+			file.DropDownItems.Insert(file.DropDownItems.Count - 1, import);
+		}
+
+		/// <summary>Loads a logger file into the open EDD through the format handler's Open for the logger table, then refreshes the tabs.</summary>
+		public void ImportLoggerFile(string file, string table)
+		{
+			if (_format == null)
+				return;
+			EddFormatDefinition edd = _format.Edd;
+			edd.CustomHandler.Open(file, ref edd, table);
+			EventArgsEdd args = new EventArgsEdd { Edd = edd, Rvf = edd.package };
+			foreach (ITabForm tab in Tabs)
+				tab.Handler_AfterEddOpen(this, args);
+		}
+	}
+}
