@@ -40,6 +40,7 @@ namespace Infragistics.Win.UltraWinGrid
 			_view.CellEnter += View_CellEnter;
 			_view.UserDeletingRow += View_UserDeletingRow;
 			_view.ColumnHeaderMouseClick += View_ColumnHeaderMouseClick;
+			_view.CellContentClick += View_CellContentClick;
 			// Bad text in a cell is dropped; an exception from a handler of the grid's events goes on to the caller.
 			_view.DataError += (s, e) => e.ThrowException = !(e.Exception is FormatException || e.Exception is ArgumentException || e.Exception is InvalidCastException);
 			// Its own binding context: Mono creates one lazily on the first drop-down edit and then moves the current cell to the first row.
@@ -50,6 +51,8 @@ namespace Infragistics.Win.UltraWinGrid
 
 		/// <summary>Raised while a cell is edited in the grid (each keystroke, pick or tick); the cell's Text is the editor's text, its Value the value before the edit.</summary>
 		public event CellEventHandler CellChange;
+		/// <summary>Raised when the button of a cell of a Button or EditButton column is clicked.</summary>
+		public event CellEventHandler ClickCellButton;
 		public event BeforeRowsDeletedEventHandler BeforeRowsDeleted;
 		public event EventHandler AfterRowsDeleted;
 
@@ -235,6 +238,8 @@ namespace Infragistics.Win.UltraWinGrid
 			DataGridViewColumn viewColumn;
 			if (column.IsCheckBox)
 				viewColumn = new DataGridViewCheckBoxColumn();
+			else if (column.IsButton)
+				viewColumn = new DataGridViewButtonColumn();
 			else if (column.ValueList != null)
 			{
 				DataGridViewComboBoxColumn comboColumn = new DataGridViewComboBoxColumn { CellTemplate = new ValueListCell(), DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing };
@@ -253,6 +258,8 @@ namespace Infragistics.Win.UltraWinGrid
 		{
 			if (column.IsCheckBox)
 				return viewColumn is DataGridViewCheckBoxColumn;
+			if (column.IsButton)
+				return viewColumn is DataGridViewButtonColumn;
 			if (column.ValueList != null)
 				return viewColumn is DataGridViewComboBoxColumn combo && combo.Items.Cast<object>().Select(o => o as string).SequenceEqual(column.ValueList.GetTexts());
 			return viewColumn is DataGridViewTextBoxColumn;
@@ -289,6 +296,13 @@ namespace Infragistics.Win.UltraWinGrid
 				return;
 			_activeCell = cell;
 			_activeRow = cell.Row;
+		}
+
+		private void View_CellContentClick(object sender, DataGridViewCellEventArgs e)
+		{
+			UltraGridCell cell = CellAt(e.RowIndex, e.ColumnIndex);
+			if (cell != null && cell.Column.IsButton && !cell.Hidden)
+				ClickCellButton?.Invoke(this, new CellEventArgs(cell));
 		}
 
 		private void View_CellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)

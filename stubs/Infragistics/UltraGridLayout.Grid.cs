@@ -212,6 +212,7 @@ namespace Infragistics.Win.UltraWinGrid
 			}
 		}
 
+		internal bool IsButton => _style == ColumnStyle.Button || _style == ColumnStyle.EditButton;
 		internal bool IsCheckBox => _style == ColumnStyle.CheckBox || _style == ColumnStyle.TriStateCheckBox || (_style == ColumnStyle.Default && _valueList == null && DataType == typeof(bool));
 
 		public void PerformAutoResize() => PerformAutoResize(PerformAutoSizeType.VisibleRows);

@@ -2,6 +2,8 @@ using System;
 using System.Data;
 using System.IO;
 using System.Linq;
+using System.Reflection;
+using System.Text;
 using System.Xml.Linq;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinGrid;
@@ -56,6 +58,44 @@ namespace EDGE.Tests
 			Assert.That(rows("field_logger_data").Length, Is.EqualTo(2));
 			Assert.That(rows("Solinst_GoldLevel"), Is.EqualTo(new[] { "2020/01/02 10:00:00 1.23 10.5", "2020/01/02 10:15:00 1.25 10.4" }));
 			Assert.That(rows("Live_Logger_Data"), Is.EqualTo(new[] { "2020-01-02 10:00:00 12.5 21.3", "2020-01-02 10:15:00 12.4 21.5" }));
+		}
+
+		[Test]
+		public void FileAttach_FileCellButtonOnLocationFiles_FillsTheFileRowSavedInTheEdd()
+		{
+			string file = Path.Combine(Dir, "report.txt");
+			File.WriteAllText(file, "well report");
+			DataRow fileRow = Table("Files_v1").NewRow();
+			fileRow["sys_loc_code"] = "MW-1";
+			Table("Files_v1").Rows.Add(fileRow);
+			TabGenericProxyMulti tab = Show<TabGenericProxyMulti>("Location Files");
+			DataGridView view = tab.Grid.Controls.OfType<DataGridView>().Single();
+			DataGridViewColumn column = view.Columns[Key("Files_v1", "file_name")];
+			Assert.That(column, Is.InstanceOf<DataGridViewButtonColumn>());
+
+			// The user clicks the cell's button, types the file's path into the handler's file dialog and presses Open.
+			EventHandler answer = (s, e) =>
+			{
+				Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().DeclaringType == typeof(CommonDialog));
+				if (dialog == null)
+					return;
+				object owner = dialog.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog);
+				((ComboBox)typeof(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner)).Text = file;
+				((Button)typeof(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner)).PerformClick();
+			};
+			Application.Idle += answer;
+			typeof(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { new DataGridViewCellEventArgs(column.Index, 0) });
+			Application.Idle -= answer;
+			Application.DoEvents();
+
+			Assert.That(new[] { fileRow["file_name"], fileRow["file_type"], fileRow["content"] }, Is.EqualTo(new object[] { "report.txt", "TEXT", Convert.ToBase64String(Encoding.Unicode.GetBytes("edp.file::" + file)) }));
+			Assert.That(fileRow["file_date"], Is.EqualTo(File.GetCreationTime(file)));
+			StringAssert.StartsWith("1-", (string)fileRow["EDGE_rowID"]);
+			Assert.That(view.Rows[0].Cells[column.Index].Value, Is.EqualTo("report.txt"));
+			Main.SaveEdd(Path.Combine(Dir, "saved.xml"));
+			XElement saved = XElement.Load(Path.Combine(Dir, "saved.xml")).Element("Files_v1");
+			Assert.That(new[] { "file_name", "file_type", "content", "EDGE_rowID" }.Select(c => (string)saved.Element(c)), Is.EqualTo(new[] { fileRow["file_name"], fileRow["file_type"], fileRow["content"], fileRow["EDGE_rowID"] }));
+			Assert.That(saved.Element("file_date"), Is.Not.Null);
 		}
 
 		// In the host's domain: the format and a new EDD, each file imported as its logger table, the YSI rows as the

@@ -29,7 +29,10 @@ namespace SyreRa.EDGE.GenericForms.Forms
 			Form form = this;
 			_proxy.AssignUltraGrid(ref grid, ref form);
 			Menu.AssignProxyMulti(_proxy);
+			JoinFileButton();
 		}
+
+		partial void JoinFileButton();
 
 		public UltraGrid Grid { get; }
 
