@@ -98,6 +98,25 @@ namespace EDGE.Tests
 			Assert.That(saved.Element("file_date"), Is.Not.Null);
 		}
 
+		[Test]
+		public void Snapshots_TwoSelectedWells_TwoPdfFilesOfTheWellDiagram()
+		{
+			DataRow well = Table("Well_v1").NewRow();
+			well["sys_loc_code"] = "MW-2";
+			Table("Well_v1").Rows.Add(well);
+			Show<Form>("TabFieldSamples");
+			SelectLocations("MW-1", "MW-2");
+			string folder = Directory.CreateDirectory(Path.Combine(Dir, "snapshots")).FullName;
+			Main.SaveSnapshots(folder);
+
+			Assert.That(Directory.GetFiles(folder).Select(Path.GetFileName), Is.EquivalentTo(new[] { "TabWellConstruction_MW-1.pdf", "TabWellConstruction_MW-2.pdf" }));
+			string[] pdfs = Directory.GetFiles(folder).OrderBy(f => f).Select(f => Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(f))).ToArray();
+			Assert.That(pdfs, Has.All.StartWith("%PDF").And.All.Contains("/Subtype/Image"));
+			// Each holds its own well's page (drawn while the tab is shown), so the images differ.
+			string[] images = pdfs.Select(p => p.Substring(p.IndexOf("/Subtype/Image"))).Select(p => p.Substring(p.IndexOf("stream"), p.IndexOf("endstream") - p.IndexOf("stream"))).ToArray();
+			Assert.That(images[0], Is.Not.EqualTo(images[1]));
+		}
+
 		// In the host's domain: the format and a new EDD, each file imported as its logger table, the YSI rows as the
 		// field_logger_data tab shows them, the EDD saved.
 		private static void ImportInTheHost()

@@ -1,6 +1,10 @@
 // Stand-in for the host's main window (SyreRa.EDGE.Forms.Main): the entries that reach the format's own calls of a
-// data-logger file import (the handler's Open, by logger table).
+// data-logger file import (the handler's Open, by logger table) and of the tabs' snapshots (IFormSnapshot) as PDF files.
+using System.Data;
+using System.IO;
+using System.Linq;
 using System.Windows.Forms;
+using SyreRa.EDGE.Extra.Helpers;
 using SyreRa.EDP;
 
 namespace SyreRa.EDGE.Forms
@@ -21,6 +25,12 @@ namespace SyreRa.EDGE.Forms
 			foreach (string table in LoggerTables)
 				import.DropDownItems.Add(table + "...", null, (s, e) => Ask(new OpenFileDialog { Filter = "Logger files (*.csv;*.xle;*.txt;*.dat;*.xls;*.xlsx)|*.csv;*.xle;*.txt;*.dat;*.xls;*.xlsx|All files|*.*" }, f => ImportLoggerFile(f, table)));
 			file.DropDownItems.Insert(file.DropDownItems.Count - 1, import);
+			file.DropDownItems.Insert(file.DropDownItems.Count - 1, new ToolStripMenuItem("Save Snaps&hots as PDF...", null, (s, e) =>
+			{
+				using (FolderBrowserDialog dialog = new FolderBrowserDialog { Description = "Folder for the snapshots of the selected locations" })
+					if (dialog.ShowDialog(this) == DialogResult.OK)
+						SaveSnapshots(dialog.SelectedPath);
+			}));
 		}
 
 		/// <summary>Loads a logger file into the open EDD through the format handler's Open for the logger table, then refreshes the tabs.</summary>
@@ -33,6 +43,23 @@ namespace SyreRa.EDGE.Forms
 			EventArgsEdd args = new EventArgsEdd { Edd = edd, Rvf = edd.package };
 			foreach (ITabForm tab in Tabs)
 				tab.Handler_AfterEddOpen(this, args);
+		}
+
+		/// <summary>
+		/// Writes each snapshot the tabs give for the selected locations into the folder, as a PDF file named after its key;
+		/// a tab draws itself only while it is shown, so each is shown in turn.
+		/// </summary>
+		public void SaveSnapshots(string folder)
+		{
+			TabPage selected = _tabControl.SelectedTab;
+			foreach (ITabForm tab in Tabs.Where(t => t is IFormSnapshot))
+			{
+				_tabControl.SelectedTab = _pages[tab];
+				foreach (DataRow location in _locationChooser.GetSelectedLocations())
+					foreach (TagMemoryStream stream in ((IFormSnapshot)tab).GetStreamsToPrint(location))
+						File.WriteAllBytes(Path.Combine(folder, stream.Tag), stream.ToArray());
+			}
+			_tabControl.SelectedTab = selected;
 		}
 	}
 }
