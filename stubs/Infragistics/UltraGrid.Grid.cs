@@ -42,6 +42,7 @@ namespace Infragistics.Win.UltraWinGrid
 			_view.ColumnHeaderMouseClick += View_ColumnHeaderMouseClick;
 			// Mono raises no RowHeaderMouseClick: a click on a row selector makes its row the active row here.
 			_view.MouseClick += (s, e) => { DataGridView.HitTestInfo hit = _view.HitTest(e.X, e.Y); if (hit.Type == DataGridViewHitTestType.RowHeader) ActiveRow = _view.Rows[hit.RowIndex].Tag as UltraGridRow; };
+			_view.CellContentClick += View_CellContentClick;
 			// Bad text in a cell is dropped; an exception from a handler of the grid's events goes on to the caller.
 			_view.DataError += (s, e) => e.ThrowException = !(e.Exception is FormatException || e.Exception is ArgumentException || e.Exception is InvalidCastException);
 			// Its own binding context: Mono creates one lazily on the first drop-down edit and then moves the current cell to the first row.
@@ -52,6 +53,8 @@ namespace Infragistics.Win.UltraWinGrid
 
 		/// <summary>Raised while a cell is edited in the grid (each keystroke, pick or tick); the cell's Text is the editor's text, its Value the value before the edit.</summary>
 		public event CellEventHandler CellChange;
+		/// <summary>Raised when the button of a cell of a Button or EditButton column is clicked.</summary>
+		public event CellEventHandler ClickCellButton;
 		public event BeforeRowsDeletedEventHandler BeforeRowsDeleted;
 		public event EventHandler AfterRowsDeleted;
 
@@ -223,6 +226,7 @@ namespace Infragistics.Win.UltraWinGrid
 				object value = cell.Hidden ? "" : columns[j].IsCheckBox ? (object)(cell.Value is bool b && b) : cell.Text;
 				if (!Equals(viewCell.Value, value))
 					viewCell.Value = value;
+				viewCell.ErrorText = cell.Hidden || !(row.ListObject is System.Data.DataRowView view) || !view.Row.Table.Columns.Contains(columns[j].Key) ? "" : view.Row.GetColumnError(columns[j].Key);
 				Activation activation = cell.ActivationResolved;
 				viewCell.ReadOnly = cell.Hidden || activation != Activation.AllowEdit;
 				Appearance cellAppearance = cell.HasAppearance ? cell.Appearance : null;
@@ -236,6 +240,8 @@ namespace Infragistics.Win.UltraWinGrid
 			DataGridViewColumn viewColumn;
 			if (column.IsCheckBox)
 				viewColumn = new DataGridViewCheckBoxColumn();
+			else if (column.IsButton)
+				viewColumn = new DataGridViewButtonColumn();
 			else if (column.ValueList != null)
 			{
 				DataGridViewComboBoxColumn comboColumn = new DataGridViewComboBoxColumn { CellTemplate = new ValueListCell(), DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing };
@@ -254,6 +260,8 @@ namespace Infragistics.Win.UltraWinGrid
 		{
 			if (column.IsCheckBox)
 				return viewColumn is DataGridViewCheckBoxColumn;
+			if (column.IsButton)
+				return viewColumn is DataGridViewButtonColumn;
 			if (column.ValueList != null)
 				return viewColumn is DataGridViewComboBoxColumn combo && combo.Items.Cast<object>().Select(o => o as string).SequenceEqual(column.ValueList.GetTexts());
 			return viewColumn is DataGridViewTextBoxColumn;
@@ -290,6 +298,13 @@ namespace Infragistics.Win.UltraWinGrid
 				return;
 			_activeCell = cell;
 			_activeRow = cell.Row;
+		}
+
+		private void View_CellContentClick(object sender, DataGridViewCellEventArgs e)
+		{
+			UltraGridCell cell = CellAt(e.RowIndex, e.ColumnIndex);
+			if (cell != null && cell.Column.IsButton && !cell.Hidden)
+				ClickCellButton?.Invoke(this, new CellEventArgs(cell));
 		}
 
 		private void View_CellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)
