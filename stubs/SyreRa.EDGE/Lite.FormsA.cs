@@ -134,9 +134,11 @@ namespace SyreRa.EDGE.Forms
 			NoSample
 		}
 
-		private readonly RadioButton _all = new RadioButton { Text = "One form per location and sample", Dock = DockStyle.Top, Checked = true };
-		private readonly RadioButton _single = new RadioButton { Text = "One form per location", Dock = DockStyle.Top };
-		private readonly RadioButton _noSample = new RadioButton { Text = "Locations without samples", Dock = DockStyle.Top };
+		private readonly RadioButton _all = new RadioButton { Text = "One form per " + Caption(FormatConfig.CustomCaption.Location) + " and " + Caption(FormatConfig.CustomCaption.Sample), Dock = DockStyle.Top, Checked = true };
+		private readonly RadioButton _single = new RadioButton { Text = "One form per " + Caption(FormatConfig.CustomCaption.Location), Dock = DockStyle.Top };
+		private readonly RadioButton _noSample = new RadioButton { Text = Main.GetInstance().GetCaption(FormatConfig.CustomCaption.Location) + "s without " + Caption(FormatConfig.CustomCaption.Sample) + "s", Dock = DockStyle.Top };
+
+		private static string Caption(FormatConfig.CustomCaption term) => Main.GetInstance().GetCaption(term).ToLower();
 
 		public LiteExportMode()
 		{

@@ -192,8 +192,8 @@ namespace SyreRa.EDGE.Forms
 	public partial class SignSubmitPrepare : Form
 	{
 		private readonly RadioButton _cocs = new RadioButton { Text = "Chains of custody", Dock = DockStyle.Top };
-		private readonly RadioButton _locations = new RadioButton { Text = "Locations", Dock = DockStyle.Top };
-		private readonly RadioButton _tasks = new RadioButton { Text = "Tasks", Dock = DockStyle.Top, Checked = true };
+		private readonly RadioButton _locations = new RadioButton { Text = Main.GetInstance().GetCaption(FormatConfig.CustomCaption.Location) + "s", Dock = DockStyle.Top };
+		private readonly RadioButton _tasks = new RadioButton { Text = Main.GetInstance().GetCaption(FormatConfig.CustomCaption.Task) + "s", Dock = DockStyle.Top, Checked = true };
 		private readonly CheckBox _reportable = new CheckBox { Text = "Mark the most recent results reportable", Dock = DockStyle.Bottom };
 		private readonly CheckedListBox _list = new CheckedListBox { Dock = DockStyle.Fill, CheckOnClick = true };
 		private readonly FormatInfoEQEDD _info;

@@ -136,14 +136,16 @@ namespace SyreRa.EDGE.Forms
 
 	public partial class Main
 	{
-		/// <summary>The chain-of-custody manager: the COC table of the EDD in a grid, edited in place.</summary>
+		/// <summary>The chain-of-custody manager: the COC table of the EDD in a grid, edited in place, and the lab EDD export of its current row.</summary>
 		public void ShowCocManager()
 		{
 			if (_format == null || !_format.Edd.Tables.Contains(COC.TABLE))
 				return;
 			using (Form manager = new Form { Text = "COC Manager", Width = 700, Height = 400 })
 			{
-				manager.Controls.Add(new DataGridView { Dock = DockStyle.Fill, DataSource = _format.Edd.Tables[COC.TABLE], Name = "cocs" });
+				DataGridView cocs = new DataGridView { Dock = DockStyle.Fill, DataSource = _format.Edd.Tables[COC.TABLE], Name = "cocs" };
+				manager.Controls.Add(cocs);
+				AddCocExportButtons(manager, cocs);
 				manager.ShowDialog(this);
 			}
 		}

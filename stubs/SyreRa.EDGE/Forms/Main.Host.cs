@@ -37,6 +37,7 @@ namespace SyreRa.EDGE.Forms
 		partial void AddSignSubmitEntries(ToolStripMenuItem file);
 		partial void AddCustomTabs(List<string> tabNames);
 		partial void CreateCustomTab(string tabName, ref ITabForm tab);
+		partial void AddLiteExportEntries(ToolStripMenuItem file);
 
 		public Main()
 		{
@@ -49,6 +50,7 @@ namespace SyreRa.EDGE.Forms
 			_menuFile.DropDownItems.Add("Save EDD &As...", null, (s, e) => Ask(new SaveFileDialog { Filter = "EDD (*.xml)|*.xml" }, SaveEdd));
 			_menuFile.DropDownItems.Add("&Close EDD", null, (s, e) => CloseEdd());
 			AddSignSubmitEntries(_menuFile);
+			AddLiteExportEntries(_menuFile);
 			_menuFile.DropDownItems.Add("E&xit", null, (s, e) => Close());
 			AddConfigurationEntries(_menuTools);
 			AddSensorEntries(_menuTools);
@@ -58,7 +60,7 @@ namespace SyreRa.EDGE.Forms
 			Panel left = new Panel { Dock = DockStyle.Left, Width = 200 };
 			_locationChooser.Dock = DockStyle.Fill;
 			_taskChooser.Dock = DockStyle.Top;
-			CheckBox filter = new CheckBox { Text = "Show selected locations only", Dock = DockStyle.Bottom };
+			CheckBox filter = new CheckBox { Text = "Show selected locations only", Name = "locationFilter", Dock = DockStyle.Bottom };
 			filter.CheckedChanged += (s, e) =>
 			{
 				_locationChooser.FilterBySelection = filter.Checked;
@@ -67,7 +69,7 @@ namespace SyreRa.EDGE.Forms
 			left.Controls.Add(_locationChooser);
 			left.Controls.Add(filter);
 			left.Controls.Add(_taskChooser);
-			left.Controls.Add(new Label { Text = "Task / Locations", Dock = DockStyle.Top, Height = 18 });
+			left.Controls.Add(new Label { Text = "Task / Locations", Name = "taskLocationsLabel", Dock = DockStyle.Top, Height = 18 });
 			_intelligentBar.Dock = DockStyle.Bottom;
 			_intelligentBar.Height = 60;
 			Controls.Add(_tabControl);
@@ -128,6 +130,7 @@ namespace SyreRa.EDGE.Forms
 			info.Format = format;
 			format.LocationColKey = info.GetLocationColKey();
 			SetFormat(format);
+			ApplyCustomCaptions();
 			Text = "EDGE - " + format.FormatName;
 
 			List<string> names = (info as IFormatInfoTabProvider)?.GetITabNames() ?? new List<string>();
@@ -135,6 +138,8 @@ namespace SyreRa.EDGE.Forms
 			List<string> order = info.GetTabOrder().ToList();
 			foreach (string name in names.Where(order.Contains).OrderBy(order.IndexOf).Concat(names.Where(n => !order.Contains(n))).Distinct())
 			{
+				if (!format.Config.GetTabAvaliablility(name))
+					continue;
 				ITabForm tab = (info as IFormatInfoTabProvider)?.CreateITabForm(name);
 				if (tab == null)
 					CreateCustomTab(name, ref tab);

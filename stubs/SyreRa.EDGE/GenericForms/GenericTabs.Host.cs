@@ -104,7 +104,7 @@ namespace SyreRa.EDGE.GenericForms.Forms
 		{
 			GetProxy().TableNameMaster = tableName;
 			_dateColumn = dateColumn;
-			GetProxy().ShowColumnMaster(FormatInfoEQEDD.FIELD_LocationColKey, typeof(string), "Location", true);
+			GetProxy().ShowColumnMaster(FormatInfoEQEDD.FIELD_LocationColKey, typeof(string), Main.GetInstance().GetCaption(FormatConfig.CustomCaption.Location), true);
 			GetProxy().ShowColumnMaster(dateColumn, typeof(System.DateTime), dateColumn, true);
 			GetProxy().ShowColumnMaster(valueColumn, typeof(decimal), valueColumn, true);
 		}
