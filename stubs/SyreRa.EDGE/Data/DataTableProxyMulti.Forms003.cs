@@ -2,7 +2,9 @@
 // field results controls use. The detail table holds one result row per sample and analyte (the analyte in the
 // EddField_FieldParameter column, its group in method_analyte_group_code); the proxy keeps which groups and analytes are
 // shown, the extra rows (group, unit, equipment, fraction, date), the samples whose results are shown, and the result
-// rows that pass (groups shown or analytes shown one by one). A sensor reading adds result rows to the current sample.
+// rows that pass (groups shown or analytes shown one by one), shown as one proxy column per shown analyte holding the
+// sample's result_value (an edit goes to that result row, or adds it). A sensor reading adds result rows to the current
+// sample.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -26,6 +28,9 @@ namespace SyreRa.EDGE.Data
 		private const string COLUMN_SAMPLE = "sys_sample_code";
 		private const string TABLE_GROUP = "rt_mth_anl_group";
 		private const string SEPARATOR = "|";
+		private const string RESULT = "result|";
+		private const string COLUMN_RESULT = "result_value";
+		private const string TABLE_MEMBER = "rt_mth_anl_group_member";
 
 		private readonly List<string> _shownGroups = new List<string>();
 		private readonly HashSet<string> _shownAnalytes = new HashSet<string>();
@@ -116,13 +121,14 @@ namespace SyreRa.EDGE.Data
 		}
 
 		/// <summary>
-		/// Shows exactly the given groups; without a list, the groups the shown samples have results in (the list is
-		/// then filled with them).
+		/// Shows exactly the given groups; without a list, the groups the shown samples (those whose results are shown and
+		/// the master rows shown) have results in (the list is then filled with them).
 		/// </summary>
 		public void ShowResultGroups(ref List<string> groups)
 		{
 			if (groups == null)
-				groups = ResultRowsOfSamples().Where(r => !r.IsNull(COLUMN_GROUP)).Select(r => r[COLUMN_GROUP].ToString()).Distinct().ToList();
+				groups = ResultRowsOfSamples(_toEdd.Values.Where(r => r.Table.Columns.Contains(COLUMN_SAMPLE)).Select(r => r[COLUMN_SAMPLE]))
+					.Where(r => !r.IsNull(COLUMN_GROUP)).Select(r => r[COLUMN_GROUP].ToString()).Distinct().ToList();
 			_shownGroups.Clear();
 			_shownGroups.AddRange(groups);
 			_shownAnalytes.Clear();
@@ -177,12 +183,12 @@ namespace SyreRa.EDGE.Data
 
 		public void ShowResultDate(bool show) => ShowRowDate = show;
 
-		private IEnumerable<DataRow> ResultRowsOfSamples()
+		private IEnumerable<DataRow> ResultRowsOfSamples(IEnumerable<object> moreSamples = null)
 		{
 			DataTable detail = Detail;
 			if (detail == null)
 				return Enumerable.Empty<DataRow>();
-			HashSet<string> samples = new HashSet<string>(_resultSamples.Concat(_resultSamplesSpm).Select(Convert.ToString));
+			HashSet<string> samples = new HashSet<string>(_resultSamples.Concat(_resultSamplesSpm).Concat(moreSamples ?? Enumerable.Empty<object>()).Select(Convert.ToString));
 			return detail.Rows.Cast<DataRow>().Where(r => r.RowState != DataRowState.Deleted && samples.Contains(r[COLUMN_SAMPLE].ToString()));
 		}
 
@@ -194,6 +200,81 @@ namespace SyreRa.EDGE.Data
 				.Where(r => (ShowHideDetailRows_KeepVisible != null && ShowHideDetailRows_KeepVisible.Contains(r))
 					|| IsVisibleResultColumn(r[COLUMN_GROUP].ToString(), field, r.Table.Columns.Contains(field) ? r[field].ToString() : string.Empty))
 				.ToList();
+			ShowResultColumns();
+		}
+
+		/// <summary>
+		/// One proxy column per shown analyte (the analytes of the shown groups and those shown one by one, and the analytes
+		/// of the result rows shown), keyed "result|group|analyte", holding each sample's result_value.
+		/// </summary>
+		private void ShowResultColumns()
+		{
+			string field = EddField_FieldParameter;
+			DataTable members = _format?.Rvf.Tables[TABLE_MEMBER];
+			if (Detail == null || _master == null || !Detail.Columns.Contains(field) || !Detail.Columns.Contains(COLUMN_RESULT))
+				return;
+			IEnumerable<string> analytes = _shownAnalytes;
+			if (members != null && members.Columns.Contains(field))
+				analytes = analytes.Concat(members.Rows.Cast<DataRow>().Where(r => _shownGroups.Contains(r[COLUMN_GROUP].ToString())).Select(r => r[COLUMN_GROUP] + SEPARATOR + r[field]));
+			List<string> keys = analytes.Where(k => k.IndexOf('[') < 0 && IsVisibleResultColumn(k.Substring(0, k.IndexOf(SEPARATOR)), field, k.Substring(k.IndexOf(SEPARATOR) + 1)))
+				.Concat(_detailRows.Select(r => r[COLUMN_GROUP] + SEPARATOR + r[field])).Select(k => RESULT + k).Distinct().ToList();
+			List<DataColumn> removed = _table.Columns.Cast<DataColumn>().Where(c => c.ColumnName.StartsWith(RESULT) && !keys.Contains(c.ColumnName)).ToList();
+			List<string> added = keys.Where(k => !_table.Columns.Contains(k)).ToList();
+			foreach (DataColumn column in removed)
+				_table.Columns.Remove(column);
+			_shown.RemoveAll(c => c.Name.StartsWith(RESULT) && !keys.Contains(c.Name));
+			foreach (string key in added)
+			{
+				_table.Columns.Add(key, typeof(string));
+				ShowColumnMaster(key, typeof(string), key.Substring(key.LastIndexOf(SEPARATOR) + 1), false);
+			}
+			bool loading = _loading;
+			_loading = true;
+			try
+			{
+				foreach (KeyValuePair<DataRow, DataRow> rows in _toEdd)
+				{
+					foreach (string key in keys)
+						rows.Key[key] = ResultRow(rows.Value, key)?[COLUMN_RESULT] ?? DBNull.Value;
+					rows.Key.AcceptChanges();
+				}
+			}
+			finally
+			{
+				_loading = loading;
+			}
+			if (removed.Count > 0 || added.Count > 0)
+				BindGrid();
+		}
+
+		/// <summary>The sample's result row of the column's group and analyte (null when it has none).</summary>
+		private DataRow ResultRow(DataRow sampleRow, string key)
+		{
+			string[] parts = key.Substring(RESULT.Length).Split(new[] { SEPARATOR }, 2, StringSplitOptions.None);
+			string sample = sampleRow[COLUMN_SAMPLE].ToString();
+			return Detail?.Rows.Cast<DataRow>().FirstOrDefault(r => r.RowState != DataRowState.Deleted && r[COLUMN_SAMPLE].ToString() == sample
+				&& r[COLUMN_GROUP].ToString() == parts[0] && r[EddField_FieldParameter].ToString() == parts[1]);
+		}
+
+		/// <summary>Writes a value typed in a result column to the sample's result row, adding the row when it has none.</summary>
+		private void SetResultValue(DataRow sampleRow, string key, object value)
+		{
+			DataRow row = ResultRow(sampleRow, key);
+			if (row == null)
+			{
+				if (value == null || value == DBNull.Value || value.ToString().Length == 0)
+					return;
+				string[] parts = key.Substring(RESULT.Length).Split(new[] { SEPARATOR }, 2, StringSplitOptions.None);
+				row = Detail.NewRow();
+				foreach (string column in new[] { COLUMN_SAMPLE, "sys_loc_code", "task_code" }.Concat(_copyToDetail).Where(c => Detail.Columns.Contains(c) && sampleRow.Table.Columns.Contains(c)))
+					row[column] = sampleRow[column];
+				row[COLUMN_GROUP] = parts[0];
+				row[EddField_FieldParameter] = parts[1];
+				row[COLUMN_RESULT] = value;
+				Detail.Rows.Add(row);
+				return;
+			}
+			row[COLUMN_RESULT] = value ?? DBNull.Value;
 		}
 
 		public void RefreshRowsVisible() => ShowHideDetailRows();

@@ -363,6 +363,8 @@ namespace SyreRa.EDGE.Data
 			{
 				if (column.ColumnName.StartsWith(REF))
 					proxyRow[column] = RefValue(eddRow, column.ColumnName.Substring(REF.Length));
+				else if (column.ColumnName.StartsWith(RESULT))
+					proxyRow[column] = ResultRow(eddRow, column.ColumnName)?[COLUMN_RESULT] ?? DBNull.Value;
 				else
 					proxyRow[column] = eddRow[EddName(NameOfKey(column.ColumnName))];
 			}
@@ -588,7 +590,9 @@ namespace SyreRa.EDGE.Data
 			if (_loading)
 				return;
 			DataRow eddRow = GetEddMasterRow(e.Row);
-			if (eddRow != null && !e.Column.ColumnName.StartsWith(REF))
+			if (eddRow != null && e.Column.ColumnName.StartsWith(RESULT))
+				SetResultValue(eddRow, e.Column.ColumnName, e.ProposedValue);
+			else if (eddRow != null && !e.Column.ColumnName.StartsWith(REF))
 			{
 				string column = EddName(NameOfKey(e.Column.ColumnName));
 				if (eddRow.Table.Columns.Contains(column))
