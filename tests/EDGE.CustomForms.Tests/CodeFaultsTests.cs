@@ -60,38 +60,6 @@ namespace EDGE.CustomForms.Tests
         }
 
         [Test]
-        public void WaterLevelTable_NewLocationDialogInALargeFont_SizesItsButtonsToTheirText()
-        {
-            WaterLevelTableForm form = Show<WaterLevelTableForm>();
-            for (int i = 0; i < 8; i++)
-                Click(form, "font_size_increase");
-            List<string> seen = new List<string>(), tooSmall = new List<string>();
-            Answer<InputDialog>(dialog =>
-            {
-                foreach (Button button in Descendants(dialog).OfType<Button>())
-                {
-                    Size text = TextRenderer.MeasureText(button.Text, button.Font);
-                    seen.Add(button.Text);
-                    if (button.Width < text.Width || button.Height < text.Height)
-                        tooSmall.Add(button.Text + " " + button.Size + " for text " + text);
-                }
-                dialog.DialogResult = DialogResult.Cancel;
-            });
-            try
-            {
-                Find<Button>(form, "_newLocationUltraButton").PerformClick();
-            }
-            finally
-            {
-                for (int i = 0; i < 8; i++)
-                    Click(form, "fonts_size_decrease");
-            }
-
-            Assert.That(seen, Is.EquivalentTo(new[] { "OK", "Cancel" }));
-            Assert.That(tooSmall, Is.Empty);
-        }
-
-        [Test]
         public void OpChecks_OneRowGridShowsItsRow()
         {
             OpChecksCalibrationForm form = Show<OpChecksCalibrationForm>();
@@ -124,6 +92,46 @@ namespace EDGE.CustomForms.Tests
             UltraGrid grid = Field<UltraGrid>(form, "_resultUltraGrid");
 
             Assert.That(grid.DisplayLayout.Bands[0].Columns.Cast<UltraGridColumn>().Where(c => !c.Hidden).Select(c => c.Header.Caption), Is.EquivalentTo(new[] { "Parameter", "Value", "Unit", "Date", "Remark" }));
+        }
+    }
+
+    /// <summary>Issue 18: the input dialog in a large font. A fixture of its own: a font change rebuilds the
+    /// WaterLevelTableForm's sections for the rest of the fixture.</summary>
+    [TestFixture]
+    public class CodeFaultsLargeFontTests : FormsBHost
+    {
+        private static IEnumerable<Control> Descendants(Control control) => control.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(Descendants(c)));
+
+        [Test]
+        public void WaterLevelTable_NewLocationDialogInALargeFont_SizesItsButtonsToTheirText()
+        {
+            WaterLevelTableForm form = Show<WaterLevelTableForm>();
+            for (int i = 0; i < 8; i++)
+                Click(form, "font_size_increase");
+            List<string> seen = new List<string>(), tooSmall = new List<string>();
+            Answer<InputDialog>(dialog =>
+            {
+                foreach (Button button in Descendants(dialog).OfType<Button>())
+                {
+                    Size text = TextRenderer.MeasureText(button.Text, button.Font);
+                    seen.Add(button.Text);
+                    if (button.Width < text.Width || button.Height < text.Height)
+                        tooSmall.Add(button.Text + " " + button.Size + " for text " + text);
+                }
+                dialog.DialogResult = DialogResult.Cancel;
+            });
+            try
+            {
+                Find<Button>(form, "_newLocationUltraButton").PerformClick();
+            }
+            finally
+            {
+                for (int i = 0; i < 8; i++)
+                    Click(form, "fonts_size_decrease");
+            }
+
+            Assert.That(seen, Is.EquivalentTo(new[] { "OK", "Cancel" }));
+            Assert.That(tooSmall, Is.Empty);
         }
     }
 }
