@@ -97,5 +97,15 @@ namespace EDGE.CustomForms.Tests
             DepthGridControl grid = Find<DepthGridControl>(form, "_depthGridControl");
             Assert.That(grid.Controls.OfType<DepthGridControl.SectionLabel>().Any(l => l.Text.Contains("SAND")), Is.True);
         }
+   
+        [Test]
+        public void FieldSampleForm_OffersTheCocGroupsAndMembersOfTheFormat()
+        {
+            SelectLocations("MW-1");
+            FieldSampleForm form = Show<FieldSampleForm>();
+
+            COCSelector selector = Field<COCSelector>(form, "cocSelector1");
+            Assert.That(selector.Controls.Find("_flowLayoutPanel", true).Single().Controls.OfType<CheckBox>().Select(c => c.Text), Is.EquivalentTo(new[] { "VOC", "Alkalinity", "pH", "Color" }));
+        }
     }
 }
