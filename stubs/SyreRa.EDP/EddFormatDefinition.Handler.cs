@@ -1,5 +1,5 @@
 // Stand-in for the data engine's format loading (SyreRa.EDP.EddFormatDefinition): the EDD tables come
-// from the format schema (.xsd), the reference values (package) from the format's .rvf (DataSet XML).
+// from the format schema (.xsd), with their group (edp:group), the reference values (package) from the format's .rvf (DataSet XML).
 using System;
 using System.Data;
 using System.IO;
@@ -50,6 +50,7 @@ namespace SyreRa.EDP
 				if (sequence == null)
 					continue;
 				EddTable table = new EddTable(element.Name);
+				table.Group = element.UnhandledAttributes?.FirstOrDefault(a => a.NamespaceURI == EdpNamespace && a.LocalName == "group")?.Value ?? string.Empty;
 				foreach (XmlSchemaElement col in sequence.Items.OfType<XmlSchemaElement>())
 				{
 					EddColumn column = new EddColumn(col.Name, col.ElementSchemaType.Datatype?.ValueType ?? typeof(string));

@@ -52,7 +52,8 @@ namespace SyreRa.EDGE.Data
 		private readonly DataTable _table = new DataTable("proxy");
 		private List<DataRow> _copied = new List<DataRow>();
 		private List<DataRow> _lastPaste = new List<DataRow>();
-		private bool _showAll, _loading, _writing;
+		private bool _showAll, _loading;
+		private string _writing;
 		private Format _format;
 		private EddTable _master;
 		private UltraGrid _grid;
@@ -593,14 +594,14 @@ namespace SyreRa.EDGE.Data
 				string column = EddName(NameOfKey(e.Column.ColumnName));
 				if (eddRow.Table.Columns.Contains(column))
 				{
-					_writing = true;
+					_writing = column;
 					try
 					{
 						eddRow[column] = e.ProposedValue ?? DBNull.Value;
 					}
 					finally
 					{
-						_writing = false;
+						_writing = null;
 					}
 					UpdateRefValues(eddRow, e.Row);
 				}
@@ -641,7 +642,7 @@ namespace SyreRa.EDGE.Data
 		private void Master_ColumnChanged(object sender, DataColumnChangeEventArgs e)
 		{
 			DataRow proxyRow;
-			if (_writing || _loading || !_toProxy.TryGetValue(e.Row, out proxyRow))
+			if (e.Column.ColumnName == _writing || _loading || !_toProxy.TryGetValue(e.Row, out proxyRow))
 				return;
 			string key = Key(ProxyName(e.Column.ColumnName));
 			if (!_table.Columns.Contains(key))
