@@ -1,6 +1,8 @@
 using System;
 using System.Data;
+using System.Diagnostics;
 using System.Drawing;
+using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
@@ -9,6 +11,8 @@ using Infragistics.Win.UltraWinGrid;
 using Infragistics.Win.UltraWinToolbars;
 using NUnit.Framework;
 using SyreRa.EDGE.GenericForms;
+using SyreRa.EDGE.Helpers;
+using SyreRa.EDGE.Forms;
 
 namespace EDGE.Tests
 {
@@ -107,6 +111,65 @@ namespace EDGE.Tests
 				Main.SignAndSubmit();
 			}
 			Assert.That(shown, Is.EqualTo(new[] { "FAC1" }));
+		}
+
+		private ToolStripItem Scanner(string item) => Field<ToolStripMenuItem>(Main, "_menuDevices").DropDownItems.OfType<ToolStripMenuItem>()
+			.First(i => i.Text == "Barcode Scanner").DropDownItems.OfType<ToolStripItem>().First(i => i.Text == item);
+
+		/// <summary>Fills the scanner's settings dialog and presses OK; a dialog that stays open is closed on the next tick.</summary>
+		private void ScannerSettings(string port, string readingType, string mappings)
+		{
+			bool pressed = false;
+			using (Timer timer = new Timer { Interval = 100 })
+			{
+				timer.Tick += (s, e) =>
+				{
+					Form dialog = Application.OpenForms.OfType<DevicePortSettings>().FirstOrDefault();
+					if (dialog != null && pressed)
+						dialog.Close();
+					else if (dialog != null)
+					{
+						pressed = true;
+						Find<ComboBox>(dialog, "port").Text = port;
+						Find<ComboBox>(dialog, "readingType").SelectedItem = readingType;
+						Find<TextBox>(dialog, "separator").Text = "|";
+						Find<TextBox>(dialog, "mappings").Text = mappings;
+						Find<Button>(dialog, "ok").PerformClick();
+					}
+				};
+				timer.Start();
+				Scanner("Settings...").PerformClick();
+			}
+		}
+
+		[Test]
+		public void Devices_SettingsWhileConnectedAreSavedAndUsed()
+		{
+			string root = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../.."));
+			if (Field<ToolStripMenuItem>(Main, "_menuDevices").DropDownItems.Count == 0)
+				Main.AddDevicePlugins(Path.Combine(root, "out", "EDGE", "Plugins", "Devices"));
+			MessageBoxHelper.Answer = (text, buttons) => { Messages.Add(text); return DialogResult.OK; };
+			Process device = Process.Start(new ProcessStartInfo("python3", "\"" + Path.Combine(root, "stubs", "Devices", "device.py") + "\" --eol \"\"") { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true });
+			try
+			{
+				string port = device.StandardOutput.ReadLine();
+				ScannerSettings(port, "single", "");
+				Scanner("Connected").PerformClick();
+				ScannerSettings(port, "multiMapping", "WaterLevel_v1|sys_loc_code|1|False,WaterLevel_v1|water_level_depth|2|False");
+				device.StandardInput.WriteLine("MW-1|4.5");
+				device.StandardInput.Flush();
+				Stopwatch watch = Stopwatch.StartNew();
+				while (!Equals(Rows(Table("WaterLevel_v1"), "sys_loc_code = 'MW-1'").Single()["water_level_depth"], "4.5") && watch.Elapsed.TotalSeconds < 10)
+					Application.DoEvents();
+				Scanner("Connected").PerformClick();
+			}
+			finally
+			{
+				MessageBoxHelper.Answer = null;
+				device.Kill();
+			}
+			Assert.That(Messages, Is.Empty);
+			Assert.That(Rows(Table("WaterLevel_v1"), "sys_loc_code = 'MW-1'").Single()["water_level_depth"], Is.EqualTo("4.5"));
 		}
 	}
 }

@@ -153,7 +153,8 @@ namespace SyreRa.EDGE.Forms
 		{
 			try
 			{
-				Set("PortName", _port.Text);
+				if (_port.Text != (string)Get(_manager, "PortName") || !(bool)Get(_manager, "Connected"))
+					Set("PortName", _port.Text);
 				Set("BaudRate", int.Parse(_baudRate.Text));
 				Set("Parity", _parity.SelectedItem);
 				Set("StopBits", _stopBits.SelectedItem);
