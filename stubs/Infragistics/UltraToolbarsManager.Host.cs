@@ -150,7 +150,10 @@ namespace Infragistics.Win.UltraWinToolbars
 			{
 				ToolBase shared = Manager?.Tools.Owner(tool.Key, tool) ?? tool;
 				ToolStripItem item = button.DropDownItems.Add(shared.SharedPropsInternal.Caption ?? tool.Key);
-				item.Click += (s, e) => Manager?.Click(shared);
+				if (shared is PopupMenuTool)
+					((ToolStripMenuItem)item).DropDownItems.AddRange(((ToolStripDropDownItem)CreateItem(shared)).DropDownItems.Cast<ToolStripItem>().ToArray());
+				else
+					item.Click += (s, e) => Manager?.Click(shared);
 			}
 			return button;
 		}
