@@ -1,5 +1,6 @@
 // Stand-in for the data engine's format loading (SyreRa.EDP.EddFormatDefinition): loading a format definition into
-// an existing instance, with the reference package already open, as the configuration tool does.
+// an existing instance, with the reference package already open (the columns' lookups come from it), as the
+// configuration tool does.
 using System.Data;
 using System.Linq;
 using System.Xml.Schema;
@@ -32,6 +33,9 @@ namespace SyreRa.EDP
 					XmlSchemaSimpleType type = col.ElementSchemaType as XmlSchemaSimpleType;
 					if (type?.Content is XmlSchemaSimpleTypeRestriction restriction && restriction.Facets.OfType<XmlSchemaEnumerationFacet>().Any())
 						column.Enumeration = type;
+					string[] lookup = col.UnhandledAttributes?.FirstOrDefault(a => a.NamespaceURI == EdpNamespace && a.LocalName == "lookup")?.Value.Split('.');
+					if (lookup != null && rvf != null && rvf.Tables.Contains(lookup[0]))
+						column.Lookup = new EddLookup(rvf.Tables[lookup[0]], "", lookup[1], DataViewRowState.CurrentRows);
 				}
 			}
 		}
