@@ -1,6 +1,6 @@
 // Stand-in for the host's control-to-row binders (SyreRa.EDGE.ControlRowBinder and its drop-down, check-box panel and
 // radio panel kinds): a control shows one column of the rows it is given, and the user's edits are written back to them.
-// An edit with no row raises NoRowPresentForDataEntry when AllowNoRowDataEntry is set.
+// An edit with no row raises NoRowPresentForDataEntry when AllowNoRowDataEntry is set, then takes the row its handler added.
 using System;
 using System.Collections.Generic;
 using System.Data;
