@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
@@ -73,21 +74,39 @@ namespace EDGE.Tests
 			DataGridViewColumn column = view.Columns[Key("Files_v1", "file_name")];
 			Assert.That(column, Is.InstanceOf<DataGridViewButtonColumn>());
 
-			// The user clicks the cell's button, types the file's path into the handler's file dialog and presses Open.
-			EventHandler answer = (s, e) =>
+			// The user clicks the cell's button; in the handler's file dialog, goes to the file's folder, types its name and
+			// presses Open (a message box of the dialog is kept and closed).
+			List<string> boxes = new List<string>();
+			int ticks = 0;
+			using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 })
 			{
-				Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().DeclaringType == typeof(CommonDialog));
-				if (dialog == null)
-					return;
-				object owner = dialog.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog);
-				((ComboBox)typeof(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner)).Text = file;
-				((Button)typeof(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner)).PerformClick();
-			};
-			Application.Idle += answer;
-			typeof(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { new DataGridViewCellEventArgs(column.Index, 0) });
-			Application.Idle -= answer;
+				timer.Tick += (s, e) =>
+				{
+					Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm");
+					if (box != null)
+					{
+						boxes.Add((string)box.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(box));
+						box.Close();
+					}
+					Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().DeclaringType == typeof(CommonDialog));
+					if (dialog == null)
+						return;
+					object owner = dialog.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(dialog);
+					Func<string, object> part = name => typeof(FileDialog).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+					if (++ticks == 1)
+						part("mwfFileView").GetType().GetMethod("ChangeDirectory", new[] { typeof(object), typeof(string) }).Invoke(part("mwfFileView"), new object[] { null, Dir });
+					else if (ticks == 5)
+					{
+						((ComboBox)part("fileNameComboBox")).Text = Path.GetFileName(file);
+						dialog.BeginInvoke((Action)((Button)part("openSaveButton")).PerformClick);
+					}
+				};
+				timer.Start();
+				typeof(DataGridView).GetMethod("OnCellContentClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { new DataGridViewCellEventArgs(column.Index, 0) });
+			}
 			Application.DoEvents();
 
+			Assert.That(boxes, Is.Empty);
 			Assert.That(new[] { fileRow["file_name"], fileRow["file_type"], fileRow["content"] }, Is.EqualTo(new object[] { "report.txt", "TEXT", Convert.ToBase64String(Encoding.Unicode.GetBytes("edp.file::" + file)) }));
 			Assert.That(fileRow["file_date"], Is.EqualTo(File.GetCreationTime(file)));
 			StringAssert.StartsWith("1-", (string)fileRow["EDGE_rowID"]);
@@ -115,6 +134,27 @@ namespace EDGE.Tests
 			// Each holds its own well's page (drawn while the tab is shown), so the images differ.
 			string[] images = pdfs.Select(p => p.Substring(p.IndexOf("/Subtype/Image"))).Select(p => p.Substring(p.IndexOf("stream"), p.IndexOf("endstream") - p.IndexOf("stream"))).ToArray();
 			Assert.That(images[0], Is.Not.EqualTo(images[1]));
+		}
+
+		[Test]
+		public void SendRows_TwoSelectedSamplesToWaterLevel_TwoRows_AnotherSenderRefusedWithTheTabsMessage()
+		{
+			Form samples = Show<Form>("TabFieldSamples");
+			UltraGrid grid = Find<UltraGrid>(samples, "gridSamples");
+			Select(grid, r => r.Cells[Key("FieldSample_v1", "sys_sample_code")].Text == "S1");
+			grid.Rows.Single(r => r.Cells[Key("FieldSample_v1", "sys_sample_code")].Text == "S2").Selected = true;
+			grid.Controls.OfType<DataGridView>().Single().Focus();
+			Application.DoEvents();
+			Assert.That(Main.SendSelectedRows(Tab("TabActivitySPM_WaterLevel")), Is.True);
+			Assert.That(Rows(Table("WaterLevel_v1"), "sys_sample_code IS NOT NULL").Select(r => r["sys_loc_code"] + " " + r["sys_sample_code"]), Is.EquivalentTo(new[] { "MW-1 S1", "MW-2 S2" }));
+			Assert.That(Main.GetSelectedITabForm(), Is.SameAs(Tab("TabActivitySPM_WaterLevel")));
+			Assert.That(Messages, Is.Empty);
+
+			Show<Form>("TabInspection");
+			Assert.That(Main.SendSelectedRows(Tab("TabActivitySPM_WaterLevel")), Is.False);
+			Assert.That(Messages, Has.Count.EqualTo(1));
+			Assert.That(Main.GetSelectedITabForm(), Is.SameAs(Tab("TabInspection")));
+			Assert.That(Table("WaterLevel_v1").Rows.Count, Is.EqualTo(3));
 		}
 
 		// In the host's domain: the format and a new EDD, each file imported as its logger table, the YSI rows as the

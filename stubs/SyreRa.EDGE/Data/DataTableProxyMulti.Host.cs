@@ -180,6 +180,7 @@ namespace SyreRa.EDGE.Data
 		public void AssignUltraGrid(ref UltraGrid grid, ref Form form)
 		{
 			_grid = grid;
+			RegisterGrid(grid);
 			_form = form;
 			if (_master != null)
 				BindGrid();

@@ -1,9 +1,14 @@
 // Stand-in for the host's main window (SyreRa.EDGE.Forms.Main): the entries that reach the format's own calls of a
-// data-logger file import (the handler's Open, by logger table) and of the tabs' snapshots (IFormSnapshot) as PDF files.
+// data-logger file import (the handler's Open, by logger table), of the tabs' snapshots (IFormSnapshot) as PDF files and
+// of a tab that receives rows sent from another tab's grid (IReceiverDataRow).
+using System;
+using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using Infragistics.Win.UltraWinGrid;
+using SyreRa.EDGE.Data;
 using SyreRa.EDGE.Extra.Helpers;
 using SyreRa.EDP;
 
@@ -31,6 +36,15 @@ namespace SyreRa.EDGE.Forms
 					if (dialog.ShowDialog(this) == DialogResult.OK)
 						SaveSnapshots(dialog.SelectedPath);
 			}));
+			ToolStripMenuItem send = new ToolStripMenuItem("Send Selected &Rows To");
+			send.DropDownItems.Add(new ToolStripMenuItem());
+			send.DropDownOpening += (s, e) =>
+			{
+				send.DropDownItems.Clear();
+				foreach (ITabForm tab in Tabs.Where(t => t is IReceiverDataRow && t != GetSelectedITabForm()))
+					send.DropDownItems.Add(_pages[tab].Text, null, (s2, e2) => SendSelectedRows(tab));
+			};
+			tools.DropDownItems.Add(send);
 		}
 
 		/// <summary>Loads a logger file into the open EDD through the format handler's Open for the logger table, then refreshes the tabs.</summary>
@@ -60,6 +74,28 @@ namespace SyreRa.EDGE.Forms
 						File.WriteAllBytes(Path.Combine(folder, stream.Tag), stream.ToArray());
 			}
 			_tabControl.SelectedTab = selected;
+		}
+
+		/// <summary>
+		/// Sends the EDD rows selected in the selected tab's grid to a tab that receives rows: asked first (CanReceiveRows), a
+		/// tab that takes them is shown; its ReceiveRows adds them, or answers a refused sender with its message.
+		/// </summary>
+		public bool SendSelectedRows(ITabForm receiver)
+		{
+			object sender = GetSelectedITabForm();
+			List<DataRow> rows = SelectedRows(((ITabForm)sender).Form);
+			IReceiverDataRow target = (IReceiverDataRow)receiver;
+			if (Convert.ToBoolean(target.CanReceiveRows(ref sender, ref rows)))
+				_tabControl.SelectedTab = _pages[receiver];
+			return target.ReceiveRows(ref sender, ref rows);
+		}
+
+		/// <summary>The EDD rows selected in the form's grid (with a proxy) that has the focus, else in its first grid that has a selection.</summary>
+		private static List<DataRow> SelectedRows(Control form)
+		{
+			List<UltraGrid> grids = Helpers.ControlHelper.GetControls(form).OfType<UltraGrid>().Where(g => DataTableProxyMulti.OfGrid(g) != null).ToList();
+			UltraGrid grid = grids.FirstOrDefault(g => g.ContainsFocus) ?? grids.FirstOrDefault(g => g.Selected.Rows.Any());
+			return grid == null ? new List<DataRow>() : DataTableProxyMulti.OfGrid(grid).GetSelectedRowsEdd();
 		}
 	}
 }
