@@ -150,8 +150,17 @@ namespace Infragistics.Win.UltraWinToolbars
 			{
 				ToolBase shared = Manager?.Tools.Owner(tool.Key, tool) ?? tool;
 				ToolStripItem item = button.DropDownItems.Add(shared.SharedPropsInternal.Caption ?? tool.Key);
+				// a menu inside the menu gets its items when it opens
 				if (shared is PopupMenuTool)
-					((ToolStripMenuItem)item).DropDownItems.AddRange(((ToolStripDropDownItem)CreateItem(shared)).DropDownItems.Cast<ToolStripItem>().ToArray());
+				{
+					ToolStripMenuItem menu = (ToolStripMenuItem)item;
+					menu.DropDownItems.Add(string.Empty);
+					menu.DropDownOpening += (s, e) =>
+					{
+						menu.DropDownItems.Clear();
+						menu.DropDownItems.AddRange(((ToolStripDropDownItem)CreateItem(shared)).DropDownItems.Cast<ToolStripItem>().ToArray());
+					};
+				}
 				else
 					item.Click += (s, e) => Manager?.Click(shared);
 			}

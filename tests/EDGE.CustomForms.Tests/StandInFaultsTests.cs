@@ -19,6 +19,8 @@ namespace EDGE.CustomForms.Tests
             SelectLocations("MW-1");
             ToolStripDropDownItem setup = form.Controls.Cast<Control>().SelectMany(Strips).SelectMany(s => s.Items.OfType<ToolStripDropDownItem>()).First(i => i.Text == "Setup");
             ToolStripDropDownItem sections = (ToolStripDropDownItem)MenuItem(setup.DropDownItems, "Activity Sections");
+            setup.ShowDropDown();
+            sections.ShowDropDown();
             Answer<ActivitySectionSelector>(dialog =>
             {
                 dialog.Activity = "CASING_COND";

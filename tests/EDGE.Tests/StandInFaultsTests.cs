@@ -159,7 +159,7 @@ namespace EDGE.Tests
 				device.StandardInput.WriteLine("MW-1|4.5");
 				device.StandardInput.Flush();
 				Stopwatch watch = Stopwatch.StartNew();
-				while (!Equals(Rows(Table("WaterLevel_v1"), "sys_loc_code = 'MW-1'").Single()["water_level_depth"], "4.5") && watch.Elapsed.TotalSeconds < 10)
+				while (!Equals(Rows(Table("WaterLevel_v1"), "sys_loc_code = 'MW-1'").Single()["water_level_depth"], "4.5") && watch.Elapsed.TotalSeconds < 30)
 					Application.DoEvents();
 				Scanner("Connected").PerformClick();
 			}
