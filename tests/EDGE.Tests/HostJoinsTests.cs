@@ -53,7 +53,7 @@ namespace EDGE.Tests
 			string shown = (string)domain.GetData("shown");
 			AppDomain.Unload(domain);
 
-			Assert.That(shown, Is.EqualTo("MW-1 12.3 7.1|MW-1 12.4 7.2"));
+			Assert.That(shown, Is.EqualTo("MW-1 12.3 7.1|MW-1 12.4 7.2 Solinst_GoldLevel:2 Live_Logger_Data:2"));
 			XElement saved = XElement.Load(Path.Combine(Dir, "imported.xml"));
 			Func<string, string[]> rows = table => saved.Elements(table).Where(e => !((string)e.Elements().First()).StartsWith("#")).Select(e => string.Join(" ", e.Elements().Select(v => v.Value))).ToArray();
 			Assert.That(rows("field_logger_data").Length, Is.EqualTo(2));
@@ -158,7 +158,7 @@ namespace EDGE.Tests
 		}
 
 		// In the host's domain: the format and a new EDD, each file imported as its logger table, the YSI rows as the
-		// field_logger_data tab shows them, the EDD saved.
+		// field_logger_data tab shows them, the other loggers' data rows in their tabs, the EDD saved.
 		private static void ImportInTheHost()
 		{
 			string dir = (string)AppDomain.CurrentDomain.GetData("dir");
@@ -172,7 +172,14 @@ namespace EDGE.Tests
 			main.ShowTab("field_logger_data");
 			Application.DoEvents();
 			FieldLoggerDataForm tab = (FieldLoggerDataForm)main.GetTabs().Single(t => t.Name == "field_logger_data");
-			AppDomain.CurrentDomain.SetData("shown", string.Join("|", tab.Grid.Rows.Select(r => r.Cells[Key("field_logger_data", "sys_loc_code")].Text + " " + r.Cells[Key("field_logger_data", "field1")].Text + " " + r.Cells[Key("field_logger_data", "field2")].Text)));
+			string shown = string.Join("|", tab.Grid.Rows.Select(r => r.Cells[Key("field_logger_data", "sys_loc_code")].Text + " " + r.Cells[Key("field_logger_data", "field1")].Text + " " + r.Cells[Key("field_logger_data", "field2")].Text));
+			foreach (string logger in new[] { "Solinst_GoldLevel", "Live_Logger_Data" })
+			{
+				main.ShowTab(logger);
+				Application.DoEvents();
+				shown += " " + logger + ":" + ((TabGenericProxyMulti)main.GetTabs().Single(t => t.Name == logger)).Grid.Rows.Count(r => !r.Cells[0].Text.StartsWith("#"));
+			}
+			AppDomain.CurrentDomain.SetData("shown", shown);
 			main.SaveEdd(Path.Combine(dir, "imported.xml"));
 			main.Close();
 		}

@@ -103,14 +103,15 @@ namespace EDGE.Tests
 					}
 					else if (top != null)
 					{
-						shown = Find<UltraCombo>(top, "cmbFacility").Rows.Cast<UltraGridRow>().Select(r => r.Cells["facility_code"].Text).ToArray();
+						UltraCombo combo = Find<UltraCombo>(top, "cmbFacility");
+						shown = combo.Rows.Cast<UltraGridRow>().Select(r => r.Cells["facility_code"].Text).Concat(new[] { Convert.ToString(combo.Value) }).ToArray();
 						top.BeginInvoke(new Action(top.Close));
 					}
 				};
 				timer.Start();
 				Main.SignAndSubmit();
 			}
-			Assert.That(shown, Is.EqualTo(new[] { "FAC1" }));
+			Assert.That(shown, Is.EqualTo(new[] { "FAC1", "FAC1" }));
 		}
 
 		private ToolStripItem Scanner(string item) => Field<ToolStripMenuItem>(Main, "_menuDevices").DropDownItems.OfType<ToolStripMenuItem>()
