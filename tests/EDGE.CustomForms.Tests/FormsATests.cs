@@ -19,7 +19,8 @@ namespace EDGE.CustomForms.Tests
     /// <summary>
     /// The host's main window on the shipped format and an EDD the test writes, with the custom forms created as tabs.
     /// </summary>
-    [TestFixture, Apartment(System.Threading.ApartmentState.STA)]
+    // Runs first: it opens the format for each test, and each opening is slower with every window the other fixtures left.
+    [TestFixture, Apartment(System.Threading.ApartmentState.STA), Order(1)]
     public class FormsATests
     {
         private const string EDD = @"<?xml version=""1.0"" standalone=""yes""?>
