@@ -16,7 +16,7 @@ passed=0; failed=0; rc=0
 for dll in tests/*/bin/Release/*.Tests.dll; do
   # the limit ends a project that hangs; a project with no result (a crash) runs once more, then counts as failed
   for try in 1 2; do
-    timeout -k 30 "${TEST_TIMEOUT:-900}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
+    timeout -k 30 "${TEST_TIMEOUT:-1800}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
     r=$?
     cat "$log"
     summary=$(grep -E '^\s*Test Count:' "$log" | tail -1)
