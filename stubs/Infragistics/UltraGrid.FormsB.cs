@@ -42,7 +42,9 @@ namespace Infragistics.Win.UltraWinGrid
 		{
 			base.OnCreateControl();
 			ToolStripMenuItem add = new ToolStripMenuItem("Add row", null, (s, e) => AddNewRow());
-			_view.ContextMenuStrip = new ContextMenuStrip();
+			ContextMenuStrip menu = _view.ContextMenuStrip = new ContextMenuStrip();
+			// a context menu is a window of its own: it goes with the grid
+			Disposed += (s, e) => menu.Dispose();
 			_view.ContextMenuStrip.Items.Add(add);
 			_view.ContextMenuStrip.Opening += (s, e) => e.Cancel = !Enabled || DisplayLayout.Override.AllowAddNew == AllowAddNew.Default || DisplayLayout.Override.AllowAddNew == AllowAddNew.No;
 		}

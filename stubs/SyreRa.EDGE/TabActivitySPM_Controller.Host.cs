@@ -24,6 +24,7 @@ namespace SyreRa.EDGE
 
 		public TabActivitySPM_Controller(string name, string activityType, string tableName, string databaseTable)
 		{
+			Disposed += (s, e) => _toolTip.Dispose();
 			Name = name;
 			Text = name;
 			ActivityType = activityType;

@@ -185,9 +185,12 @@ namespace SyreRa.EDGE.Forms
 			CloseEdd();
 			foreach (ITabForm tab in Tabs)
 				tab.Form.Dispose();
+			List<TabPage> pages = _pages.Values.ToList();
 			_tabs.Clear();
 			_pages.Clear();
 			_tabControl.TabPages.Clear();
+			// a page taken out of the tab control is disposed, with its windows
+			pages.ForEach(p => p.Dispose());
 			_format = null;
 		}
 

@@ -17,6 +17,7 @@ namespace SyreRa.EDGE.GenericForms.Forms
 
 		public TabGenericProxyMulti(string tableName, DataTableProxyMulti.SpmTables spmTable, string name)
 		{
+			Disposed += (s, e) => _toolTip.Dispose();
 			Name = name;
 			Text = name;
 			Grid = new UltraGrid { Dock = DockStyle.Fill };
