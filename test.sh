@@ -14,9 +14,15 @@ runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tool
 log=$(mktemp)
 passed=0; failed=0; rc=0
 for dll in tests/*/bin/Release/*.Tests.dll; do
+  # FormsATests opens the format in every test, and under Mono each opening is slower in a process that has opened it
+  # before: it runs in a process of its own, the rest of its project in another
+  wheres=("")
+  case "$dll" in *EDGE.CustomForms.Tests.dll) fixture=EDGE.CustomForms.Tests.FormsATests; wheres=("class == $fixture" "class != $fixture");; esac
+  for where in "${wheres[@]}"; do
+  args=(); [ -z "$where" ] || args=(--where "$where")
   # the limit ends a project that hangs; a project with no result (a crash) runs once more, then counts as failed
   for try in 1 2; do
-    timeout -k 30 "${TEST_TIMEOUT:-1800}" xvfb-run -a mono "$runner" "$dll" --noresult --noheader >"$log" 2>&1
+    timeout -k 30 "${TEST_TIMEOUT:-1800}" xvfb-run -a mono "$runner" "$dll" ${args[@]+"${args[@]}"} --noresult --noheader >"$log" 2>&1
     r=$?
     cat "$log"
     summary=$(grep -E '^\s*Test Count:' "$log" | tail -1)
@@ -27,6 +33,7 @@ for dll in tests/*/bin/Release/*.Tests.dll; do
   if [ -z "$summary" ]; then echo "$dll: no result (exit $r)"; f=1; r=1; fi
   passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
   [ "$r" = 0 ] || rc=1
+  done
 done
 rm -f "$log"
 echo "$passed passed, $failed failed"
