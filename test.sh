@@ -22,6 +22,8 @@ for dll in tests/*/bin/Release/*.Tests.dll; do
   args=(); [ -z "$where" ] || args=(--where "$where")
   # the limit ends a project that hangs; a project with no result (a crash) runs once more, then counts as failed
   for try in 1 2; do
+    # Mono's file dialog opens where the last one closed: a folder an earlier test deleted would block it
+    rm -f "$HOME/.mono/mwf_config"
     timeout -k 30 "${TEST_TIMEOUT:-1800}" xvfb-run -a mono "$runner" "$dll" ${args[@]+"${args[@]}"} --noresult --noheader >"$log" 2>&1
     r=$?
     cat "$log"
