@@ -551,7 +551,7 @@ namespace EDGE_Configuration.Tests
         // A host tab and the format plug-in's information as the tool sees them: the few answers it asks for.
         private static ITabForm Tab(string name) => (ITabForm)new Stand(typeof(ITabForm), new Dictionary<string, object> { { "get_Name", name }, { "get_Form", new Form() } }).GetTransparentProxy();
 
-        private static IFormatInfo FormatInfo() => (IFormatInfo)new Stand(typeof(IFormatInfo), new Dictionary<string, object> { { "GetLocationTableKey", "Location" }, { "GetTableFile", "Location" } }).GetTransparentProxy();
+        internal static IFormatInfo FormatInfo() => (IFormatInfo)new Stand(typeof(IFormatInfo), new Dictionary<string, object> { { "GetLocationTableKey", "Location" }, { "GetTableFile", "Location" } }).GetTransparentProxy();
 
         private class Stand : RealProxy, IRemotingTypeInfo
         {

@@ -35,7 +35,7 @@ namespace EDGE_Configuration.Tests
             Main main = Main.GetInstance();
             main.GetTabs().Clear();
             main.OpenFormat(_schema);
-            main.GetFormat().FormatInfo = (IFormatInfo)new Stand(typeof(IFormatInfo), new Dictionary<string, object> { { "GetLocationTableKey", "Location" }, { "GetTableFile", "Location" } }).GetTransparentProxy();
+            main.GetFormat().FormatInfo = ConfigurationToolTests.FormatInfo();
             main.GetTabs().Clear();
         }
 
@@ -67,25 +67,5 @@ namespace EDGE_Configuration.Tests
         }
 
         private static T Field<T>(ConfigurationForm form, string name) => (T)typeof(ConfigurationForm).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
-
-        /// <summary>The format plug-in's information as the tool sees it: the few answers it asks for.</summary>
-        private class Stand : RealProxy, IRemotingTypeInfo
-        {
-            private readonly Dictionary<string, object> _answers;
-
-            public Stand(Type type, Dictionary<string, object> answers) : base(type) { _answers = answers; }
-
-            public string TypeName { get; set; }
-
-            public bool CanCastTo(Type fromType, object o) => fromType.IsInterface;
-
-            public override IMessage Invoke(IMessage msg)
-            {
-                IMethodCallMessage call = (IMethodCallMessage)msg;
-                object answer;
-                _answers.TryGetValue(call.MethodName, out answer);
-                return new ReturnMessage(answer, null, 0, call.LogicalCallContext, call);
-            }
-        }
     }
 }
