@@ -1,5 +1,6 @@
 // Stand-in for the Infragistics grid combo (Infragistics.Win.UltraWinGrid.UltraCombo), built on a Windows Forms ComboBox
-// inside a grid base: the list is the first column of the bound rows (or the bound strings), listed when it drops down.
+// inside a grid base: the list is the first column of the bound rows (or the bound strings), listed when it drops down;
+// a drop-down list shows a text set before that as its one item until then.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -25,7 +26,12 @@ namespace Infragistics.Win.UltraWinGrid
 		public override string Text
 		{
 			get { return _combo.Text; }
-			set { _combo.Text = value; }
+			set
+			{
+				if (_combo.DropDownStyle == ComboBoxStyle.DropDownList && !string.IsNullOrEmpty(value) && !_combo.Items.Contains(value))
+					_combo.Items.Add(value);
+				_combo.Text = value;
+			}
 		}
 
 		public int DropDownWidth

@@ -140,7 +140,7 @@ namespace Infragistics.Win.UltraWinGrid
 
 		private UltraGridCell CurrentCell => _view.CurrentCell == null ? null : CellAt(_view.CurrentCell.RowIndex, _view.CurrentCell.ColumnIndex);
 
-		/// <summary>Rebuilds the DataGridView from band 0 (visible columns, visible rows in grid order) or, when those are unchanged, refreshes its values and styles.</summary>
+		/// <summary>Rebuilds the DataGridView from band 0 (visible columns in VisiblePosition order, visible rows in grid order) or, when those are unchanged, refreshes its values and styles.</summary>
 		private void RefreshView()
 		{
 			_refreshPosted = false;
@@ -156,17 +156,19 @@ namespace Infragistics.Win.UltraWinGrid
 			try
 			{
 				UltraGridBand band = DisplayLayout.Bands[0];
-				List<UltraGridColumn> columns = band.Columns.Where(c => !c.Hidden).ToList();
+				List<UltraGridColumn> columns = band.Columns.Where(c => !c.Hidden).OrderBy(c => c.Header.VisiblePosition).ToList();
 				List<UltraGridRow> rows = Rows.Where(r => r.IsVisible).ToList();
 				bool sameShape = columns.Count == _view.Columns.Count && rows.Count == _view.Rows.Count
 					&& columns.Select((c, i) => _view.Columns[i].Tag == c && SameKind(_view.Columns[i], c)).All(x => x)
 					&& rows.Select((r, i) => _view.Rows[i].Tag == r).All(x => x);
 				if (!sameShape)
 				{
+					// The edit in progress reaches its bound row before the rows are built again.
 					if (_view.IsCurrentCellInEditMode)
 					{
-						_view.CancelEdit();
+						_building = false;
 						_view.EndEdit();
+						_building = true;
 					}
 					_view.Rows.Clear();
 					_view.Columns.Clear();

@@ -264,6 +264,8 @@ namespace Infragistics.Win.UltraWinToolbars
 
 	public partial class UltraToolbar
 	{
+		private bool _visible = true;
+
 		public UltraToolbar(string key)
 		{
 			Key = key;
@@ -272,7 +274,7 @@ namespace Infragistics.Win.UltraWinToolbars
 
 		public string Key { get; }
 		public string Text { get; set; }
-		public bool Visible { get; set; } = true;
+		public bool Visible { get { return _visible; } set { _visible = value; Manager?.Refresh(); } }
 		public int DockedColumn { get; set; }
 		public int DockedRow { get; set; }
 		public DockedPosition DockedPosition { get; set; }
@@ -282,6 +284,7 @@ namespace Infragistics.Win.UltraWinToolbars
 		public ToolsCollection NonInheritedTools { get; }
 		public ToolsCollection Tools => NonInheritedTools;
 		public ToolbarSettings Settings { get; } = new ToolbarSettings();
+		internal UltraToolbarsManager Manager { get; set; }
 	}
 
 	public partial class ToolbarsCollection : IEnumerable<UltraToolbar>
@@ -301,6 +304,8 @@ namespace Infragistics.Win.UltraWinToolbars
 		public void AddRange(UltraToolbar[] toolbars)
 		{
 			_toolbars.AddRange(toolbars);
+			foreach (UltraToolbar toolbar in toolbars)
+				toolbar.Manager = _manager;
 			_manager.Refresh();
 		}
 

@@ -178,12 +178,23 @@ namespace EDGE.CustomForms.Tests
         public void FieldSampleFormCreatesACocAndExportsToLite()
         {
             Open();
+            _main.ShowTab("FieldSampleForm");
+            Application.DoEvents();
+            Assert.That(Descendants(_main.GetTabs().Single(t => t.Name == "FieldSampleForm").Form).OfType<ToolStrip>().SelectMany(t => t.Items.Cast<ToolStripItem>()).Select(i => i.Name), Does.Contain("edef.export"));
             FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
 
             Answer(() => Click(form, "_cocUltraToolbarsManager", "new_coc"), DialogResult.OK, d => d.Controls["cocId"].Text = "COC-9");
+            // the manager's new-row line entered and left
+            Answer(() => Click(form, "_cocUltraToolbarsManager", "coc_manager"), DialogResult.OK, d =>
+            {
+                DataGridView cocs = (DataGridView)d.Controls["cocs"];
+                cocs.CurrentCell = cocs[0, cocs.Rows.Count - 1];
+                Application.DoEvents();
+                cocs.CurrentCell = cocs[0, 0];
+            });
             Answer(() => Click(form, "ultraToolbarsManager1", "edef.export"), DialogResult.OK);
 
-            Assert.AreEqual(1, Rows("COC_v1", "chain_of_custody = 'COC-9'").Length);
+            Assert.That(Rows("COC_v1", "").Select(r => r["chain_of_custody"]), Is.EqualTo(new[] { "COC-9" }));
             Assert.AreEqual("MW-1", _main.GetLiteManager().GetExport().Last().Location);
         }
 
@@ -382,6 +393,7 @@ namespace EDGE.CustomForms.Tests
         [Test]
         public void FacilityParameterFormAddsAParameterOfTheSelectedTask()
         {
+            AddToEdd("<Facility_ReadOnly><facility_code>FAC1</facility_code></Facility_ReadOnly>");
             Open();
             _main.GetTaskChooser().SelectTask("T1");
             FacilityParameterForm form = Show<FacilityParameterForm>("FacilityParameterForm");
@@ -390,6 +402,7 @@ namespace EDGE.CustomForms.Tests
 
             DataRow parameter = Rows("Facility_Parameter", "param_code = 'FLOW_METER'").Single();
             Assert.AreEqual("T1", parameter["task_code"]);
+            Assert.AreEqual("FAC1", Field<DataSectionControl>(form, "dataSectionControl1").GetControls().Single(p => p.ProxySectionField == "facility_code").ProxyFormControl.Text);
         }
 
         [Test]

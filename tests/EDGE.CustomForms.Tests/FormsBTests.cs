@@ -169,6 +169,7 @@ namespace EDGE.CustomForms.Tests
             SelectLocations("MW-2");
             Main.GetTaskChooser().SelectTask("T1");
             Click(form, "New");
+            Click(form, "font_size_increase");
             DataRow created = Rows("WaterLevel_v1", "sys_loc_code = 'MW-2'").Single();
             Assert.That(System.DateTime.Parse(created["measurement_date"].ToString()), Is.EqualTo(new System.DateTime(2024, 5, 1, 9, 0, 0)));
 
@@ -203,7 +204,10 @@ namespace EDGE.CustomForms.Tests
 
             Assert.That(pages.PageTotal, Is.EqualTo(2));
             Assert.That(grid.Rows.Where(r => !r.IsFilteredOut).Select(r => r.Cells["parameter_value"].Value), Is.EqualTo(new[] { "7.1", "7.3" }));
-            grid.Rows.First(r => !r.IsFilteredOut).Cells["parameter_value"].Value = "7.2";
+            DataGridView view = grid.Controls.OfType<DataGridView>().Single();
+            Assert.That(view.Columns.Cast<DataGridViewColumn>().OrderBy(c => c.DisplayIndex).Select(c => c.HeaderText), Is.EqualTo(new[] { "Parameter", "Value", "Unit", "Date", "Remark" }));
+            view[view.Columns.Cast<DataGridViewColumn>().Single(c => c.HeaderText == "Value").Index, 0].Value = "7.2";
+            Application.DoEvents();
             Click(form, "Save");
 
             Assert.That(Saved().Tables["LocationParameter_v1"].Rows[0]["parameter_value"], Is.EqualTo("7.2"));

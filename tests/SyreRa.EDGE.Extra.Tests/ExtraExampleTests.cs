@@ -14,7 +14,7 @@ namespace SyreRa.EDGE.Extra.Tests
 	public class ExtraExampleTests
 	{
 		[Test]
-		public void ContainersVerbSavesCountChangedInDialog()
+		public void ContainersVerbSavesCodeAndCountChosenInDialog()
 		{
 			string edd = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".xml");
 			File.WriteAllText(edd, "<EDGE>"
@@ -38,16 +38,18 @@ namespace SyreRa.EDGE.Extra.Tests
 					UltraGrid grid = (UltraGrid)typeof(COCContainerForm).GetField("ultraGrid1", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
 					shown = string.Join(";", grid.Rows.Cast<UltraGridRow>().Select(r => r.Cells["sample_id"].Value + " " + r.Cells["container_code"].Value));
 					DataGridView view = grid.Controls.OfType<DataGridView>().Single();
-					int row = view.Rows.Cast<DataGridViewRow>().First(v => ((UltraGridRow)v.Tag).Cells["sample_id"].Value.Equals("MW-2-01") && ((UltraGridRow)v.Tag).Cells["container_code"].Value.Equals("P500")).Index;
-					foreach (var edit in new[] { Tuple.Create("container_code", "VOA40"), Tuple.Create("container_total", "5") })
+					// a code chosen on the sample's "Please select" row (a new one is added while the pick is edited), then its count
+					foreach (var edit in new[] { Tuple.Create("Please select", "container_code", "VOA40"), Tuple.Create("VOA40", "container_total", "5") })
 					{
 						Application.DoEvents();
-						view.CurrentCell = view[edit.Item1, row];
+						int row = view.Rows.Cast<DataGridViewRow>().First(v => ((UltraGridRow)v.Tag).Cells["sample_id"].Value.Equals("MW-2-01") && ((UltraGridRow)v.Tag).Cells["container_code"].Value.Equals(edit.Item1)).Index;
+						view.CurrentCell = view[edit.Item2, row];
 						view.BeginEdit(true);
 						if (view.EditingControl is ComboBox combo)
-							combo.SelectedIndex = combo.Items.IndexOf(edit.Item2);
+							combo.SelectedIndex = combo.Items.IndexOf(edit.Item3);
 						else
-							view.EditingControl.Text = edit.Item2;
+							view.EditingControl.Text = edit.Item3;
+						Application.DoEvents();
 						view.EndEdit();
 						Application.DoEvents();
 					}
@@ -67,7 +69,7 @@ namespace SyreRa.EDGE.Extra.Tests
 			Assert.AreEqual("MW-1-01 ;MW-1-01 VOA40;MW-1-01 P500;MW-1-01 Please select;MW-2-01 ;MW-2-01 P500;MW-2-01 Please select", shown);
 			DataSet saved = new DataSet();
 			saved.ReadXml(edd);
-			Assert.AreEqual("MW-1-01 VOA40 3;MW-1-01 P500 1;MW-2-01 VOA40 5", string.Join(";", saved.Tables["ContractMagSPM_Bottles"].Rows.Cast<DataRow>().Select(r => r["sys_sample_code"] + " " + r["container_code"] + " " + r["nbofCont"])));
+			Assert.AreEqual("MW-1-01 VOA40 3;MW-1-01 P500 1;MW-2-01 P500 1;MW-2-01 VOA40 5", string.Join(";", saved.Tables["ContractMagSPM_Bottles"].Rows.Cast<DataRow>().Select(r => r["sys_sample_code"] + " " + r["container_code"] + " " + r["nbofCont"])));
 			File.Delete(edd);
 		}
 	}

@@ -139,13 +139,16 @@ namespace EDGE.CustomForms.Controls
         }
 
         /// <summary>
-        /// Rebuilds the controls from DisplayColumns and shows the current record again.
+        /// Lays out the controls of DisplayColumns again and shows the current record. The control of a column that
+        /// stays is kept, with the section's font and the column's caption, so handlers attached to it live on.
         /// </summary>
         public void RefreshControl()
         {
-            ClearProxyControls();
+            List<ProxyControl> previous = _proxyControls.ToList();
+            _proxyControls.Clear();
             if (EdgeFormat == null || string.IsNullOrEmpty(SectionName) || !EdgeFormat.Edd.Tables.Contains(SectionName))
             {
+                DisposeProxyControls(previous);
                 return;
             }
             DataTable table = EdgeFormat.Edd.Tables[SectionName];
@@ -153,19 +156,23 @@ namespace EDGE.CustomForms.Controls
             ProxyContainer.SuspendLayout();
             foreach (SectionColumn column in columns)
             {
-                ProxyControl pc = CreateProxyControl(table, column);
+                ProxyControl pc = CreateProxyControl(table, column, previous);
                 if (pc != null)
                 {
                     _proxyControls.Add(pc);
-                    ProxyContainer.Controls.Add(pc);
+                    if (pc.Parent != ProxyContainer)
+                    {
+                        ProxyContainer.Controls.Add(pc);
+                    }
                 }
             }
+            DisposeProxyControls(previous);
             LayoutProxyControls();
             ProxyContainer.ResumeLayout();
             UpdateForRecord(_currentRecord);
         }
 
-        private ProxyControl CreateProxyControl(DataTable table, SectionColumn column)
+        private ProxyControl CreateProxyControl(DataTable table, SectionColumn column, List<ProxyControl> previous)
         {
             string field = column.ColumnName;
             ProxyControl.ControlType type = ProxyControl.ControlType.TextBoxDropDown;
@@ -187,7 +194,16 @@ namespace EDGE.CustomForms.Controls
             {
                 type = ProxyControl.ControlType.DateTime;
             }
-            ProxyControl pc = new ProxyControl();
+            ProxyControl pc = previous.FirstOrDefault(p => p.ProxySectionName == SectionName && p.ProxySectionField == field && p.ProxyControlType == type);
+            if (pc != null)
+            {
+                previous.Remove(pc);
+                pc.Font = Font;
+                pc.ProxyLabelOverride = column.DisplayName;
+                pc.ReadOnly = _readOnlyColumns.Contains(field);
+                return pc;
+            }
+            pc = new ProxyControl();
             pc.Font = Font;
             pc.ProxySectionName = SectionName;
             pc.ProxySectionField = field;
@@ -205,13 +221,18 @@ namespace EDGE.CustomForms.Controls
 
         private void ClearProxyControls()
         {
-            foreach (ProxyControl pc in _proxyControls)
+            DisposeProxyControls(_proxyControls);
+            _proxyControls.Clear();
+        }
+
+        private void DisposeProxyControls(IEnumerable<ProxyControl> controls)
+        {
+            foreach (ProxyControl pc in controls)
             {
                 pc.NoRowPresent -= ProxyControlNoRowPresent;
                 pc.Parent?.Controls.Remove(pc);
                 pc.Dispose();
             }
-            _proxyControls.Clear();
         }
 
         /// <summary>

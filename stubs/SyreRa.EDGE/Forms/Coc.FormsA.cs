@@ -143,7 +143,7 @@ namespace SyreRa.EDGE.Forms
 				return;
 			using (Form manager = new Form { Text = "COC Manager", Width = 700, Height = 400 })
 			{
-				DataGridView cocs = new DataGridView { Dock = DockStyle.Fill, DataSource = _format.Edd.Tables[COC.TABLE], Name = "cocs" };
+				DataGridView cocs = new DataGridView { Dock = DockStyle.Fill, DataSource = _format.Edd.Tables[COC.TABLE], Name = "cocs", AllowUserToAddRows = false };
 				manager.Controls.Add(cocs);
 				AddCocExportButtons(manager, cocs);
 				manager.ShowDialog(this);

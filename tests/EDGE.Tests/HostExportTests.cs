@@ -10,9 +10,9 @@ using SyreRa.EDGE.Forms;
 
 namespace EDGE.Tests
 {
-	/// <summary>The host's entries of issue 19 (items 6-9): lab EDD export, Lite export, custom captions, tab availability.</summary>
+	/// <summary>The host's entries: lab EDD export, Lite export, custom captions, tab availability.</summary>
 	[TestFixture]
-	public class HostJoins19bTests : HostFixture
+	public class HostExportTests : HostFixture
 	{
 		private const string COC = @"<COC_v1><chain_of_custody>COC-1</chain_of_custody><lab_code>LAB1</lab_code><shipping_company>UPS</shipping_company></COC_v1>
   <SampleCOCSPM_v1><chain_of_custody>COC-1</chain_of_custody><sys_sample_code>S1</sys_sample_code><method_analyte_group_code>VOC</method_analyte_group_code></SampleCOCSPM_v1>
