@@ -634,6 +634,15 @@ namespace EDGE.CustomForms.Controls
             }
         }
 
+        /// <summary>
+        /// A new font measures the label column again; the editor is kept.
+        /// </summary>
+        protected override void OnFontChanged(EventArgs e)
+        {
+            base.OnFontChanged(e);
+            UpdateLayout();
+        }
+
         private void UpdateLayout()
         {
             if (ProxyLayout == Layout.SideBySide)
