@@ -20,8 +20,9 @@ for dll in tests/*/bin/Release/*.Tests.dll; do
   case "$dll" in *EDGE.CustomForms.Tests.dll) fixture=EDGE.CustomForms.Tests.FormsATests; wheres=("class == $fixture" "class != $fixture");; esac
   for where in "${wheres[@]}"; do
   args=(); [ -z "$where" ] || args=(--where "$where")
-  # the limit ends a project that hangs; a project with no result (a crash) runs once more, then counts as failed
-  for try in 1 2; do
+  # the limit ends a project that hangs; a project with no result (a crash, or the NUnit agent closing its connection
+  # while it stops, seen now and then under Mono after every test had run) runs up to twice more, then counts as failed
+  for try in 1 2 3; do
     # Mono's file dialog opens where the last one closed: a folder an earlier test deleted would block it
     rm -f "$HOME/.mono/mwf_config"
     timeout -k 30 "${TEST_TIMEOUT:-1800}" xvfb-run -a mono "$runner" "$dll" ${args[@]+"${args[@]}"} --noresult --noheader >"$log" 2>&1
