@@ -169,6 +169,11 @@ namespace EDGE_Configuration.Forms
             {
                 // Both drop-downs list the EDD table's own columns as the choices for place code
                 // and place sub code.
+                this.ultraTextEditor2.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                this.ultraComboEditor4.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                this.ultraComboEditor1.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                this.ultraTextEditor3.ValueChanged -= new EventHandler(FormatFileValueChanged);
+                this.ultraOptionSet3.ValueChanged -= new EventHandler(FormatFileValueChanged);
                 this.ultraComboEditor4.Items.Clear();
                 this.ultraComboEditor1.Items.Clear();
                 foreach (DataColumn column in eddTable.Columns)
