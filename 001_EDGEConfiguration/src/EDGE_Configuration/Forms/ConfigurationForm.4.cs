@@ -112,16 +112,17 @@ namespace EDGE_Configuration.Forms
             string xmlPath = "settings.xml";
 
             string edgeConfigToolPath = Path.Combine(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location), xmlPath);
-            string oldFormatName = GetOldFormatName(settingsFilename);
             try
             {
+                string oldFormatName = GetOldFormatName(settingsFilename);
                 // Create .old file and delete actual file from config tool.
                 if (File.Exists(edgeConfigToolPath + ".old"))
                     File.Delete(edgeConfigToolPath + ".old");
                 // The previous settings are kept as settings.xml.old. An older .old is deleted
                 // first because File.Copy without overwrite throws if the target exists.
-                File.Copy(edgeConfigToolPath, edgeConfigToolPath + ".old");
                 if (File.Exists(edgeConfigToolPath))
+                    File.Copy(edgeConfigToolPath, edgeConfigToolPath + ".old");
+                if (File.Exists(edgeConfigToolPath) && !settingsFilename.Equals(edgeConfigToolPath))
                     File.Delete(edgeConfigToolPath);
                 // Move settings file to config tool directory.
                 if (!settingsFilename.Equals(edgeConfigToolPath))
