@@ -447,7 +447,11 @@ namespace EDGE_Configuration.Forms
                 DialogResult saveResult = MessageBox.Show(EDGE_Configuration.My.Resources.msg_SaveChanges,
                    EDGE_Configuration.My.Resources.Title_Save, MessageBoxButtons.YesNoCancel);
                 if (saveResult == DialogResult.Yes)
+                {
                     SaveConfig();
+                    if (_saveRequired)
+                        return;
+                }
                 else if (saveResult == DialogResult.Cancel)
                     return;
                 else
