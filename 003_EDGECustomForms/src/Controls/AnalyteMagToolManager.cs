@@ -188,7 +188,7 @@ namespace EDGE.CustomForms.Controls
 
 				// Removes old shortcut buttons before adding the current set, so repeated setup
 				// does not stack duplicates.
-				foreach (ToolBase toolbarItem in toolbar.Tools)
+				foreach (ToolBase toolbarItem in toolbar.Tools.Cast<ToolBase>().ToList())
 				{
 					if (toolbarItem.Key.StartsWith(KEY_SHORTCUT))
 					{
@@ -203,7 +203,7 @@ namespace EDGE.CustomForms.Controls
 					{
 						// A shortcut is added only for groups listed as field groups in the groups
 						// table. Single quotes are doubled for the row filter.
-						if (magTable != null && magTable.Select(String.Format("{0} = '{1}' and group_type like '%field%'", FIELD_MAG_CODE, magName.Replace("'", "''"))).Length > 0)
+						if (magTable != null && magTable.Select(String.Format(magTable.Columns.Contains("group_type") ? "{0} = '{1}' and group_type like '%field%'" : "{0} = '{1}'", FIELD_MAG_CODE, magName.Replace("'", "''"))).Length > 0)
 						{
 							String toolName = KEY_SHORTCUT + magName;
 							StateButtonTool tool;
@@ -277,12 +277,18 @@ namespace EDGE.CustomForms.Controls
 
 					ButtonTool toolAllLabShow = new ButtonTool(groupAllShow);
 					toolAllLabShow.SharedProps.Caption = "Show All Groups";
-					ultraToolbarsManager.Tools.Add(toolAllLabShow);
+					if (!ultraToolbarsManager.Tools.Exists(groupAllShow))
+					{
+						ultraToolbarsManager.Tools.Add(toolAllLabShow);
+					}
 					toolMagGroups.Tools.AddTool(groupAllShow);
 
 					ButtonTool toolAllLabHide = new ButtonTool(groupAllHide);
 					toolAllLabHide.SharedProps.Caption = "Hide All Groups";
-					ultraToolbarsManager.Tools.Add(toolAllLabHide);
+					if (!ultraToolbarsManager.Tools.Exists(groupAllHide))
+					{
+						ultraToolbarsManager.Tools.Add(toolAllLabHide);
+					}
 					toolMagGroups.Tools.AddTool(groupAllHide);
 
 					DataRow[] dataRows = null;
@@ -313,6 +319,10 @@ namespace EDGE.CustomForms.Controls
 
 								SetupMagDefaultMenuButtons(ultraToolbarsManager, magTool);
 								SetupMagAnalytesButtons(ultraToolbarsManager, magTool, rvf, magName);
+							}
+							else
+							{
+								toolMagGroups.Tools.AddTool(groupLab);
 							}
 						}
 					}
