@@ -108,9 +108,12 @@ namespace EDGE.CustomForms.Controls
 				value.Append("|" + BottomDepthField);//3
 				value.Append("|" + SectionDisplayName);//4
 				value.Append("|" + BackColor.ToString());//5
-				foreach (string columnName in FieldsDisplay)
+				if (FieldsDisplay != null)
 				{
-				value.Append("|" + columnName);//6+
+					foreach (string columnName in FieldsDisplay)
+					{
+					value.Append("|" + columnName);//6+
+					}
 				}
 				return value.ToString();
 			}
@@ -156,7 +159,18 @@ namespace EDGE.CustomForms.Controls
 			{
 				l.Click -= LabelClick;
 			}
+			List<Control> oldControls = this.Controls.Cast<Control>().ToList();
+			List<Font> oldFonts = oldControls.Where(c => !ReferenceEquals(c.Font, this.Font))
+				.Select(c => c.Font).Distinct().ToList();
 			this.Controls.Clear();
+			foreach (Control c in oldControls)
+			{
+				c.Dispose();
+			}
+			foreach (Font f in oldFonts)
+			{
+				f.Dispose();
+			}
 
 			// No location means an empty, disabled control.
 			if (string.IsNullOrEmpty(sysLocCode))
@@ -245,7 +259,7 @@ namespace EDGE.CustomForms.Controls
 				// Fixed header and footer are taken out first. Height 502, no padding, maxDepth 7
 				// gives (502-22-60)/7 = 60 px per foot, so a top of 2.5 is drawn at y = 22+150.
 				double pixelsPerFoot = (control.Height - control.Padding.Top - control.Padding.Bottom
-					- HEADER_HEIGHT - FOOTER_HEIGHT) / (maxDepth);
+					- HEADER_HEIGHT - FOOTER_HEIGHT) / ((int)Math.Ceiling(maxDepth));
 
 				// add section labels
 				Label lbl = new Label();
