@@ -346,13 +346,15 @@ namespace EDGE.CustomForms.Controls
                             _ultraToolbarsManager.Tools["Menu.MAG"] as PopupMenuTool, GetFullKey(LOCKED_LIST));
                         _ultraToolbarsManager.Tools["lock"].SharedProps.Caption = "Unlock";
                         _lockButtonName = "Unlock";
-                        _formOptions.SetUserOption(GetFullKey(LOCKED), "True");
+                        if (_formOptions != null)
+                            _formOptions.SetUserOption(GetFullKey(LOCKED), "True");
                     }
                     else
                     {
                         _ultraToolbarsManager.Tools["lock"].SharedProps.Caption = "Lock";
                         _lockButtonName = "Lock";
-                        _formOptions.SetUserOption(GetFullKey(LOCKED), "False");
+                        if (_formOptions != null)
+                            _formOptions.SetUserOption(GetFullKey(LOCKED), "False");
                     }
                     break;
 
