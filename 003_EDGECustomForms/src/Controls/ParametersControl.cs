@@ -117,6 +117,7 @@ namespace EDGE.CustomForms.Controls
 
             //Clear Controls
             this.Controls.Clear();
+            proxyControls.Clear();
             
             // Without a format there is no data source, so the panel stays empty.
             if (EdgeFormat != null)
