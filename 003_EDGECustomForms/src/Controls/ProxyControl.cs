@@ -326,6 +326,7 @@ namespace EDGE.CustomForms.Controls
         private SizeMethod _sizeMethod;
         private int _fixedWidth = 40;
         private ControlRowBinder _controlRowBinder;
+        private ControlRowBinder _remarkControlRowBinder;
         private Dictionary<string, ControlRowBinder> _extraControlRowBinders = new Dictionary<string, ControlRowBinder>();
         private Format _edgeFormat;
         /// <summary>
@@ -496,6 +497,7 @@ namespace EDGE.CustomForms.Controls
                 {
                     _controlRowBinder.NoRowPresentForDataEntry += ControlRowBinderNoRowPresentForDataEntry;
                 }
+                _remarkControlRowBinder = null;
                 if (ProxyCommentTextboxWidth.HasValue)
                 {
                     if (ProxyCommentTextboxWidth.HasValue)
@@ -509,10 +511,10 @@ namespace EDGE.CustomForms.Controls
                             Control ute = CreateUltraTextEditor();
                             ute.Dock = DockStyle.Right;
                             _controlPanel.Controls.Add(ute);
-                            // From here on _controlRowBinder is the binder for the "remark" field,
-                            // so DisplayRows, DisplayedRow, Reset and ProxyControlRowBinder all go
-                            // through it. The main editor stays as Controls[0].
-                            _controlRowBinder = new ControlRowBinder(ref ute, ref eddFormat, ProxySectionName, "remark");
+                            // The "remark" field gets its own binder, which DisplayRows and Reset
+                            // also use. _controlRowBinder stays the binder for the main editor in
+                            // Controls[0].
+                            _remarkControlRowBinder = new ControlRowBinder(ref ute, ref eddFormat, ProxySectionName, "remark");
                         }
                     }
                 }
@@ -921,10 +923,11 @@ namespace EDGE.CustomForms.Controls
             if (ToggleButtonLeftToRightFlow == false)
             {
                 flp.FlowDirection = FlowDirection.RightToLeft;
-                // Reverse works in place, so the caller's list changes too, and that includes
-                // ProxyListOverride. With right-to-left flow the first item added sits at the
+                // A copy is reversed, so the caller's list, ProxyListOverride included, keeps its
+                // order. With right-to-left flow the first item added sits at the
                 // right. For example, A,B,C is reversed to C,B,A and laid out as A B C aligned to
                 // the right.
+                radioButtons = new List<string>(radioButtons);
                 radioButtons.Reverse();
             }
             flp.Dock = DockStyle.Fill;
@@ -1067,6 +1070,11 @@ namespace EDGE.CustomForms.Controls
                 }
                 _controlRowBinder.Enabled = true;
                 _controlRowBinder.DisplayRows(ref rows);
+                if (_remarkControlRowBinder != null)
+                {
+                    _remarkControlRowBinder.Enabled = true;
+                    _remarkControlRowBinder.DisplayRows(ref rows);
+                }
             }
         }
 
@@ -1081,7 +1089,7 @@ namespace EDGE.CustomForms.Controls
                 && EdgeFormat.Edd.Tables[sectionName].Columns.Contains(fieldName))
             {
                 var eddFormat = EdgeFormat.Edd;
-                if (ProxyControlType == ControlType.DropDown)
+                if (ProxyControlType == ControlType.DropDown && _controlPanel.Controls[0] is UltraComboEditor)
                 {
                     UltraComboEditor ued = _controlPanel.Controls[0] as UltraComboEditor;
                     _extraControlRowBinders.Add(key, new ControlRowBinderDropDown(ref ued, ref eddFormat, sectionName, fieldName));
@@ -1144,6 +1152,10 @@ namespace EDGE.CustomForms.Controls
             if (_controlRowBinder != null)
             {
                 _controlRowBinder.Reset();
+            }
+            if (_remarkControlRowBinder != null)
+            {
+                _remarkControlRowBinder.Reset();
             }
             foreach (var key in _extraControlRowBinders.Values)
             {
