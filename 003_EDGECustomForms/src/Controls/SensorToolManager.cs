@@ -51,10 +51,10 @@ namespace EDGE.CustomForms.Controls
             {
                 string sensorName = e.Tool.Key.Substring(KEY_SENSOR.Length);
 
-                // First throws when no favourite matches, for example when a favourite was removed
-                // before the buttons were rebuilt, so the null check below never catches that
+                // FirstOrDefault returns null when no favourite matches, for example when a favourite
+                // was removed before the buttons were rebuilt, so the null check below skips that
                 // case.
-                SensorActionsFavorite ret = Main.GetInstance().GetSensorManager().GetFavoriteSensorActions().First(x => x.Sensor.Name.Equals(sensorName));
+                SensorActionsFavorite ret = Main.GetInstance().GetSensorManager().GetFavoriteSensorActions().FirstOrDefault(x => x.Sensor.Name.Equals(sensorName));
 
                 if (ret != null)
                 {
