@@ -449,7 +449,11 @@ namespace EDGE.CustomForms.Forms
                 case "addpriority":
                     {
                         // Defaults are added only to an empty priority table.
-                        if (dmFormat.Edd.Tables[PRIORITY_TABLE_NAME].Rows.Count == 0)
+                        if (_locationRow == null)
+                        {
+                            MessageBox.Show("Please select or create a location");
+                        }
+                        else if (dmFormat.Edd.Tables[PRIORITY_TABLE_NAME].Rows.Count == 0)
                         {
                             CreateDefaultGridRows();
                         }
@@ -499,7 +503,7 @@ namespace EDGE.CustomForms.Forms
                         if (DialogResult.OK == dataSelectionDialog.ShowDialog())
                         {
                             string newChosenActivities = ActivitiyFormOptions.GetUserOption(ACTIVITY_FORM);
-                            if (!newChosenActivities.Contains(dataSelectionDialog.Activity))
+                            if (!newChosenActivities.CreatSVList('|').Contains(dataSelectionDialog.Activity))
                             {
                                 // The separator goes only between names, so "pH" becomes
                                 // "pH|Temp".
