@@ -322,7 +322,7 @@ namespace EDGE.CustomForms.Forms
                     if (System.Windows.Forms.DialogResult.OK == newactivitySectionSelector.ShowDialog())
                     {
                         string val = ActivitiyFormOptions.GetUserOption(ACTIVITY_FORM);
-                        if (!val.Contains(newactivitySectionSelector.Activity))
+                        if (!val.CreatSVList('|').Contains(newactivitySectionSelector.Activity))
                         {
                             if (val.Length > 0)
                             {
@@ -994,7 +994,10 @@ namespace EDGE.CustomForms.Forms
                         ac.UpdateValues(e.Column.ColumnName, e.ProposedValue);
                     }
 
-                    this._activitiesDates.Clear();
+                    if (e.Column.ColumnName.Equals(COLUMN_MEASURED_DATE))
+                    {
+                        this._activitiesDates.Clear();
+                    }
                     // A measurement_date change rebuilds the date index from the table. Signatures
                     // are then renamed after the last date in the index.
                     if (_userHeaderPaging && e.Column.ColumnName.Equals(COLUMN_MEASURED_DATE))
