@@ -81,7 +81,7 @@ namespace EDGE.CustomForms.Forms {
         public void Handler_AfterTabSelected(object sender, SyreRa.EDGE.Forms.ITabForm selectedTab) {
             if(selectedTab.Equals(this)) {
                 tabSelected = true;
-                if(_edgeFormat != null)
+                if(_edgeFormat != null && _edgeFormat.Config != null)
                     _titleLabel.Text = _edgeFormat.Config.GetFormTitleCaption(Name);
 
                 if(Main.GetInstance().GetLocationChooser().GetSelectedLocations() != null && Enabled) {
@@ -388,6 +388,12 @@ namespace EDGE.CustomForms.Forms {
             var signature1 = ultraExpandableGroupBox1;
             var signature2 = ultraExpandableGroupBox2;
             signature2.Visible = signature1.Visible = SignatureOptions.Signature2Visable = SignatureOptions.Signature1Visable = true;
+
+            foreach(var dataSectionControl in _dataSections.Values) {
+                dataSectionControl.ClearControl();
+                flowLayoutPanel2.Controls.Remove(dataSectionControl);
+            }
+            _dataSections.Clear();
 
             SetupDataSections(_edgeFormat);
             SetupDepthSections(_edgeFormat);
