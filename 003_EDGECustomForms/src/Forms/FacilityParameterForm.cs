@@ -144,7 +144,7 @@ namespace EDGE.CustomForms.Forms
             _edgeFormat = e.Format;
 
             // Setup runs once, only when the tab is visible. The task chooser handler is attached
-            // only on this path.
+            // together with that setup.
             if (_firstLoad && this.Visible)
             {
                 if (e.Format.Config != null)
@@ -175,6 +175,7 @@ namespace EDGE.CustomForms.Forms
             {
                 SetupForm(_edgeFormat);
                 _firstLoad = false;
+                (SyreRa.EDGE.Forms.Main.GetInstance().GetTaskChooser() as SyreRa.EDGE.ucTaskChooserMini).AfterTaskSelected += taskChooser_AfterTaskSelected;
             }
 
             if (selectedTab.Equals(this))
@@ -294,7 +295,7 @@ namespace EDGE.CustomForms.Forms
                     if (DialogResult.OK == selector.ShowDialog())
                     {
                         string currentOption = FacilityFormOptions.GetUserOption(FACILITY_FORM);
-                        if (!currentOption.Contains(selector.Activity))
+                        if (!currentOption.CreatSVList('|').Contains(selector.Activity))
                         {
                             if (currentOption.Length > 0)
                             {
