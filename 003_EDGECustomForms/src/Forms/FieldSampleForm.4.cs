@@ -565,7 +565,7 @@ namespace EDGE.CustomForms.Forms {
                 {
                     // Only the current sample row adds its column errors to the counter; the other
                     // rows in the list do not.
-                    if (row.Equals(_sampleRow.Row))
+                    if (_sampleRow != null && row.Equals(_sampleRow.Row))
                     {
                         // add the number of columns in error of the sample row
                         countErrors += row.GetColumnsInError().Length;
