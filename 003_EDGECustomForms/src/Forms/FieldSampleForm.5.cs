@@ -748,10 +748,8 @@ namespace EDGE.CustomForms.Forms
 
                     if (sampleRow != null)
                     {
-                        // The purge row is the first water purge row for the location, not for the
-                        // sample. With several samples at one location, every form gets the same
-                        // purge row.
-                        DataRow purgeRow = FindDataRow(WATER_PURGE_TABLE, locCode);
+                        // The purge row is the water purge row for this location and this sample.
+                        DataRow purgeRow = FindPurgeRow(locCode, sampleDataRow);
                         dataRow = purgeRow;
                     }
                     else
@@ -780,7 +778,7 @@ namespace EDGE.CustomForms.Forms
 
                     if (sampleRow != null)
                     {
-                        DataRow purgeRow = FindDataRow(WATER_PURGE_TABLE, locCode);
+                        DataRow purgeRow = FindPurgeRow(locCode, sampleDataRow);
 
                         dataRow = purgeRow;
                     }
@@ -952,6 +950,19 @@ namespace EDGE.CustomForms.Forms
             }
 
             return returnRow;
+        }
+
+        private DataRow FindPurgeRow(string locationCode, DataRow sampleDataRow)
+        {
+            object sampleCode = sampleDataRow[COLUMN_SYS_SAMPLE_CODE];
+            foreach (DataRow row in _edgeFormat.Edd.Tables[WATER_PURGE_TABLE].Rows)
+            {
+                if (row[_edgeFormat.FormatInfo.GetLocationColKey()].Equals(locationCode) && row[COLUMN_SYS_SAMPLE_CODE].Equals(sampleCode))
+                {
+                    return row;
+                }
+            }
+            return null;
         }
         /// <summary>
         /// Columns that end in "(Date)" or "(Time)" are reduced to their base name. For example,
