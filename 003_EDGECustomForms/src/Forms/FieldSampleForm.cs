@@ -323,7 +323,7 @@ namespace EDGE.CustomForms.Forms
             if (selectedTab.Equals(this))
             {
                 tabSelected = true;
-                if (_edgeFormat != null)
+                if (_edgeFormat != null && _edgeFormat.Config != null)
                 {
                     _titleLabel.Text = _edgeFormat.Config.GetFormTitleCaption(this.Name);
                 }
