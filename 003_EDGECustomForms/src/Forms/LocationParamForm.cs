@@ -127,7 +127,7 @@ namespace EDGE.CustomForms.Forms
             if (selectedTab.Equals(this))
             {
                 tabSelected = true;
-                if (_edgeFormat != null)
+                if (_edgeFormat != null && _edgeFormat.Config != null)
                     _titleLabel.Text = _edgeFormat.Config.GetFormTitleCaption(Name);
 
                 if ((Main.GetInstance().GetLocationChooser().GetSelectedLocations() != null) && Enabled)
@@ -524,6 +524,7 @@ namespace EDGE.CustomForms.Forms
                         if (DialogResult.OK == InputDialog.Show(this, "Please enter a new filter", "Parameter filter", theFilter, rtLocationParams, out theResult))
                         {
                             ParameterFilter = theResult;
+                            UpdateForLocation(_locationRow);
                         }
                     }
                     else
