@@ -163,7 +163,7 @@ namespace EDGE.CustomForms.Forms
             {
                 _tabSelected = true;
                 // dmFormat is null until a format has been opened.
-                if (dmFormat != null)
+                if (dmFormat != null && dmFormat.Config != null)
                 {
                     label1.Text = dmFormat.Config.GetFormTitleCaption(this.Name);
                 }
