@@ -276,7 +276,8 @@ namespace EDGE.CustomForms.Forms
 					RefreshFonts(FontSize);
 					break;
 				case "font_size_decrease":
-					FontSize--;
+					if (FontSize > 1)
+						FontSize--;
 					RefreshFonts(FontSize);
 					break;
 				case "setup_sample":
@@ -398,13 +399,13 @@ namespace EDGE.CustomForms.Forms
 			List<SampleRow> rowList = GetLocFilteredSampleRows();
 
 			// Find Current
-			if ((rowList.Count > 0) && (sampleRow != null))
+			if (sampleRow != null)
 			{
 				// Setup
-				_sampleRow = rowList.FirstOrDefault(x => x.Row == sampleRow);
+				_sampleRow = rowList.FirstOrDefault(x => x.Row == sampleRow) ?? new SampleRow(sampleRow, sampleRow.Table.TableName == TABLE_SPM_SAMPLE);
 
 				// Index
-				index = rowList.IndexOf(_sampleRow);
+				index = Math.Max(0, rowList.IndexOf(_sampleRow));
 			}
 			else
 			{
@@ -512,10 +513,18 @@ namespace EDGE.CustomForms.Forms
 					_sampleWeatherProxyControl.DisplayRow(dr);
 					_sampleStartDateProxyControl.DisplayRow(dr);
 				}
+				else
+				{
+					_sampleWeatherProxyControl.Reset();
+					_sampleStartDateProxyControl.Reset();
+				}
 				_sampleSamplerProxyControl.DisplayRow(dr);
 	
 				// Get Task
 				string task_code = (sampleRow.SPM) ? dr[COLUMN_SPM_TASK].ToString() : dr[COLUMN_TASK].ToString();
+				_taskCodeProxyControl.Reset();
+				_taskContactProxyControl.Reset();
+				_taskDescProxyControl.Reset();
 				if (!string.IsNullOrEmpty(task_code))
 				{
 					// Check v. task
@@ -845,10 +854,10 @@ namespace EDGE.CustomForms.Forms
 			{ 
 				// CReate from spm
 				sampleRecord = SPMHelper.CreateRowFromSPM(_sampleRow.Row, _edgeFormat, TABLE_FIELD_SAMPLE, SPMHelper.ReturnSampleSPMMapping());
-				// The "g" format gives the short date plus short time in the current culture.
-				sampleRecord[COLUMN_SAMPLE_DATE] = today.ToString("g");
 				if (sampleRecord != null)
 				{
+					// The "g" format gives the short date plus short time in the current culture.
+					sampleRecord[COLUMN_SAMPLE_DATE] = today.ToString("g");
 					locationRow = _edgeFormat.Edd.Tables[TABLE_LOCATION].Select(string.Format("{0} = '{1}'", COLUMN_SYS_LOC_CODE, sampleRecord[COLUMN_SYS_LOC_CODE].ToString().Replace("'", "''"))).FirstOrDefault();
 				}
 			}
