@@ -346,7 +346,10 @@ namespace EDGE.CustomForms.Forms
                 // This spelling must match the designer tool key "fonts_size_decrease".
                 case "fonts_size_decrease":
                 {
-                    this.FontSize--;
+                    if (this.FontSize > 1)
+                    {
+                        this.FontSize--;
+                    }
                     RefreshFonts(FontSize);
                     break;
                 }
@@ -1060,7 +1063,7 @@ namespace EDGE.CustomForms.Forms
                     else if (sender is Infragistics.Win.UltraWinGrid.UltraCombo)
                         value = (sender as Infragistics.Win.UltraWinGrid.UltraCombo).Text;
                     else if (sender is Infragistics.Win.UltraWinEditors.UltraDateTimeEditor)
-                        value = (sender as Infragistics.Win.UltraWinEditors.UltraDateTimeEditor).Value.ToString();
+                        value = Convert.ToString((sender as Infragistics.Win.UltraWinEditors.UltraDateTimeEditor).Value);
 
                     // Text that ends in a space is not spread to other rows.
                     if (!value.EndsWith(" "))
@@ -1072,7 +1075,7 @@ namespace EDGE.CustomForms.Forms
                         {
                            if ( dr != _sampleRow.Row)
                            {
-                               dr[pc.ProxySectionField] = value;
+                               dr[pc.ProxySectionField] = (value.Length == 0 && sender is Infragistics.Win.UltraWinEditors.UltraDateTimeEditor) ? (object)DBNull.Value : value;
                            }
                         }
                     }
