@@ -168,6 +168,7 @@ namespace EDGE.CustomForms.Forms
         public void Handler_AfterFormatOpened(object sender, EventArgsFormat e)
         {
             _edgeFormat = e.Format;
+            _columnsToCopy.Clear();
             // The form is set up before the title is read; the title is changed only when the
             // format has a configuration.
             SetupForm(e.Format);
@@ -327,7 +328,7 @@ namespace EDGE.CustomForms.Forms
                 {
                     // A tab caption of "Slug Test" and a code of MW-01 give the tag "Slug
                     // Test_MW-01".
-                    var tagName = _edgeFormat.Config.GetTabCaption(Name) + "_" + sysLocCode;
+                    var tagName = (_edgeFormat.Config != null ? _edgeFormat.Config.GetTabCaption(Name) : Name) + "_" + sysLocCode;
 
                     // Printing a location also switches the form to show it, so after a report the
                     // form is left on the last printed location.
@@ -616,9 +617,9 @@ namespace EDGE.CustomForms.Forms
         }
 
         /// <summary>
-        /// The list is static, so it is filled once, from the Slug_Test table of the format open at
-        /// first use, and that same set of column indexes is then shared by every instance and
-        /// every later format.
+        /// The list is static, so it is filled once per format, from the Slug_Test table at first
+        /// use, and that set of column indexes is shared by every instance. Opening a format
+        /// empties it.
         /// </summary>
         private static List<int> _columnsToCopy = new List<int>();
 
