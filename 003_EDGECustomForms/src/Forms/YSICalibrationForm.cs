@@ -123,7 +123,7 @@ namespace EDGE.CustomForms.Forms
             if (selectedTab.Equals(this))
             {
                 _tabSelected = true;
-                if (dmFormat != null)
+                if (dmFormat != null && dmFormat.Config != null)
                 {
                     label1.Text = dmFormat.Config.GetFormTitleCaption(Name);
                 }
