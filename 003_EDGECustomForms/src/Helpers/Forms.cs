@@ -104,7 +104,8 @@ namespace EDGE.CustomForms.Helpers
         public static void SetupLogoPictureBox(Format format, PictureBox pictureBox)
         {
             // Load company logo
-            string[] fl = Directory.GetFiles(Path.Combine(Path.Combine(Path.GetDirectoryName(format.FormatFileName), "Plugins"), "Forms"), "logo.*");
+            string logoFolder = Path.Combine(Path.Combine(Path.GetDirectoryName(format.FormatFileName), "Plugins"), "Forms");
+            string[] fl = Directory.Exists(logoFolder) ? Directory.GetFiles(logoFolder, "logo.*") : new string[0];
             if (fl.Length > 0)
                 pictureBox.ImageLocation = fl[0];
         }
@@ -146,9 +147,8 @@ namespace EDGE.CustomForms.Helpers
                 if (searchParam == 1)
                 {
                     // this is a copy of how it is done in the figure out location open override
-                    string searchText = string.Format("{0} = '{1}'", columnSysLocCode, locationRow.Row[columnSysLocCode].ToString());
-                    // The code is inserted without escaping quotes, so a code holding an
-                    // apostrophe makes the filter expression invalid.
+                    string searchText = string.Format("{0} = '{1}'", columnSysLocCode, locationRow.Row[columnSysLocCode].ToString().Replace("'", "''"));
+                    // Quotes in the code are doubled so the filter expression stays valid.
                     if (((DataSet)format.Edd).Tables[tableName].Select(searchText).Count() == 0)
                     {
                         foundRow = locationRow.Row;
@@ -289,8 +289,8 @@ namespace EDGE.CustomForms.Helpers
 
             foreach (DataRowView locationRow in locationsView)
             {
-                // The code is inserted without escaping, so codes with quotes break the filter.
-                string searchText = string.Format("{0} = '{1}'", columnSysLocCode, locationRow.Row[columnSysLocCode].ToString());
+                // Quotes in the code are doubled so the filter expression stays valid.
+                string searchText = string.Format("{0} = '{1}'", columnSysLocCode, locationRow.Row[columnSysLocCode].ToString().Replace("'", "''"));
 
                 // A location counts as available only when no row in the target table has its
                 // code.
@@ -307,7 +307,7 @@ namespace EDGE.CustomForms.Helpers
 
             foreach (DataRow locationRow in locations)
             {
-                string searchText = string.Format("{0} = '{1}'", columnSysLocCode, locationRow[columnSysLocCode].ToString());
+                string searchText = string.Format("{0} = '{1}'", columnSysLocCode, locationRow[columnSysLocCode].ToString().Replace("'", "''"));
 
                 if (((DataSet)format.Edd).Tables[tableName].Select(searchText).Count() == 0)
                     availableLocations.Add(locationRow);
@@ -340,7 +340,7 @@ namespace EDGE.CustomForms.Helpers
                     if (sysLocCodeFilter.Length > 0)
                         sysLocCodeFilter.Append(" or ");
 
-                    sysLocCodeFilter.Append(string.Format("{0} = '{1}'", COLUMN_SYS_LOC_CODE, sysLocCode));
+                    sysLocCodeFilter.Append(string.Format("{0} = '{1}'", COLUMN_SYS_LOC_CODE, sysLocCode.Replace("'", "''")));
                 }
 
                 // The selected codes are joined with OR and ANDed onto the comment filter, so both
