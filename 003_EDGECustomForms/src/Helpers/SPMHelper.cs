@@ -108,8 +108,8 @@ namespace EDGE.CustomForms.Helpers
                 _fieldRow = dataRow;
                 
                 // add the event handler to the service request or work task
-                if(!_eventHandler)
                 {
+                    _fieldRow.Table.ColumnChanged -= new DataColumnChangeEventHandler(Table_ColumnChanged);
                     _fieldRow.Table.ColumnChanged += new DataColumnChangeEventHandler(Table_ColumnChanged);
                     _eventHandler = true;
                 }
