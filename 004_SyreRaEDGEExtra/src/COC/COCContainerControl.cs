@@ -59,6 +59,10 @@ namespace SyreRa.EDGE.Extra.COC
         /// Set by FilterSamples only when it is given a single sample code.
         /// </summary>
         private string _lastSampleID = string.Empty;
+        /// <summary>
+        /// Sample codes given to the last FilterSamples call. RefreshData reads it.
+        /// </summary>
+        private List<string> _filteredSampleCodes = null;
         private bool _AutoExpandControlHeightToGrid;
         private string _commentIndicator = "#";
         #endregion
@@ -1002,11 +1006,11 @@ namespace SyreRa.EDGE.Extra.COC
         /// </summary>
         public void RefreshData()
         {
-            // With the filter on, a refresh keeps only _lastSampleID. FilterSamples sets that
-            // value only when it is given exactly one code.
+            // With the filter on, a refresh keeps the codes given to the last FilterSamples call,
+            // or only _lastSampleID when FilterSamples has not been called.
             if(filterBySample)
             {
-                InitialiseData(_edpData, new List<string>() { _lastSampleID });
+                InitialiseData(_edpData, _filteredSampleCodes != null ? new List<string>(_filteredSampleCodes) : new List<string>() { _lastSampleID });
             }
             else
             {
@@ -1066,6 +1070,7 @@ namespace SyreRa.EDGE.Extra.COC
             if (filteredSysSampleCodes != null)
             {
                 AddFilter();
+                _filteredSampleCodes = new List<string>(filteredSysSampleCodes);
                 InitialiseData(_edpData, filteredSysSampleCodes);
                 if(filteredSysSampleCodes.Count == 1)
                 {
