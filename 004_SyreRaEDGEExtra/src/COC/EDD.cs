@@ -27,6 +27,8 @@ namespace SyreRa.EDGE.Extra.COC
 
         private Stack<string> _currentGroups = new Stack<string>();
         private string tableName = "TEMP";
+        private Stack<DataRow> _parentNewRows = new Stack<DataRow>();
+        private Stack<DataRow> _parentCurrentRows = new Stack<DataRow>();
 
         public override void StartWriting(string fileName)
         {
@@ -36,9 +38,18 @@ namespace SyreRa.EDGE.Extra.COC
 
         public override void StartGroup(string groupName)
         {
-            if (!_data.Tables.Contains(groupName) && _newRow != null)
+            if (_currentGroups.Count > 0)
+            {
+                // The open parent keeps its rows until it ends; the child gets its own scratch row.
+                _parentNewRows.Push(_newRow);
+                _parentCurrentRows.Push(_currentRow);
+                _newRow = null;
+            }
+
+            if (_newRow != null && tableName != groupName)
             {
                 _data.Tables[tableName].Rows.Remove(_newRow);
+                _newRow = null;
             }
 
             _currentGroups.Push(groupName);
@@ -59,8 +70,12 @@ namespace SyreRa.EDGE.Extra.COC
             {
                 DataTable newtable = new DataTable(tableName);
                 _data.Tables.Add(newtable);
-                _newRow = newtable.NewRow();
-                newtable.Rows.Add(_newRow);
+            }
+
+            if (_newRow == null)
+            {
+                _newRow = _data.Tables[tableName].NewRow();
+                _data.Tables[tableName].Rows.Add(_newRow);
             }
 
             _currentRow = _data.Tables[tableName].NewRow();
@@ -86,6 +101,14 @@ namespace SyreRa.EDGE.Extra.COC
             _currentGroups.Pop();
             // This ItemArray copy needs both rows to have the same columns.
             _currentRow.ItemArray = _newRow.ItemArray;
+
+            if (_currentGroups.Count > 0)
+            {
+                _data.Tables[tableName].Rows.Remove(_newRow);
+                tableName = _currentGroups.Peek();
+                _newRow = _parentNewRows.Pop();
+                _currentRow = _parentCurrentRows.Pop();
+            }
         }
 
         public override void EndWriting()
