@@ -84,7 +84,7 @@ namespace SyreRa.EDGE.Extra.COC
                         }
                     }
 
-                    string filter = string.Format(writerFormat.Filter, rs.ToArray());
+                    string filter = string.Format(writerFormat.Filter, rs.Select(v => v.Replace("'", "''")).ToArray());
                     rows = table.Select(filter);
                 }
                 else
