@@ -61,7 +61,7 @@ namespace SyreRa.EDGE.Extra.COC
 
         public string removeXmlChar(string textCell)
         {
-            string pattern = @"[^\x09\x0A\x0D\x20-\uD7FF\uE000-\uFFFD\u10000-\u10FFFF]";
+            string pattern = @"[^\x09\x0A\x0D\x20-\uD7FF\uD800-\uDFFF\uE000-\uFFFD]|[\uD800-\uDBFF](?![\uDC00-\uDFFF])|(?<![\uD800-\uDBFF])[\uDC00-\uDFFF]";
             string rs = string.Empty;
             if (textCell == null || textCell == string.Empty)
             {
