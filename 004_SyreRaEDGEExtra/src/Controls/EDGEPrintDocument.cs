@@ -123,8 +123,8 @@ namespace SyreRa.EDGE.Extra.Controls
                 double width = destinationBounds.Width;
                 int offset = 0;
 
-                // Single page: scale to fit the margin height, then optionally by width. Because
-                // of operator precedence ShrinkOnly always applies the width step, while
+                // Single page: scale to fit the margin height, then optionally by width. ShrinkOnly
+                // applies the width step only when the scaled width still exceeds the margin, while
                 // ShrinkStretch applies it only when the control is wider than the margin.
                 if (VerticalPresentationValue == VerticalPresentation.SinglePage && destinationBounds.Height > eventArgs.MarginBounds.Height )
                 {
@@ -132,7 +132,7 @@ namespace SyreRa.EDGE.Extra.Controls
                     height *= ratio;
                     width *= ratio;
 
-                    if (destinationBounds.Width > eventArgs.MarginBounds.Width && HorazontalPresentationValue == HorazontalPresentation.ShrinkStretch || HorazontalPresentationValue == HorazontalPresentation.ShrinkOnly)
+                    if (destinationBounds.Width > eventArgs.MarginBounds.Width && HorazontalPresentationValue == HorazontalPresentation.ShrinkStretch || width > eventArgs.MarginBounds.Width && HorazontalPresentationValue == HorazontalPresentation.ShrinkOnly)
                     {
                         ratio = eventArgs.MarginBounds.Width / width;
                         height *= ratio;
@@ -169,7 +169,7 @@ namespace SyreRa.EDGE.Extra.Controls
                             eventArgs.HasMorePages = true;
                         }
 
-                        if (!PageBreakOnControl)
+                        if (!PageBreakOnControl && eventArgs.HasMorePages)
                         {
                             // Scans upward from the proposed break for a row that crosses no child
                             // control. Ignored panels, group boxes and listed controls count as
