@@ -256,7 +256,7 @@ namespace EDGE.Plugins.Devices.ComCommunication
                 Format format = Main.GetInstance().GetFormat();
 
                 //Set the location, 'location' in EDGE is treated as file/test in mapping.
-                DataMapping locationMap = DataMappingList.FirstOrDefault(x => x.ColumnName.Equals(format.LocationColKey));
+                DataMapping locationMap = DataMappingList.FirstOrDefault(x => format != null && x.ColumnName.Equals(format.LocationColKey));
 
                 if (locationMap.ColumnName != null && locationMap.Position > 0 && locationMap.Position <= scans.Count())
                 {
