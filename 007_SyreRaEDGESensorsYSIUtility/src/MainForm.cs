@@ -288,6 +288,12 @@ namespace SyreRa.EDGE.Sensors.YSI.Utility
 
         protected override void Dispose(bool disposing)
         {
+            if (disposing)
+            {
+                FDCS_CLIENT.YSIInterface.SensorDataEvent -=
+                    new FDCS_CLIENT.YSIInterface.SensorDataEventHandler(
+                    this.SensorDataEvent);
+            }
             if (disposing && (components != null))
             {
                 components.Dispose();
