@@ -312,6 +312,8 @@ namespace EDGE_Configuration.Forms
             if (MessageBox.Show(My.Resources.msg_SaveBeforeMergingEnumFile, My.Resources.Title_Save, MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
                SaveConfig();
+               if (_saveRequired)
+                  return;
             }
          }
           // Setting DialogResult closes the form when the merge succeeds.
@@ -334,6 +336,8 @@ namespace EDGE_Configuration.Forms
             if (MessageBox.Show(My.Resources.msg_SaveBeforeOverwriteConfig, My.Resources.Title_Save, MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
                SaveConfig();
+               if (_saveRequired)
+                  return;
             }
          }
          isMigrate = initializeConfigMerge(null);
@@ -351,6 +355,8 @@ namespace EDGE_Configuration.Forms
             if (MessageBox.Show(My.Resources.msg_SaveDataBeforeMigratingData, My.Resources.Title_Save, MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
                SaveConfig();
+               if (_saveRequired)
+                  return;
             }
          }
          migrateSettingsAndFormat();
