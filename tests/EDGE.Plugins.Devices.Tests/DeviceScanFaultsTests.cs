@@ -1,6 +1,8 @@
 extern alias Barcode;
+using System.Linq;
 using System.Reflection;
 using NUnit.Framework;
+using SyreRa.EDGE.Forms;
 using BarcodeManager = Barcode::EDGE.Plugins.Devices.ComCommunication.CommManager;
 using ReadingType = Barcode::EDGE.Plugins.Devices.ComCommunication.CommManager.ScannedReadingType;
 
@@ -22,6 +24,19 @@ namespace EDGE.Plugins.Devices.Tests
 
             WaitFor(() => BarLines.Length == 2);
             Assert.That(Values, Is.EqualTo(",,15.75,"));
+        }
+
+        [Test]
+        public void MappedScanWhileNoFormatIsOpenIsReported()
+        {
+            Main.GetInstance().SetFormat(null);
+            _barcode.ReadingTypeValue = ReadingType.multiMapping;
+            BarcodeManager.DataMappingCollection.Parse("Readings|sys_loc_code|1|False,Readings|value|2|False", out var maps);
+            _barcode.DataMappingList = maps;
+            ScanBarcode("L2|42");
+
+            WaitFor(() => BarLines.Contains("Barcode Scanner: No location selected"));
+            Assert.That(Values, Is.EqualTo(",,,"));
         }
 
         /// <summary>
