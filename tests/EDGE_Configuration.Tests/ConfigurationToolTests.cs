@@ -282,6 +282,26 @@ namespace EDGE_Configuration.Tests
             Assert.AreEqual(FormatFolder.Config, File.ReadAllText(FilePath("TestFmt_Config.xml.old")));
         }
 
+        [Test]
+        public void Job6_MigrationOnAFreshInstallationWithoutSettingsCopiesTheOldSettings()
+        {
+            string old = FilePath("old"), host = FilePath("EDGE");
+            Directory.CreateDirectory(old);
+            File.WriteAllText(Path.Combine(old, "settings.xml"), "<settings version=\"6.2\"><SyreRa.EDGE.Forms.Main><Node id=\"TestFmt|FormatTabOrder\" value=\"Field Samples|TabB\" /></SyreRa.EDGE.Forms.Main></settings>");
+            Directory.CreateDirectory(host);
+            foreach (string file in Directory.GetFiles(TestContext.CurrentContext.TestDirectory).Where(f => f.EndsWith(".dll") || f.EndsWith(".exe")))
+                File.Copy(file, Path.Combine(host, Path.GetFileName(file)));
+            AppDomain domain = AppDomain.CreateDomain("EDGE.exe", null, new AppDomainSetup { ApplicationBase = host });
+            domain.SetData("old", old);
+            domain.DoCallBack(MigrateFromToolsMenu);
+            domain.ExecuteAssembly(Path.Combine(host, "EDGE.exe"), new[] { _schema });
+            AppDomain.Unload(domain);
+
+            XDocument settings = XDocument.Load(Path.Combine(host, "settings.xml"));
+            Assert.AreEqual("6.5", (string)settings.Root.Attribute("version"));
+            Assert.AreEqual("TabFieldSamples|TabB", (string)settings.Root.Element("SyreRa.EDGE.Forms.Main").Element("Node").Attribute("value"));
+        }
+
         // In the host's domain: picks Tools > Migrate Settings and Format..., chooses the old installation in the folder
         // dialog, answers Yes to the questions, keeps the messages and closes the host.
         private static void MigrateFromToolsMenu()
