@@ -97,7 +97,7 @@ namespace SyreRa.EDGE.Sensors.YSI.Utility.Tests
         {
             if (_form != null && !_form.IsDisposed) _form.Close();
             if (_form != null) _form.Dispose();
-            // MainForm never unsubscribes from the static event; a closed form must not get the next test's readings.
+            // The static event is cleared, so no form of this test gets the next test's readings.
             typeof(YSIInterface).GetField("SensorDataEvent", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, null);
             MessageBoxHelper.Answer = null;
         }
