@@ -346,7 +346,7 @@ namespace SyreRa.EDGE.Extra.COC
                         // matches.
                         if (!sampleContainerRow.IsNull("container_code") && _containerReferenceTable != null)
                         {
-                            DataRow[] referenceContainerTableRows = _containerReferenceTable.Select("container_code = '" + sampleContainerRow["container_code"] + "'");
+                            DataRow[] referenceContainerTableRows = _containerReferenceTable.Select("container_code = '" + sampleContainerRow["container_code"].ToString().Replace("'", "''") + "'");
                             if (referenceContainerTableRows.Length > 0)
                             {
                                 if (string.IsNullOrEmpty(newContainerRow["container_description"].ToString()))
@@ -553,7 +553,7 @@ namespace SyreRa.EDGE.Extra.COC
                 DataRow[] referenceContainerTableRows = new DataRow[0];//Declared here so it's accessible in all cases
                 if (_containerReferenceTable != null)
                 {
-                    referenceContainerTableRows = _containerReferenceTable.Select("container_code = '" + cellValue + "'");
+                    referenceContainerTableRows = _containerReferenceTable.Select("container_code = '" + cellValue.Replace("'", "''") + "'");
                 }
                 if ((RowType)e.Cell.Row.Cells["row_type"].Value == RowType.NewContainer)//some grid operations were taking long so you want to make sure you're doing it only when needed...
                 {
