@@ -82,6 +82,39 @@ namespace SyreRa.EDGE.Extra.Tests
 		}
 
 		[Test]
+		public void WriteCocWhoseSampleCodeHasAQuote()
+		{
+			var efd = new EddFormatDefinition();
+			AddTable(efd.package, "rt_company", "company_code", "LAB1");
+			AddTable(efd, "Task_v1", "task_code", "T1");
+			AddTable(efd, "COC_v1", "chain_of_custody,lab_code", "COC1,LAB1");
+			AddTable(efd, "SampleCOCSPM_v1", "chain_of_custody,sys_sample_code,method_analyte_group_code", "COC1,MW-1'D,MAG1");
+			AddTable(efd, "FieldSample_v1", "sys_sample_code,task_code", "MW-1'D,T1");
+			AddTable(efd, "ContractMagSPM_Bottles", "sys_sample_code,method_analyte_group_code,container_code", "MW-1'D,MAG1,250HDPE");
+			string file = Path.GetTempFileName();
+			Assert.IsTrue(new EDDXMLWriter().Write(efd, EDDWriterConfiguration.GetDefaultXMLCOCFormat(efd, "COC1"), file));
+			string xml = File.ReadAllText(file);
+			File.Delete(file);
+
+			StringAssert.Contains("<Sample><sys_sample_code>MW-1'D</sys_sample_code><Analysis_Suite><name>MAG1</name><Containers><Container><container_code>250HDPE</container_code></Container></Containers></Analysis_Suite>", xml);
+		}
+
+		[Test]
+		public void WriteCocAsExcelTablesKeepsEachGroupsRow()
+		{
+			var efd = CocEdd();
+			string file = Path.GetTempFileName() + ".xlsx";
+			Assert.IsTrue(new EDDExcelTableWriter().Write(efd, EDDWriterConfiguration.GetDefaultXMLCOCFormat(efd, "COC1"), file));
+
+			using (var workbook = new XLWorkbook(file))
+			{
+				Assert.AreEqual("Client:client_code|facility_code|facility_name/CLI9|F1|Fac\nTask:task_code|client/T1|C\nSample:sys_sample_code|medium/S1|WATER\nContainer:container_code|nb_of_containers/250HDPE|2/40VOA|3",
+					string.Join("\n", new[] { "Client", "Task", "Sample", "Container" }.Select(n => n + ":" + string.Join("/", workbook.Worksheet(n).RangeUsed().Rows().Select(r => string.Join("|", r.Cells().Select(c => c.GetString())))))));
+			}
+			File.Delete(file);
+		}
+
+		[Test]
 		public void WriteBoringLogTablesTakeEachPointsComponents()
 		{
 			var efd = new EddFormatDefinition();
