@@ -247,7 +247,7 @@ namespace EDGE.CustomForms.Controls
       if(_edgeFormat != null && _edgeFormat.Edd != null && _edgeFormat.Edd.Tables.Contains("SampleSPM_v1") && _edgeFormat.Edd.Tables.Contains("ResultsSPM_v1")
         && _edgeFormat.Edd.Tables.Contains("ContractSPM_v1") && _edgeFormat.Edd.Tables.Contains("ContractMagSPM_v1"))
       {
-        DataRow[] sampleRows = _edgeFormat.Edd.Tables["SampleSPM_v1"].Select(string.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", locationCode, sampleCode));
+        DataRow[] sampleRows = _edgeFormat.Edd.Tables["SampleSPM_v1"].Select(string.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", locationCode.Replace("'", "''"), sampleCode));
         if(sampleRows.Length > 0)
         {
           string sampleId = sampleRows[0]["sample_id"].ToString();

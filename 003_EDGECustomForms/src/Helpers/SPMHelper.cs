@@ -70,7 +70,7 @@ namespace EDGE.CustomForms.Helpers
             List<String> sampleList = new List<string>();
 
             // get the regular samples
-            DataRow[] sampleRows = ((DataSet)edgeFormat.Edd).Tables["FieldSample_v1"].Select(String.Format("[{0}] = '{1}'", locationColumn, locationCode));
+            DataRow[] sampleRows = ((DataSet)edgeFormat.Edd).Tables["FieldSample_v1"].Select(String.Format("[{0}] = '{1}'", locationColumn, (locationCode ?? string.Empty).Replace("'", "''")));
             foreach (DataRow row in sampleRows)
             {
                 retList.Add(new SampleRow(row, false));
@@ -78,7 +78,7 @@ namespace EDGE.CustomForms.Helpers
             }
 
             // get the spm samples
-            DataRow[] spmRows = ((DataSet)edgeFormat.Edd).Tables[SPM_SAMPLE_TABLE].Select(String.Format("[{0}] = '{1}'", locationColumn, locationCode));
+            DataRow[] spmRows = ((DataSet)edgeFormat.Edd).Tables[SPM_SAMPLE_TABLE].Select(String.Format("[{0}] = '{1}'", locationColumn, (locationCode ?? string.Empty).Replace("'", "''")));
             foreach (DataRow row in spmRows)
             {
                 if (!sampleList.Contains(row["sys_sample_code"].ToString().ToUpper()))
