@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.Data;
+using System.Linq;
 using EDGE.CustomForms.Controls;
 using Infragistics.Win.UltraWinToolbars;
 using NUnit.Framework;
@@ -51,6 +52,29 @@ namespace EDGE.CustomForms.Tests
             Assert.IsFalse(shownAfterClearing);
             Assert.IsTrue(proxy.IsVisibleResultColumn("FIELD_PARAMS", "cas_rn", "PH"));
             Assert.IsFalse(proxy.IsVisibleResultColumn("FIELD_PARAMS", "cas_rn", "COLOR"));
+        }
+
+        [Test]
+        public void AnalyteMenuSetUpAgainOnAFormatReopenKeepsItsGroupsAndOneShortcut()
+        {
+            DataTable groups = Format.Rvf.Tables["rt_mth_anl_group"];
+            groups.Clear();
+            groups.Rows.Add("FIELD_PARAMS", "field");
+            DataTableProxyMulti proxy = new DataTableProxyMulti { TableNameMaster = "FieldSample_v1", TableNameDetail = "FieldResults_v1", EddField_FieldParameter = "cas_rn" };
+            proxy.Handler_AfterFormatOpened(this, new EventArgsFormat { Format = Format });
+            UltraToolbarsManager toolbars = new UltraToolbarsManager();
+            PopupMenuTool menu = new PopupMenuTool("Menu.MAG");
+            toolbars.Tools.Add(menu);
+            UltraToolbar toolbar = new UltraToolbar("Results");
+            toolbars.Toolbars.AddRange(new[] { toolbar });
+
+            for (int open = 0; open < 2; open++)
+            {
+                new AnalyteMagToolManager("cas_rn", "Menu.MAG", null, proxy).SetupAnalyteMagMenu("rt_mth_anl_group", "rt_mth_anl_group_member", Format, toolbars, toolbar, () => new List<string> { "FIELD_PARAMS" });
+            }
+
+            Assert.That(menu.Tools.Select(t => t.Key), Does.Contain("Menu.MAG└FIELD_PARAMS"));
+            Assert.AreEqual(1, toolbar.Tools.Count(t => t.Key == "shortcut_FIELD_PARAMS"));
         }
     }
 }

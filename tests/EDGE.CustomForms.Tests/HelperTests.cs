@@ -53,6 +53,21 @@ namespace EDGE.CustomForms.Tests
         }
 
         [Test]
+        public void FindLocationsToCreateTakesAFreeLocationWhoseCodeHasAnApostrophe()
+        {
+            AddRow("Location_v1", "sys_loc_code", "O'NEIL-1");
+            AddRow("Location_v1", "sys_loc_code", "O'NEIL-2");
+            AddRow("FieldSample_v1", "sys_loc_code", "O'NEIL-1", "sys_sample_code", "S-1");
+            ucLocationChooserList chooser = new ucLocationChooserList();
+            chooser.SetLocations(Format.Edd.Tables["Location_v1"].Select(), "sys_loc_code");
+            chooser.SelectLocation("O'NEIL-2");
+
+            List<DataRow> rows = Helpers.Forms.FindLocationsToCreate(null, Format, chooser, "Location_v1", "sys_loc_code", "FieldSample_v1");
+
+            CollectionAssert.AreEqual(new[] { "O'NEIL-2" }, rows.Select(r => r["sys_loc_code"]));
+        }
+
+        [Test]
         public void OptionsAreReadBackAfterTheFormIsRecreated()
         {
             FormOptions options = new FormOptions(typeof(HelperTests), "EDGE");
