@@ -163,7 +163,7 @@ namespace EDGE.CustomForms.Forms
             if (selectedTab.Equals(this))
             {
                 this.tabSelected = true;
-                if (this._edgeFormat != null)
+                if (this._edgeFormat != null && this._edgeFormat.Config != null)
                 {
                     this._titleLabel.Text = this._edgeFormat.Config.GetFormTitleCaption(this.Name);
                 }

@@ -182,7 +182,7 @@ namespace EDGE.CustomForms.Forms
             {
                 tabSelected = true;
 
-                if (_edgeFormat != null)
+                if (_edgeFormat != null && _edgeFormat.Config != null)
                 {
                     label1.Text = _edgeFormat.Config.GetFormTitleCaption(this.Name);
                 }
