@@ -199,6 +199,23 @@ namespace EDGE.CustomForms.Tests
         }
 
         [Test]
+        public void FieldSampleFormExportsEachSampleOfALocationWithItsOwnPurgeRow()
+        {
+            AddToEdd(@"<FieldSample_v1><sys_loc_code>MW-1</sys_loc_code><sys_sample_code>S3</sys_sample_code><EDGE_rowID>R3</EDGE_rowID></FieldSample_v1>
+  <WaterLevel_Purge><sys_loc_code>MW-1</sys_loc_code><sys_sample_code>S1</sys_sample_code><water_level_depth>10</water_level_depth></WaterLevel_Purge>
+  <WaterLevel_Purge><sys_loc_code>MW-1</sys_loc_code><sys_sample_code>S3</sys_sample_code><water_level_depth>20</water_level_depth></WaterLevel_Purge>");
+            SetOption(typeof(FieldSampleForm), "WATER_LEVEL", "WaterLevel_Purge|Water Level|water_level_depth¬water_level_depth");
+            Open();
+            FieldSampleForm form = Show<FieldSampleForm>("FieldSampleForm", "MW-1");
+            int exported = _main.GetLiteManager().GetExport().Count;
+
+            Answer(() => Click(form, "ultraToolbarsManager1", "edef.export"), DialogResult.OK);
+
+            CollectionAssert.AreEquivalent(new[] { "10", "20" }, _main.GetLiteManager().GetExport().Skip(exported)
+                .Select(f => f.GetGroups().Single(g => g.Name == "WATER_LEVEL").GetFields().Single(x => x.Name == "water_level_depth").GetValue().ToString()));
+        }
+
+        [Test]
         public void FieldSampleFormListsTheContainersOfTheSelectedSample()
         {
             AddToEdd(COC);
@@ -281,6 +298,21 @@ namespace EDGE.CustomForms.Tests
 
             CollectionAssert.AreEqual(new[] { "CASING_COND", "PURGE_CHECK" }, category);
             CollectionAssert.AreEqual(new[] { "CASING_COND" }, sections.Controls.OfType<ActivityControl>().Select(a => a.Activity));
+        }
+
+        [Test]
+        public void ActivityFormPagesToTheEarlierRecordAfterAHeaderEdit()
+        {
+            AddToEdd(@"<LocationParameter_v1><sys_loc_code>MW-1</sys_loc_code><activity_type>CASING_COND</activity_type><parameter_code>CASING_COND</parameter_code><measurement_date>05/01/2024 10:00:00</measurement_date><record_owner>ActivityForm</record_owner></LocationParameter_v1>
+  <LocationParameter_v1><sys_loc_code>MW-1</sys_loc_code><activity_type>CASING_COND</activity_type><parameter_code>CASING_COND</parameter_code><measurement_date>06/01/2024 10:00:00</measurement_date><record_owner>ActivityForm</record_owner></LocationParameter_v1>");
+            SetOption(typeof(ActivityForm), "activity_form", "CASING_COND");
+            Open();
+            ActivityForm form = Show<ActivityForm>("ActivityForm", "MW-1");
+
+            Field<DataSectionControl>(form, "_generalDataSectionControl").GetControls().Single(c => c.ProxySectionField == "measured_by").ProxyFormControl.Text = "JS";
+            Field<Infragistics.Win.Misc.UltraButton>(Field<NavigationControl>(form, "_pageNavigationControl"), "_leftUltraButton").PerformClick();
+
+            Assert.AreEqual("05/01/2024 10:00:00", Field<string>(form, "_dateQuery"));
         }
 
         [Test]
