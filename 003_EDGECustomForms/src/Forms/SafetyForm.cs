@@ -272,7 +272,7 @@ namespace EDGE.CustomForms.Forms
             {
                 //Tab selected
                 _tabSelected = true;
-                if (dmFormat != null)
+                if (dmFormat != null && dmFormat.Config != null)
                 {
                     label1.Text = dmFormat.Config.GetFormTitleCaption(this.Name);
                 }
