@@ -363,7 +363,10 @@ namespace EDGE.CustomForms.Forms
                     RefreshFonts(FontSize);
                     break;
                 case "fonts_size_decrease":
-                    FontSize--;
+                    if (FontSize > 1)
+                    {
+                        FontSize--;
+                    }
                     RefreshFonts(FontSize);
                     break;
                 case "task_general_edit":

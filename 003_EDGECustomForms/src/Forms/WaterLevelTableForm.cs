@@ -413,7 +413,10 @@ namespace EDGE.CustomForms.Forms
 
                 case "fonts_size_decrease":
                     ////Increase/Decrease Font
-                    FontSize--;
+                    if (FontSize > 1)
+                    {
+                        FontSize--;
+                    }
                     RefreshFonts(FontSize);
                     break;
 
