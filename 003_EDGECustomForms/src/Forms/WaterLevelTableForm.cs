@@ -1066,7 +1066,7 @@ namespace EDGE.CustomForms.Forms
                     }
                     else if ((sender is UltraDateTimeEditor))
                     {
-                        value = (sender as UltraDateTimeEditor).Value.ToString();
+                        value = Convert.ToString((sender as UltraDateTimeEditor).Value);
                     }
 
                     if (!value.EndsWith(" "))
@@ -1075,7 +1075,7 @@ namespace EDGE.CustomForms.Forms
                         {
                             if (dr != _waterLevelRow.Row)
                             {
-                                dr[proxyControl.ProxySectionField] = value;
+                                dr[proxyControl.ProxySectionField] = (value.Length == 0 && sender is UltraDateTimeEditor) ? (object)DBNull.Value : value;
                             }
                         }
                     }
