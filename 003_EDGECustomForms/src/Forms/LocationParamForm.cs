@@ -194,7 +194,7 @@ namespace EDGE.CustomForms.Forms
                         if (locParamRow != null)
                         {
                             UpdateForm(locationRow, locParamRow);
-                            string auditFormName = _edgeFormat.Config.GetTabCaption(Name);
+                            string auditFormName = _edgeFormat.Config != null ? _edgeFormat.Config.GetTabCaption(Name) : Name;
 
                             // The document name is tab caption, location code and measurement
                             // date.

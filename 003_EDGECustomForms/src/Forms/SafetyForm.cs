@@ -138,7 +138,7 @@ namespace EDGE.CustomForms.Forms
                     _currentSafetyRow = dr;
                     SetTaskRow(_currentSafetyRow);
                     UpdateSections();                   
-                    String captionTitle = dmFormat.Config.GetTabCaption(this.Name);
+                    String captionTitle = dmFormat.Config != null ? dmFormat.Config.GetTabCaption(this.Name) : this.Name;
                     // Builds a name from caption, task code and running number, for example
                     // "Safety_T100_0". The counter advances only for non-comment rows, even when
                     // no stream comes back.

@@ -1119,7 +1119,7 @@ namespace EDGE.CustomForms.Forms
 				
 				//build onscreen tag
 				string locCode = locationRow[locationColKey].ToString();
-				string locType = _edgeFormat.Config.GetTabCaption(this.Name);
+				string locType = _edgeFormat.Config != null ? _edgeFormat.Config.GetTabCaption(this.Name) : this.Name;
 				// For example, caption "Sample Form", location MW-01 and sample S-001 give "Sample
 				// Form_MW-01_S-001".
 				string tag = string.Format("{0}_{1}_{2}", locType, locCode, s.Row[COLUMN_SYS_SAMPLE_CODE].ToString());

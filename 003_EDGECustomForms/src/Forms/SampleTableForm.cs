@@ -279,7 +279,7 @@ namespace EDGE.CustomForms.Forms
                     ac.Expanded = true;
                 }
                 string locationId = locationRow[locationIdColKey].ToString();
-                string tabTitle = this._edgeFormat.Config.GetTabCaption(this.Name);
+                string tabTitle = this._edgeFormat.Config != null ? this._edgeFormat.Config.GetTabCaption(this.Name) : this.Name;
                 // The print name is "<tab caption>_<location id>", for example "Samples_LOC1".
                 string printName = string.Format("{0}_{1}", tabTitle, locationId);
                 var tagMemoryStream = SyreRa.EDGE.Extra.Controls.EDGEPrintDocument.GenerateStream(this._edgePrintDocument, SyreRa.EDGE.OptionsEdge.GetInstance().EdpDefaultImageType, printName);

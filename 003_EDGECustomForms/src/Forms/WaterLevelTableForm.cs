@@ -329,7 +329,7 @@ namespace EDGE.CustomForms.Forms
                 }
 
                 string sys_loc_code = locationRow[locationKey].ToString();
-                string tabCaption = _edgeFormat.Config.GetTabCaption(this.Name);
+                string tabCaption = _edgeFormat.Config != null ? _edgeFormat.Config.GetTabCaption(this.Name) : this.Name;
                 string fileName = string.Format("{0}_{1}", tabCaption, sys_loc_code);
 
                 TagMemoryStream tms = EDGEPrintDocument.GenerateStream(_edgePrintDocument, SyreRa.EDGE.OptionsEdge.GetInstance().EdpDefaultImageType, fileName);
