@@ -123,6 +123,22 @@ namespace EDGE.CustomForms.Tests
         }
 
         [Test]
+        public void SampleTable_HeaderEditsReachEveryRowAfterTheHeaderDateIsCleared()
+        {
+            SampleTableForm form = Show<SampleTableForm>();
+            Main.GetLocationChooser().FilterBySelection = true;
+            SelectLocations("MW-1", "MW-2");
+            Main.GetTaskChooser().SelectTask("T1");
+            Answer<EDGE.CustomForms.Forms.Dialogs.MessageDialog>(d => ((Button)d.Controls.Find("All", true)[0]).PerformClick());
+            Click(form, "New");
+            DataSectionControlAutoSize header = Field<DataSectionControlAutoSize>(form, "_sampleDataSectionControlAutoSize");
+            header.GetControls().Single(p => p.ProxySectionField == "sample_date").ProxyFormControl.Text = "";
+            header.GetControls().Single(p => p.ProxySectionField == "sampler").ProxyFormControl.Text = "JD";
+
+            Assert.That(Rows("FieldSample_MultiLocation", "sample_date IS NULL AND sampler = 'JD'").Length, Is.EqualTo(2));
+        }
+
+        [Test]
         public void SlugTest_NewTestForTheLocation_ReadingsTakeTheHeaderOnSave()
         {
             SlugTestForm form = Show<SlugTestForm>();
