@@ -1,4 +1,4 @@
-// Namespaces FieldSampleForm.3.cs imports and takes no type from.
+// Namespaces FieldSampleForm.Updates.cs imports and takes no type from.
 namespace EDGE.CustomForms.Models.Enums
 {
     internal static partial class NamespaceMarker
