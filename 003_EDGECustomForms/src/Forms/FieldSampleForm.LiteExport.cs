@@ -835,15 +835,15 @@ namespace EDGE.CustomForms.Forms
                         string volume_unit = e.Row[COLUMN_VOL_UNIT].ToString();
                         if (!String.IsNullOrEmpty(volume_unit))
                         {
-                            string caspar_nr = EDDHelper.GetRemapInternal("edge_alert_purge", "cas_rn", "VOL_PURGE", _edgeFormat.Rvf);
-                            if (!String.IsNullOrEmpty(caspar_nr))
+                            string casRn = EDDHelper.GetRemapInternal("edge_alert_purge", "cas_rn", "VOL_PURGE", _edgeFormat.Rvf);
+                            if (!String.IsNullOrEmpty(casRn))
                             {
-                                _fieldResultsControl1.Proxy.SetRowUnit(caspar_nr, string.Empty, string.Empty, volume_unit);
-                                _fieldResultsControl2.Proxy.SetRowUnit(caspar_nr, string.Empty, string.Empty, volume_unit);
+                                _fieldResultsControl1.Proxy.SetRowUnit(casRn, string.Empty, string.Empty, volume_unit);
+                                _fieldResultsControl2.Proxy.SetRowUnit(casRn, string.Empty, string.Empty, volume_unit);
                             }
 
-                            caspar_nr = EDDHelper.GetRemapInternal("edge_alert_purge", "cas_rn", "FLOW_RATE", _edgeFormat.Rvf);
-                            if (!String.IsNullOrEmpty(caspar_nr))
+                            casRn = EDDHelper.GetRemapInternal("edge_alert_purge", "cas_rn", "FLOW_RATE", _edgeFormat.Rvf);
+                            if (!String.IsNullOrEmpty(casRn))
                             {
                                 // Flow rate units use milliliters when the volume is in liters.
                                 // For example, "L" becomes "mL" and then "mL/min", or "mL" plus
@@ -867,8 +867,8 @@ namespace EDGE.CustomForms.Forms
                                     volume_unit = volume_unit + "/min";
                                 }
                               
-                                _fieldResultsControl1.Proxy.SetRowUnit(caspar_nr, string.Empty, string.Empty, volume_unit); //cas_rn
-                                _fieldResultsControl2.Proxy.SetRowUnit(caspar_nr, string.Empty, string.Empty, volume_unit); //cas_rn
+                                _fieldResultsControl1.Proxy.SetRowUnit(casRn, string.Empty, string.Empty, volume_unit); //cas_rn
+                                _fieldResultsControl2.Proxy.SetRowUnit(casRn, string.Empty, string.Empty, volume_unit); //cas_rn
                             }
                         }
                     }
