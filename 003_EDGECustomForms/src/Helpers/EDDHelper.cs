@@ -17,7 +17,7 @@ namespace EDGE.CustomForms.Helpers
         /// </summary>
         public static DataRow CreateEDDRow(Format format, string table, bool addToTable = false)
         {
-            DataRow row = ((DataSet)format.Edd).Tables[table].NewRow();
+            DataRow row = format.Edd.Tables[table].NewRow();
             SetEDDRowDefaults(format, table, row);
             DataRowHelper.SetRowID(ref row);
             if (addToTable)
