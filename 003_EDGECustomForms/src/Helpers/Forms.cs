@@ -84,7 +84,7 @@ namespace EDGE.CustomForms.Helpers
 
             selectedTask = Main.GetInstance().GetTaskChooser().GetTask();
             
-            // isSpmRow added to fix issue 27346: Creating location in SPM does not select from chooser
+            // For an SPM row the task selector is not opened, even when a task code is required.
             if (eddTaskCodeRequired && !isSpmRow && selectedTask == null)
             {
                 List<Task> taskList = Main.GetInstance().GetTaskChooser().GetTasks();
