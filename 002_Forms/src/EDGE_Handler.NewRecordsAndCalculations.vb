@@ -408,19 +408,19 @@ Partial Public Class EDGE_Handler
 
                         Dim volstr_value As Double
                         Dim elased_vol_purge As Double = 0
-                        Dim texted_detemended As String = String.Empty
+                        Dim latest_vol_purge_text As String = String.Empty
 
                         Dim elasped_value As Long
                         Dim final_duration_value As Long
 
-                        Dim texted_detemended_date As DateTime = CType(row("result_date"), Date)
+                        Dim latest_vol_purge_date As DateTime = CType(row("result_date"), Date)
 
                         Dim prev_value_pair As String() = New String() {}
                         ' The returned text is split on '|'. The first part is parsed later as a
                         ' volume and the second as a date. With fewer than two parts the indexing
                         ' throws, and the empty Catch ends the calculation.
                         prev_value_pair = GetMaxResultDateValue(vol_purge, curr_sys_loc_code, curr_sys_sample_code).ToString().Split("|"c)
-                        texted_detemended = prev_value_pair(0)
+                        latest_vol_purge_text = prev_value_pair(0)
                         second_result_date = prev_value_pair(1)
                         Dim Actionlevel_string As String = getPurgeActionlevel(curr_sys_loc_code, primaryorsecondary).ToString().Trim()
                         Dim Actionlevel1 As String = GetCachedActionLevel(Actionlevel_string, flow_rate, Efd.package)
@@ -463,8 +463,8 @@ Partial Public Class EDGE_Handler
                         prev_result_value_str = GetprevResultValueAH(vol_purge, curr_sys_loc_code, curr_sys_sample_code, curr_fraction, curr_date)
                         volstr = e.Row.Item("result_value").ToString()
 
-                        If (DateTime.TryParse(second_result_date, texted_detemended_date)) Then
-                            elasped_value = DateDiff(DateInterval.Second, curr_pure_date, texted_detemended_date)
+                        If (DateTime.TryParse(second_result_date, latest_vol_purge_date)) Then
+                            elasped_value = DateDiff(DateInterval.Second, curr_pure_date, latest_vol_purge_date)
                         End If
 
                         ' Later readings are timed from the latest earlier reading for the same
@@ -511,7 +511,7 @@ Partial Public Class EDGE_Handler
                                 flowrate_value = System.Math.Round((actual_result_value - prev_result_value) / final_duration_value * 60, 3)
                             End If
 
-                            If ([Double].TryParse(texted_detemended, elased_vol_purge)) AndAlso (elasped_value > 0) Then 'if is numeric
+                            If ([Double].TryParse(latest_vol_purge_text, elased_vol_purge)) AndAlso (elasped_value > 0) Then 'if is numeric
                                 If (overall_unit.ToLower.Contains("ml")) Or (overall_unit.ToLower.Contains("mil")) Then
                                     ' This is the overall rate since the start: the volume from
                                     ' the split pair over the seconds from curr_pure_date to the
