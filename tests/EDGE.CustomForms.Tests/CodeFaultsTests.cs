@@ -12,7 +12,7 @@ using NUnit.Framework;
 
 namespace EDGE.CustomForms.Tests
 {
-    /// <summary>Issue 18: faults in the forms' own code, each tried through the host as a user would.</summary>
+    /// <summary>Faults in the forms' own code, each tried through the host as a user would.</summary>
     [TestFixture]
     public class CodeFaultsTests : FormsBHost
     {
@@ -95,7 +95,7 @@ namespace EDGE.CustomForms.Tests
         }
     }
 
-    /// <summary>Issue 18: the input dialog in a large font. A fixture of its own: a font change rebuilds the
+    /// <summary>The input dialog in a large font. A fixture of its own: a font change rebuilds the
     /// WaterLevelTableForm's sections for the rest of the fixture.</summary>
     [TestFixture]
     public class CodeFaultsLargeFontTests : FormsBHost

@@ -6,7 +6,7 @@ using NUnit.Framework;
 
 namespace EDGE.CustomForms.Tests
 {
-    /// <summary>The jobs of the custom forms that rest on the Infragistics stand-ins (issue 17).</summary>
+    /// <summary>The jobs of the custom forms that rest on the Infragistics stand-ins.</summary>
     [TestFixture]
     public class StandInFaultsTests : FormsBHost
     {

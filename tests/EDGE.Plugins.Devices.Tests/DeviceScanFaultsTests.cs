@@ -9,7 +9,7 @@ using ReadingType = Barcode::EDGE.Plugins.Devices.ComCommunication.CommManager.S
 namespace EDGE.Plugins.Devices.Tests
 {
     /// <summary>
-    /// Issue 18: a mapped scan is written without its line ending; a device that goes away while connected ends the
+    /// A mapped scan is written without its line ending; a device that goes away while connected ends the
     /// polling instead of the program.
     /// </summary>
     public partial class DeviceTests

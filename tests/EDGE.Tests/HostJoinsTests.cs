@@ -14,7 +14,7 @@ using SyreRa.EDGE.GenericForms.Forms;
 
 namespace EDGE.Tests
 {
-	/// <summary>The host's joins of issue 19: handler errors on the grid, logger import, file attach, snapshots, rows sent between tabs.</summary>
+	/// <summary>What the host does for its tabs: handler errors on the grid, logger import, file attach, snapshots, rows sent between tabs.</summary>
 	[TestFixture]
 	public class HostJoinsTests : HostFixture
 	{

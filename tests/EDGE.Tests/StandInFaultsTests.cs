@@ -16,7 +16,7 @@ using SyreRa.EDGE.Forms;
 
 namespace EDGE.Tests
 {
-	/// <summary>The jobs of the 002 tabs that rest on the host and Infragistics stand-ins (issue 17).</summary>
+	/// <summary>The jobs of the 002 tabs that rest on the host and Infragistics stand-ins.</summary>
 	[TestFixture]
 	public class StandInFaultsTests : HostFixture
 	{

@@ -18,7 +18,7 @@ using SyreRa.EDGE.Forms;
 namespace EDGE_Configuration.Tests
 {
     /// <summary>
-    /// The configuration tool's jobs that rest on the data-engine stand-in (issue 17), run as the host's tools menu does
+    /// The configuration tool's jobs that rest on the data-engine stand-in, run as the host's tools menu does
     /// on the small format with one column that takes its lookup from the reference values (edp:lookup).
     /// </summary>
     [TestFixture, Apartment(ApartmentState.STA)]

@@ -1,4 +1,4 @@
-''' <summary>The issue's jobs, one test each, on the shipped format with the handler attached as the host does.</summary>
+''' <summary>The handler's jobs, one test each, on the shipped format with the handler attached as the host does.</summary>
 <TestFixture>
 Public Class JobTests
 
