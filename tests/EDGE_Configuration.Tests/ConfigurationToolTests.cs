@@ -73,7 +73,7 @@ namespace EDGE_Configuration.Tests
         private string FilePath(string name) => Path.Combine(_dir, name);
 
         [Test]
-        public void Job1_TabSettingsAreSavedAndTheReopenedFormatShowsThem()
+        public void TabSettingsAreSavedAndTheReopenedFormatShowsThem()
         {
             Format before = Main.GetInstance().GetFormat();
             RunFromToolsMenu(f =>
@@ -97,7 +97,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job2_CustomCaptionIsSavedAndReadBack()
+        public void CustomCaptionIsSavedAndReadBack()
         {
             Run(f =>
             {
@@ -113,7 +113,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job3_ColumnSettingsAndLookupRules()
+        public void ColumnSettingsAndLookupRules()
         {
             Run(f =>
             {
@@ -154,7 +154,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job4_LocationFileSettingsOfATableAreSaved()
+        public void LocationFileSettingsOfATableAreSaved()
         {
             Run(f =>
             {
@@ -178,7 +178,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job5_EnumerationsAreEditedAndSaved()
+        public void EnumerationsAreEditedAndSaved()
         {
             Run(f =>
             {
@@ -221,7 +221,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job6_MergeEnumFileAndReplaceConfigFile()
+        public void MergeEnumFileAndReplaceConfigFile()
         {
             string other = Path.Combine(_dir, "other");
             Directory.CreateDirectory(other);
@@ -244,7 +244,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job6_MigrateAnOldInstallationFromTheToolsMenu()
+        public void MigrateAnOldInstallationFromTheToolsMenu()
         {
             string old = FilePath("old"), formats = Path.Combine(old, "Formats", "EDGE"), host = FilePath("EDGE");
             Directory.CreateDirectory(formats);
@@ -283,7 +283,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job6_MigrationOnAFreshInstallationWithoutSettingsCopiesTheOldSettings()
+        public void MigrationOnAFreshInstallationWithoutSettingsCopiesTheOldSettings()
         {
             string old = FilePath("old"), host = FilePath("EDGE");
             Directory.CreateDirectory(old);
@@ -354,7 +354,7 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
-        public void Job7_EdpExportLiveDataAndUpperCaseToggles()
+        public void EdpExportLiveDataAndUpperCaseToggles()
         {
             Run(f =>
             {
@@ -380,7 +380,7 @@ namespace EDGE_Configuration.Tests
 
         [TestCase(DialogResult.Yes, true)]
         [TestCase(DialogResult.No, false)]
-        public void Job8_CloseWithUnsavedChangesAsks(DialogResult answer, bool saved)
+        public void CloseWithUnsavedChangesAsks(DialogResult answer, bool saved)
         {
             bool ok = Run(f =>
             {

@@ -21,7 +21,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job1_FieldSamples()
+    Public Sub FieldSampleCodeAndErrors()
         Dim r() As String = Run(AddressOf FieldSamples)
         Assert.That(r(0), [Is].EqualTo("MW-1-20240115"))
         Assert.That(r(1), Does.Contain("SysLocCodeIsNull"))
@@ -47,7 +47,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job2_FieldResults()
+    Public Sub FieldResultErrorsAndAlkalinity()
         Dim r() As String = Run(AddressOf FieldResults)
         Assert.That(r(0), Does.Contain("MethodRemarkMustBeFourCharacterCodeorActualValue"))
         Assert.That(r(1), [Is].EqualTo("4"))
@@ -67,7 +67,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job3_WaterLevels()
+    Public Sub WaterLevelElevations()
         Dim r() As String = Run(AddressOf WaterLevels)
         Assert.That(r, [Is].EqualTo(New String() {"101.5", "89.25", "", ""}))
     End Sub
@@ -91,7 +91,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job4_PurgeVolumesAndStabilization()
+    Public Sub PurgeVolumesAndStabilization()
         Assert.That(Run(AddressOf Purge), [Is].EqualTo(New String() {"10", "1.63", "gal", "4.89"}))
         Dim stable() As String = Run(AddressOf Stabilization)
         Assert.That(stable(0) & stable(1), Does.Not.Contain("QUALITY_ASSURANCE_CHECK"))
@@ -111,7 +111,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job5_WellConstructionAndRedevelopment()
+    Public Sub WellConstructionAndRedevelopment()
         Assert.That(Run(AddressOf WellConstruction), [Is].EqualTo(New String() {"20.05", "15", "0", "105", "0.48", "0.19"}))
     End Sub
 
@@ -170,7 +170,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job9_FileButtonFillsTheRow()
+    Public Sub FileButtonFillsTheRow()
         Dim r() As String = Run(AddressOf AttachFile)
         Assert.That(r, [Is].EqualTo(New String() {"well log.pdf", "PDF", "True", "edp.file::" & Path.Combine(Path.GetTempPath(), "well log.pdf"), "1-"}))
     End Sub
@@ -204,7 +204,7 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job6_DeviceFileImport()
+    Public Sub DeviceFileImport()
         Assert.That(Run(AddressOf DeviceFiles), [Is].EqualTo(New String() {"4", "7.1", "6", "10.130", "5", "5.123", "Spring sampling"}))
     End Sub
 
@@ -216,13 +216,13 @@ Public Class JobTests
     End Function
 
     <Test>
-    Public Sub Job7_PreSamplingEdd()
+    Public Sub PreSamplingEdd()
         If Environment.GetEnvironmentVariable("EDGE_DB") Is Nothing Then Assert.Ignore("EDGE_DB is not set: run stubs/Database/start.sh")
         Assert.That(Run(AddressOf PreSampling), [Is].EqualTo(New String() {"T-2024-Q1_Field.FAC1.EDGE", "2,4,1,2,2,2,1", "MW-2-20240115", "101.5"}))
     End Sub
 
     <Test>
-    Public Sub Job8_ErrorMessagesAndStatuses()
+    Public Sub ErrorMessagesAndStatuses()
         Dim handler As New EDGE_Handler()
         Assert.That(handler.ErrorMessage(EddErrors.STATION_NOT_FOUND), [Is].EqualTo("Station not found."))
         Assert.That(handler.ErrorMessage(EddErrors.SysLocCodeIsNull), [Is].EqualTo(New EddCustomHandler().ErrorMessage(EddErrors.SysLocCodeIsNull)))
