@@ -14,10 +14,10 @@ runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.16.3/tool
 log=$(mktemp)
 passed=0; failed=0; rc=0
 for dll in tests/*/bin/Release/*.Tests.dll; do
-  # FormsATests opens the format in every test, and under Mono each opening is slower in a process that has opened it
-  # before: it runs in a process of its own, the rest of its project in another
+  # FieldSampleAndActivityFormsTests opens the format in every test, and under Mono each opening is slower in a process
+  # that has opened it before: it runs in a process of its own, the rest of its project in another
   wheres=("")
-  case "$dll" in *EDGE.CustomForms.Tests.dll) fixture=EDGE.CustomForms.Tests.FormsATests; wheres=("class == $fixture" "class != $fixture");; esac
+  case "$dll" in *EDGE.CustomForms.Tests.dll) fixture=EDGE.CustomForms.Tests.FieldSampleAndActivityFormsTests; wheres=("class == $fixture" "class != $fixture");; esac
   for where in "${wheres[@]}"; do
   args=(); [ -z "$where" ] || args=(--where "$where")
   # the limit ends a project that hangs; a project with no result (a crash, or the NUnit agent closing its connection

@@ -14,7 +14,7 @@ namespace EDGE.CustomForms.Tests
 {
     /// <summary>Faults in the forms' own code, each tried through the host as a user would.</summary>
     [TestFixture]
-    public class CodeFaultsTests : FormsBHost
+    public class CodeFaultsTests : HostFixture
     {
         protected override string EddRows => @"
   <Op_Check_General><EDGE_rowID>G1</EDGE_rowID><multiparameter_id>M1</multiparameter_id></Op_Check_General>
@@ -98,7 +98,7 @@ namespace EDGE.CustomForms.Tests
     /// <summary>The input dialog in a large font. A fixture of its own: a font change rebuilds the
     /// WaterLevelTableForm's sections for the rest of the fixture.</summary>
     [TestFixture]
-    public class CodeFaultsLargeFontTests : FormsBHost
+    public class CodeFaultsLargeFontTests : HostFixture
     {
         private static IEnumerable<Control> Descendants(Control control) => control.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(Descendants(c)));
 

@@ -14,7 +14,7 @@ namespace EDGE.CustomForms.Tests
 {
     /// <summary>Jobs that need the tables, columns, keys and enumerations of the format 002 ships.</summary>
     [TestFixture]
-    public class FormatFilesTests : FormsBHost
+    public class FormatFilesTests : HostFixture
     {
         protected override string EddRows => @"
   <lithology_field_geo><sys_loc_code>MW-1</sys_loc_code><Depth>0</Depth><End_Depth>4</End_Depth><material>SAND</material></lithology_field_geo>

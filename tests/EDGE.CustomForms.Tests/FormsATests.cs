@@ -21,7 +21,7 @@ namespace EDGE.CustomForms.Tests
     /// </summary>
     // Runs first: it opens the format for each test, and each opening is slower with every window the other fixtures left.
     [TestFixture, Apartment(System.Threading.ApartmentState.STA), Order(1)]
-    public class FormsATests
+    public class FieldSampleAndActivityFormsTests
     {
         private const string EDD = @"<?xml version=""1.0"" standalone=""yes""?>
 <EDGE>

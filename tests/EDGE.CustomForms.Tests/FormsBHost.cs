@@ -15,7 +15,7 @@ namespace EDGE.CustomForms.Tests
     /// The host's main window on the shipped format and an EDD the test writes, with the custom forms as its tabs.
     /// </summary>
     [Apartment(ApartmentState.STA)]
-    public abstract class FormsBHost
+    public abstract class HostFixture
     {
         protected const string EDD_START = @"<?xml version=""1.0"" standalone=""yes""?>
 <EDGE>

@@ -8,9 +8,9 @@ using NUnit.Framework;
 
 namespace EDGE.CustomForms.Tests
 {
-    /// <summary>The jobs of the second half of the custom forms, each as a tab of the host.</summary>
+    /// <summary>The jobs of the sample, reading, calibration and safety forms, each as a tab of the host.</summary>
     [TestFixture]
-    public class FormsBTests : FormsBHost
+    public class SampleAndReadingFormsTests : HostFixture
     {
         protected override string EddRows => @"
   <LocationParameter_v1><sys_loc_code>MW-1</sys_loc_code><parameter_code>PH</parameter_code><measurement_date>5/1/2024 9:00 AM</measurement_date><parameter_value>7.1</parameter_value><minutes>0</minutes></LocationParameter_v1>
@@ -33,7 +33,7 @@ namespace EDGE.CustomForms.Tests
         [TestCase(typeof(YSICalibrationForm), "YSIPreTripCalib_General", "YSIPreTripCalib_PH", "M2", 3)]
         public void Calibration_SingleRecordShows_NewRecordIsEnteredAndPaged(System.Type type, string general, string ph, string meter, int newPhRows)
         {
-            Form form = (Form)typeof(FormsBHost).GetMethod("Show", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).MakeGenericMethod(type).Invoke(this, null);
+            Form form = (Form)typeof(HostFixture).GetMethod("Show", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).MakeGenericMethod(type).Invoke(this, null);
             Control section = Find<DataSectionControl>(form, "generalSectionControl");
             DataSectionTableControl phGrid = Find<DataSectionTableControl>(form, "phSectionTableControl");
             Assert.That(Proxy(section, "multiparameter_id").Text, Is.EqualTo(meter));
@@ -56,7 +56,7 @@ namespace EDGE.CustomForms.Tests
         [TestCase(typeof(WaterLevelTableForm), "New", "WaterLevel_v1")]
         public void NewRecordWithNoTaskChosenWhereNoneIsRequired_HasAnEmptyTaskCode(System.Type type, string tool, string table)
         {
-            Form form = (Form)typeof(FormsBHost).GetMethod("Show", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).MakeGenericMethod(type).Invoke(this, null);
+            Form form = (Form)typeof(HostFixture).GetMethod("Show", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).MakeGenericMethod(type).Invoke(this, null);
             Main.GetLocationChooser().FilterBySelection = true;
             SelectLocations("MW-2");
             Click(form, tool);

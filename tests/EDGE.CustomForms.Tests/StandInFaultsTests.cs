@@ -8,7 +8,7 @@ namespace EDGE.CustomForms.Tests
 {
     /// <summary>The jobs of the custom forms that rest on the Infragistics stand-ins.</summary>
     [TestFixture]
-    public class StandInFaultsTests : FormsBHost
+    public class StandInFaultsTests : HostFixture
     {
         private static ToolStripItem MenuItem(ToolStripItemCollection items, string text) => items.Cast<ToolStripItem>().First(i => i.Text == text);
 

@@ -16,7 +16,7 @@ namespace EDGE.Tests
 {
 	/// <summary>What the host does for its tabs: handler errors on the grid, logger import, file attach, snapshots, rows sent between tabs.</summary>
 	[TestFixture]
-	public class HostJoinsTests : HostFixture
+	public class HostTabServicesTests : HostFixture
 	{
 		private static string Key(string table, string column) => "master|" + table + "|" + column;
 

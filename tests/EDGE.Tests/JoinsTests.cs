@@ -15,7 +15,7 @@ namespace EDGE.Tests
 {
 	/// <summary>The sensor utility (007) and the device plug-ins (006/009) as the host's menus start them, from the built tree out/EDGE.</summary>
 	[TestFixture]
-	public class JoinsTests : HostFixture
+	public class SensorAndDeviceMenuTests : HostFixture
 	{
 		private static bool _loaded;
 		private static string OutEdge => Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../out/EDGE"));
