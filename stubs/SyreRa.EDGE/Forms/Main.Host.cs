@@ -37,7 +37,7 @@ namespace SyreRa.EDGE.Forms
 		partial void AddSignSubmitEntries(ToolStripMenuItem file);
 		partial void AddCustomTabs(List<string> tabNames);
 		partial void CreateCustomTab(string tabName, ref ITabForm tab);
-		partial void AddHostJoinEntries(ToolStripMenuItem file, ToolStripMenuItem tools);
+		partial void AddImportSnapshotAndSendEntries(ToolStripMenuItem file, ToolStripMenuItem tools);
 		partial void AddLiteExportEntries(ToolStripMenuItem file);
 
 		public Main()
@@ -56,7 +56,7 @@ namespace SyreRa.EDGE.Forms
 			AddConfigurationEntries(_menuTools);
 			AddSensorEntries(_menuTools);
 			AddDeviceEntries(_menuDevices);
-			AddHostJoinEntries(_menuFile, _menuTools);
+			AddImportSnapshotAndSendEntries(_menuFile, _menuTools);
 			_menu.Items.AddRange(new ToolStripItem[] { _menuFile, _menuTools, _menuDevices });
 
 			Panel left = new Panel { Dock = DockStyle.Left, Width = 200 };

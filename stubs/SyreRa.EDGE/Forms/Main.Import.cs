@@ -24,7 +24,7 @@ namespace SyreRa.EDGE.Forms
 			"TOA5", "Generic_Field_Results", "Live_Logger_Data"
 		};
 
-		partial void AddHostJoinEntries(ToolStripMenuItem file, ToolStripMenuItem tools)
+		partial void AddImportSnapshotAndSendEntries(ToolStripMenuItem file, ToolStripMenuItem tools)
 		{
 			ToolStripMenuItem import = new ToolStripMenuItem("&Import Logger File");
 			foreach (string table in LoggerTables)
