@@ -24,6 +24,9 @@ using EDGE.CustomForms.Controls;
 using EDGE.CustomForms.Helpers;
 using EDGE.CustomForms.Models;
 using EDGE.CustomForms.Models.ControlDataModels;
+using EDGE.CustomForms.Models.Enums;
+using EDGE.CustomForms.WebApiClient;
+using EDGE.CustomForms.WebApi.Dtos.Feature;
 using SampleRow = EDGE.CustomForms.Helpers.SPMHelper.SampleRow;
 
 namespace EDGE.CustomForms.Forms
