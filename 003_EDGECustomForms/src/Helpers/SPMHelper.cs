@@ -108,11 +108,9 @@ namespace EDGE.CustomForms.Helpers
                 _fieldRow = dataRow;
                 
                 // add the event handler to the service request or work task
-                {
-                    _fieldRow.Table.ColumnChanged -= new DataColumnChangeEventHandler(Table_ColumnChanged);
-                    _fieldRow.Table.ColumnChanged += new DataColumnChangeEventHandler(Table_ColumnChanged);
-                    _eventHandler = true;
-                }
+                _fieldRow.Table.ColumnChanged -= new DataColumnChangeEventHandler(Table_ColumnChanged);
+                _fieldRow.Table.ColumnChanged += new DataColumnChangeEventHandler(Table_ColumnChanged);
+                _eventHandler = true;
 
                 // get the sample code link
                 string sampleCode = _fieldRow["sys_sample_code"].ToString();
