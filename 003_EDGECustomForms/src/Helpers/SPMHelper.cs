@@ -19,8 +19,6 @@ namespace EDGE.CustomForms.Helpers
         static private DataRow _fieldRow;
         // this is the multiple data rows containing a link to the samples and work that is being linked
         static private DataRow[] _cocRows;
-        
-        private static bool _eventHandler = false;
 
         // this method returns a list of sample or spm data rows for the passed in location
         /// <summary>
@@ -110,7 +108,6 @@ namespace EDGE.CustomForms.Helpers
                 // add the event handler to the service request or work task
                 _fieldRow.Table.ColumnChanged -= new DataColumnChangeEventHandler(Table_ColumnChanged);
                 _fieldRow.Table.ColumnChanged += new DataColumnChangeEventHandler(Table_ColumnChanged);
-                _eventHandler = true;
 
                 // get the sample code link
                 string sampleCode = _fieldRow["sys_sample_code"].ToString();
