@@ -18,7 +18,7 @@ Partial Public Class EDGE_Handler
             End If
             ' A code listed in SampleSPM_v1 is kept as entered unless schemaSPM is REPLACE. A
             ' blank code is looked up as an empty string.
-            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2)).Length > 0
+            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2.Replace("'", "''"))).Length > 0
             If schemaSPM.ToUpper = "REPLACE" Or Not spm Then
                 Dim sampleID As String = String.Empty
                 Dim sep As String = "_"
@@ -83,7 +83,7 @@ Partial Public Class EDGE_Handler
                     ' Rows with an EDGE_rowID skip the duplicate check and water level sync. They
                     ' get the code directly and only have their parent relinked.
                     If String.IsNullOrEmpty(row("EDGE_rowID").ToString()) Then
-                        Dim dupSampleFilter As String = String.Format("sys_sample_code='{0}'", sampleID)
+                        Dim dupSampleFilter As String = String.Format("sys_sample_code='{0}'", sampleID.Replace("'", "''"))
                         Dim dupSampleCount As Double = Efd.Tables(e.Row.Table.TableName).Select(dupSampleFilter).Count
                         ' The threshold moves with copyCounter. At 0 the code is taken when at
                         ' most one row already holds it; at 1 it is taken only when none does.
@@ -121,7 +121,7 @@ Partial Public Class EDGE_Handler
                             ' Water level rows are matched on the code the row had before this
                             ' change (s2, read at the top). Reading s2 after the assignment above
                             ' would match nothing, and those rows would keep the old code.
-                            Dim WLRows() As DataRow = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString, s2))
+                            Dim WLRows() As DataRow = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString.Replace("'", "''"), s2.Replace("'", "''")))
                             For Each wlr In WLRows
                                 wlr("sys_sample_code") = sampleID
                                 wlr("sample_date") = datetemp
@@ -169,7 +169,7 @@ Partial Public Class EDGE_Handler
             If Not s2invalid Then
                 s2 = row("sys_sample_code").ToString
             End If
-            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2)).Length > 0
+            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2.Replace("'", "''"))).Length > 0
             If schemaSPM.ToUpper = "REPLACE" Or Not spm Then
                 Dim sampleID As String = String.Empty
                 Dim sep As String = "_"
@@ -210,11 +210,11 @@ Partial Public Class EDGE_Handler
                         Dim SequenceNumber As Double = 0
                         If sampleType.ToUpper = "FD" Or sampleType.ToUpper = "FR" Then
                             Dim seq As String = String.Empty
-                            ' The old sequence is taken as everything past the last "F" plus three
-                            ' characters. For example, "W_20240101_FD_2" yields "2". It is only
-                            ' used when the old code also ends in FD/FR, sep, digits.
-                            If (s2.LastIndexOf("F"c) + 3) < s2.Length Then
-                                seq = s2.Substring(s2.LastIndexOf("F"c) + 3)
+                            ' The old sequence is taken as everything past the last "F", the
+                            ' second letter and sep. For example, "W_20240101_FD_2" yields "2". It
+                            ' is only used when the old code also ends in FD/FR, sep, digits.
+                            If (s2.LastIndexOf("F"c) + 2 + sep.Length) < s2.Length Then
+                                seq = s2.Substring(s2.LastIndexOf("F"c) + 2 + sep.Length)
                             End If
                             Dim fdRegex As String = "((FD|FR)(" + sep + ")\d*)$"
                             ' When the old code has no usable sequence, the number becomes the
@@ -264,7 +264,7 @@ Partial Public Class EDGE_Handler
                         End If
 
                         If String.IsNullOrEmpty(row("EDGE_rowID").ToString()) Then
-                            Dim dupSampleFilter As String = String.Format("sys_sample_code='{0}'", sampleID)
+                            Dim dupSampleFilter As String = String.Format("sys_sample_code='{0}'", sampleID.Replace("'", "''"))
                             Dim dupSampleCount As Double = Efd.Tables(e.Row.Table.TableName).Select(dupSampleFilter).Count
                             If dupSampleCount < 2 - copyCounter Then
                                 row("sys_sample_code") = sampleID
@@ -288,7 +288,7 @@ Partial Public Class EDGE_Handler
                                 Next
                                 ' As above, s2 is the code held before reassignment, so the
                                 ' matching water level rows follow the rename.
-                                Dim WLRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString, s2))
+                                Dim WLRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString.Replace("'", "''"), s2.Replace("'", "''")))
                                 For Each wlr In WLRows
                                     wlr("sys_sample_code") = sampleID
                                     wlr("sample_date") = datetemp
@@ -338,7 +338,7 @@ Partial Public Class EDGE_Handler
             If Not s2invalid Then
                 s2 = row("sys_sample_code").ToString
             End If
-            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2)).Length > 0
+            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2.Replace("'", "''"))).Length > 0
             If schemaSPM.ToUpper = "REPLACE" Or Not spm Then
                 Dim sampleID As String = String.Empty
                 Dim sep As String = "_"
@@ -364,7 +364,7 @@ Partial Public Class EDGE_Handler
                         sampleID += "_F"
                     End If
                     If String.IsNullOrEmpty(row("EDGE_rowID").ToString()) Then
-                        Dim dupSampleFilter As String = String.Format("sys_sample_code='{0}'", sampleID)
+                        Dim dupSampleFilter As String = String.Format("sys_sample_code='{0}'", sampleID.Replace("'", "''"))
                         Dim dupSampleCount As Double = Efd.Tables(e.Row.Table.TableName).Select(dupSampleFilter).Count
                         If dupSampleCount < 2 - copyCounter Then
                             row("sys_sample_code") = sampleID
@@ -381,7 +381,7 @@ Partial Public Class EDGE_Handler
                                     End If
                                 End If
                             Next
-                            Dim WLRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString, s2))
+                            Dim WLRows As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", row("sys_loc_code").ToString.Replace("'", "''"), s2.Replace("'", "''")))
                             For Each wlr In WLRows
                                 wlr("sys_sample_code") = sampleID
                                 wlr("sample_date") = datetemp
@@ -424,7 +424,7 @@ Partial Public Class EDGE_Handler
             If Not s2invalid Then
                 s2 = row("sys_sample_code").ToString
             End If
-            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2)).Length > 0
+            Dim spm As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", s2.Replace("'", "''"))).Length > 0
             If schemaSPM.ToUpper = "REPLACE" Or Not spm Then
                 Dim sep As String = "-"
                 If schemaSep <> String.Empty Then
