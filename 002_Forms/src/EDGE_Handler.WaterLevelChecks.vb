@@ -265,7 +265,7 @@ Partial Public Class EDGE_Handler
                     For Each row As DataRow In rows
                         ' Each field keeps the value from the last non-comment row that has it
                         ' non-null. A later row with a null does not erase an earlier value.
-                        If Mid(row.Item(0), 1, 1) <> Efd.CommentIndicator(0) Then
+                        If Mid(row.Item(0).ToString, 1, 1) <> Efd.CommentIndicator(0) Then
                             If Not row.IsNull("use_facility_code") Then facilityCode = row.Item("use_facility_code").ToString
                             If Not row.IsNull("default_diam_unit") Then diamUnit = row.Item("default_diam_unit").ToString
                             If Not row.IsNull("default_length_unit") Then depthUnit = row.Item("default_length_unit").ToString
