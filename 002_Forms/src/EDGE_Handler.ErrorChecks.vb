@@ -34,6 +34,7 @@ Partial Public Class EDGE_Handler
                     RemoveError(e.Row, e.Row.Table.Columns("result_value"), EddErrors.WarningExceedance)
                     Exit Sub
                 End If
+                Double.TryParse(row("result_value").ToString(), result_valueTest)
                 Dim cas_rn As String = row("cas_rn").ToString().Trim()
                 Dim result_unit As String = row("result_unit").ToString().Trim()
                 If analytic_method.Length > 0 Then
@@ -159,7 +160,8 @@ Partial Public Class EDGE_Handler
                     Dim SO_index As Integer
                     ' SO IDs have the form MW-1-e2(0-5ft). The number between "-e" and "(" is
                     ' taken. SO and other matrices are numbered separately.
-                    If Integer.TryParse(sys_sample_code.Substring(firstIdx, sys_sample_code.IndexOf("(", firstIdx) - firstIdx), SO_index) Then
+                    Dim parenIdx As Integer = sys_sample_code.IndexOf("(", firstIdx)
+                    If parenIdx >= 0 AndAlso Integer.TryParse(sys_sample_code.Substring(firstIdx, parenIdx - firstIdx), SO_index) Then
                         If SO_index > matxSO Then matxSO = SO_index
                     End If
                 Else
@@ -262,7 +264,7 @@ Partial Public Class EDGE_Handler
                 If rows.Length > 0 Then
                     row("measured_depth_of_well") = rows(0)("value")
                     ' The historical unit is copied only when the row has no depth unit.
-                    If Not row("depth_unit").length > 0 Then
+                    If Not row("depth_unit").ToString().Length > 0 Then
                         row("depth_unit") = rows(0)("unit")
                     End If
                 End If
@@ -323,7 +325,7 @@ Partial Public Class EDGE_Handler
 
         Dim loc_code As String = row("sys_loc_code").ToString()
         'select the list of rows whose sys_loc_code match the ones in the already-loaded portion of the parent table.
-        Dim rows() As DataRow = row.Table.Select(String.Format("segment_type like '*_CAP' or segment_type like 'SOLID_WELL_RISER' or segment_type like 'PROTECTIVE_COVER' or segment_type like 'SCREEN'  and sys_loc_code='{0}'", loc_code.Replace("'", "''")))
+        Dim rows() As DataRow = row.Table.Select(String.Format("(segment_type like '*_CAP' or segment_type like 'SOLID_WELL_RISER' or segment_type like 'PROTECTIVE_COVER' or segment_type like 'SCREEN')  and sys_loc_code='{0}'", loc_code.Replace("'", "''")))
         For Each r As DataRow In rows
             If r.Equals(e.Row) Then Continue For
             ' Other rows' outer diameter is derived as inner + 0.05. Example: 2 gives 2.05. The
