@@ -33,10 +33,10 @@ Partial Public Class EDGE_Handler
                         purge_vol_calc = purge_volume_dec * purge_to_dec
                         purge_vol_calc = Math.Round(purge_vol_calc, 2)
                         If purge_vol_calc < 9999999 Then
-                            ' Below the limit the value is stored as text cut to 7 characters. For
-                            ' example, 2.5 * 3 = 7.5 stays "7.5", but 1234567.89 becomes
-                            ' "1234567".
-                            Dim purge_vol_leftchar As String = Left(purge_vol_calc.ToString(), 7)
+                            ' Below the limit the value is stored as its full text. For
+                            ' example, 2.5 * 3 = 7.5 stays "7.5", and 1234567.89 stays
+                            ' "1234567.89".
+                            Dim purge_vol_leftchar As String = purge_vol_calc.ToString()
                             .Item("purge_vol_calc") = purge_vol_leftchar
                         Else
                             .Item("purge_vol_calc") = purge_vol_calc
@@ -89,7 +89,7 @@ Partial Public Class EDGE_Handler
             End Select
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
