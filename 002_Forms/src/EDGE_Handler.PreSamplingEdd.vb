@@ -106,7 +106,6 @@ Partial Public Class EDGE_Handler : Inherits EddCustomHandler
     Public Function GetUnitDiameter(eddRow As DataRow)
 
         Dim eddWellRiserUnit As String = String.Empty
-        Dim eddScreenUnit As String = String.Empty
 
 
         Dim eddDiameterUnit As String = String.Empty
@@ -117,13 +116,13 @@ Partial Public Class EDGE_Handler : Inherits EddCustomHandler
         With eddRow
             eddDiameterUnitText = .Item("diameter_unit").ToString
 
-            ' As for the diameter, an EDD unit always wins. Otherwise the unit is taken from the
-            ' riser or screen segment of the same location, depending on segment type.
+            ' As for the diameter, an EDD unit always wins. Otherwise the unit is taken from where
+            ' the diameter comes from: the riser segment or the location's hole, by segment type.
             If eddDiameterUnitText.Length > 0 Then
                 Return eddDiameterUnitText
             End If
 
-            Dim wellRiserRow As DataRow() = WellConstruction_v1.Select(String.Format("segment_type like 'SOLID_WELL_RISER' and sys_loc_code='{0}'", .Item("sys_loc_code").ToString.Replace("'", "''")))
+            Dim wellRiserRow As DataRow() = WellConstruction_v1.Select(String.Format("segment_type like '" & segment_SOLID_WELL_RISER & "' and sys_loc_code='{0}'", .Item("sys_loc_code").ToString.Replace("'", "''")))
 
 
             If wellRiserRow.Length > 0 Then
@@ -132,29 +131,26 @@ Partial Public Class EDGE_Handler : Inherits EddCustomHandler
                 End If
             End If
 
-            Dim screenRow As DataRow() = WellConstruction_v1.Select(String.Format("segment_type like 'SCREEN' and sys_loc_code='{0}'", .Item("sys_loc_code").ToString.Replace("'", "''")))
-
-
-            If screenRow.Length > 0 Then
-                If (screenRow(0).Item("diameter_unit") IsNot DBNull.Value) Then
-                    eddScreenUnit = screenRow(0).Item("diameter_unit").ToString
-                End If
-            End If
             Dim segmentType As String
             segmentType = .Item("segment_type").ToString
             Select Case segmentType
                 Case segment_GROUTED_ANNULUS
-                    Return eddScreenUnit
+                    Return eddWellRiserUnit
                 Case segment_FILTER_PACK
-                    Return eddScreenUnit
+                    Return eddWellRiserUnit
                 Case segment_SEAL
                     Return eddWellRiserUnit
                 Case segment_TOP_OF_CAP
                     Return eddWellRiserUnit
                 Case segment_PROTECTIVE_COVER
-                    Return eddScreenUnit
+                    ' The cover takes the hole diameter, so it takes the hole's unit.
+                    Dim locRow As DataRow() = Location_v1.Select(String.Format("sys_loc_code='{0}'", .Item("sys_loc_code").ToString.Replace("'", "''")))
+                    If locRow.Length > 0 Then
+                        Return locRow(0).Item("hole_diameter_unit").ToString
+                    End If
+                    Return String.Empty
                 Case segment_END_CAP
-                    Return eddScreenUnit
+                    Return eddWellRiserUnit
                 Case Else
                     ' eddDiameterUnit is never assigned, so segment types not listed get an empty
                     ' unit.
@@ -223,7 +219,7 @@ Partial Public Class EDGE_Handler : Inherits EddCustomHandler
                     Return DBNull.Value
                 End If
             Catch ex As Exception
-                Return DBNull.Value
+                Throw
             End Try
         End If
     End Function
@@ -384,6 +380,7 @@ Partial Public Class EDGE_Handler : Inherits EddCustomHandler
         ElseIf targetRow.Table.Columns.Contains("sys_sample_code") Then
             targetRow("sys_sample_code") = eddRow("geo_sample_code")
         End If
+        If eddRow.IsNull("liquid_limit") Then Return String.Empty
         Return eddRow("liquid_limit")
 
     End Function
@@ -411,10 +408,10 @@ Partial Public Class EDGE_Handler : Inherits EddCustomHandler
         Dim returnFilename As String = String.Empty
         'Return found file name 
         If Not eddRow.IsNull("file_name") Then
-            ' The check is case-insensitive, but Replace removes only the lower-case ".remove",
-            ' and removes every occurrence.
+            ' The check and the Replace both ignore case, and Replace removes every
+            ' occurrence.
             If eddRow("file_name").ToString.ToLower.Contains(".remove") Then
-                returnFilename = Replace(eddRow("file_name").ToString, ".remove", "")
+                returnFilename = Replace(eddRow("file_name").ToString, ".remove", "", 1, -1, CompareMethod.Text)
             Else
                 returnFilename = eddRow("file_name").ToString
             End If
