@@ -413,7 +413,7 @@ Partial Public Class EDGE_Handler
         If eddRow.IsNull("method_other1") OrElse String.IsNullOrEmpty(eddRow.Item("method_other1").ToString) Then
             ' The looked-up method is written back into the source row, so later reads of
             ' method_other1 see it, even when it is an empty string.
-            eddRow.Item("method_other1") = GetMethod(eddRow.Item("name_other1"))
+            eddRow.Item("method_other1") = GetMethod(eddRow.Item("name_other1").ToString)
         End If
         Return eddRow.Item("method_other1").ToString
     End Function
@@ -421,7 +421,7 @@ Partial Public Class EDGE_Handler
     Public Function GetMethodOther5(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As String
         If eddRow.IsNull("method_other5") OrElse String.IsNullOrEmpty(eddRow.Item("method_other5").ToString) Then
             ' Same fill-in as method_other1, using name_other5.
-            eddRow.Item("method_other5") = GetMethod(eddRow.Item("name_other5"))
+            eddRow.Item("method_other5") = GetMethod(eddRow.Item("name_other5").ToString)
         End If
         Return eddRow.Item("method_other5").ToString
     End Function
