@@ -57,14 +57,14 @@ Partial Public Class EDGE_Handler
     ''' <summary>
     ''' Finds a dt_test row by sample id, analytic method, analysis_date equal to this row's
     ''' sample_date and, optionally, fraction. Values are placed between single quotes in a DataView
-    ''' filter as they stand. Returns -1 when nothing matches.
+    ''' filter, with single quotes in the sample id and analytic method doubled. Returns -1 when nothing matches.
     ''' </summary>
     Function GetWaterQualityTestID(ByVal eddRow As DataRow, ByVal targetRow As DataRow, _
                                    ByVal analyticMethod As String, _
                                    ByVal fraction As String) As Integer
         Dim sb As New StringBuilder(255)
-        sb.Append("sample_id = '" & CStr(MyBase.GetSampleId(eddRow, targetRow)) & "'")
-        sb.Append(String.Format(" AND analytic_method = '{0}' ", analyticMethod))
+        sb.Append("sample_id = '" & Replace(CStr(MyBase.GetSampleId(eddRow, targetRow)), "'", "''") & "'")
+        sb.Append(String.Format(" AND analytic_method = '{0}' ", Replace(analyticMethod, "'", "''")))
         sb.Append(String.Format(" AND analysis_date = '{0}' ", eddRow("sample_date").ToString()))
         ' A null or empty fraction leaves fraction out of the filter, so tests of any fraction
         ' match.
@@ -259,7 +259,7 @@ Partial Public Class EDGE_Handler
         ' Searches the dt_facility rows already loaded in the package, with no database query. The
         ' first match wins, and Nothing is returned when none match.
         Dim Dt_Facility As DataTable = Efd.package.Tables("dt_facility")
-        Dim FItems As String = String.Format("{0} = '{1}'", "facility_code", eddRow("facility_code"))
+        Dim FItems As String = String.Format("{0} = '{1}'", "facility_code", eddRow("facility_code").ToString().Replace("'", "''"))
         Dim Facilityrows As DataRow() = Dt_Facility.Select(FItems)
         Dim strFacilityID As String = String.Empty
         If Facilityrows.Count > 0 Then
@@ -616,11 +616,11 @@ Partial Public Class EDGE_Handler
 
             If targetRow.Table.DataSet.Tables.Contains("dt_location") Then
 
-                Dim Condition As String = String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code"))
+                Dim Condition As String = String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code").ToString().Replace("'", "''"))
                 Dim locationrows As DataRow() = targetRow.Table.DataSet.Tables("dt_location").Select(Condition)
                 If locationrows.Count > 0 Then
                     If Not locationrows(0).IsNull("parent_loc_code") Then
-                        Dim Condition2 As String = String.Format("{0} = '{1}'", "sys_loc_code", eddRow("parent_loc_code"))
+                        Dim Condition2 As String = String.Format("{0} = '{1}'", "sys_loc_code", locationrows(0)("parent_loc_code").ToString().Replace("'", "''"))
                         Dim locationrowsParent As DataRow() = targetRow.Table.DataSet.Tables("dt_location").Select(Condition2)
                         If locationrowsParent.Count > 0 Then
                             Return CStr(locationrowsParent(0)("sys_loc_code"))
@@ -643,12 +643,12 @@ Partial Public Class EDGE_Handler
     Function GetInspector(ByVal eddRow As DataRow, ByVal targetRow As DataRow) As String
 
         ' Uses the first dt_location row with this sys_loc_code. A matching row whose inspector is
-        ' DBNull makes CStr throw instead of returning Nothing.
+        ' DBNull returns Nothing.
         If Not eddRow.IsNull("sys_loc_code") Then
             If targetRow.Table.DataSet.Tables.Contains("dt_location") Then
-                Dim Condition As String = String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code"))
+                Dim Condition As String = String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code").ToString().Replace("'", "''"))
                 Dim locationrows As DataRow() = targetRow.Table.DataSet.Tables("dt_location").Select(Condition)
-                If locationrows.Count > 0 Then
+                If locationrows.Count > 0 AndAlso Not locationrows(0).IsNull("inspector") Then
                     Return CStr(locationrows(0)("inspector"))
                 End If
             End If
@@ -665,7 +665,7 @@ Partial Public Class EDGE_Handler
         ' row also makes CStr throw.
         If Not eddRow.IsNull("sys_loc_code") Then
             If targetRow.Table.DataSet.Tables.Contains("dt_location") Then
-                Dim condition As String = String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code"))
+                Dim condition As String = String.Format("{0} = '{1}'", "sys_loc_code", eddRow("sys_loc_code").ToString().Replace("'", "''"))
                 Dim locationrows As DataRow() = targetRow.Table.DataSet.Tables("dt_location").Select(condition)
                 If locationrows.Count > 0 Then
                     Return CStr(locationrows(0)("start_date"))
@@ -792,22 +792,17 @@ Partial Public Class EDGE_Handler
         eddRow.Table.DataSet.Tables("SiteInspection_v1").Rows.Count > 0 Then
             prop_Id = eddRow.Table.DataSet.Tables("SiteInspection_v1").Rows(eddRow.Table.DataSet.Tables("SiteInspection_v1").Rows.Count - 1)("property_id").ToString()
         End If
-        MessageBox.Show("HI----" & prop_Id)
-        If prop_Id IsNot "UNKNOWN" Then
+        If prop_Id.Length > 0 AndAlso prop_Id <> "UNKNOWN" Then
             ' Single quotes are doubled so the property id fits inside the SQL string literal.
             Dim query As String = String.Format("SELECT facility_id FROM dt_facility WHERE facility_code = '{0}'", prop_Id.Replace("'", "''"))
             Dim ds As New DataSet
-            MessageBox.Show("HI2")
 
             Efd.package.Connection.Fill(ds, "dt_facility", query)
-            MessageBox.Show("HI3")
 
             If ds.Tables("dt_facility").Rows.Count > 0 Then
-                MessageBox.Show("HI4")
                 facilityId = CInt(ds.Tables("dt_facility").Rows(0).Item(0))
             Else
 
-                MessageBox.Show("HI5")
                 ' Caching the new id makes later GetSiteInspectionFacilityId calls return it,
                 ' because the query still finds no matching dt_facility row.
                 facilityId = Efd.package.Connection.NewId(SyreRa.Common.Data.Connection.Ids.Facility)
@@ -849,10 +844,8 @@ Partial Public Class EDGE_Handler
             Dim query As String = String.Format("SELECT facility_id FROM dt_facility WHERE facility_code = '{0}'", prop_Id.Replace("'", "''"))
             Dim ds As New DataSet
             Efd.package.Connection.Fill(ds, "dt_facility", query)
-            MessageBox.Show("HI3")
 
             If ds.Tables("dt_facility").Rows.Count > 0 Then
-                MessageBox.Show("HI4")
                 facilityId = CInt(ds.Tables("dt_facility").Rows(0).Item(0))
             End If
         End If
