@@ -159,7 +159,7 @@ Partial Public Class EDGE_Handler
             AddHandler YSIPreTripCalib_ORP.BeforeDataLoad, AddressOf BeforeDataLoad
             AddHandler YSIPreTripCalib_Temp.BeforeDataLoad, AddressOf BeforeDataLoad
             AddHandler YSIPreTripCalib_SpCond.BeforeDataLoad, AddressOf BeforeDataLoad
-            AddHandler Facility_ReadOnly.BeforeDataLoad, AddressOf BeforeDataLoad
+            If Facility_ReadOnly IsNot Nothing Then AddHandler Facility_ReadOnly.BeforeDataLoad, AddressOf BeforeDataLoad
             AddHandler EDGE_Historical.BeforeDataLoad, AddressOf BeforeDataLoad
             AddHandler Activity_History.BeforeDataLoad, AddressOf BeforeDataLoad
             AddHandler contractMagSPM_Bottles.BeforeDataLoad, AddressOf BeforeDataLoad  'SPM 6.0 IS_EDGE
@@ -197,7 +197,7 @@ Partial Public Class EDGE_Handler
             AddHandler WellConstruction_v1.AfterDataLoad, AddressOf AfterDataLoad
             ' Facility_ReadOnly shares BeforeDataLoad with the other tables but finishes with
             ' AfterFacilityDataLoad instead of AfterDataLoad.
-            AddHandler Facility_ReadOnly.AfterDataLoad, AddressOf AfterFacilityDataLoad
+            If Facility_ReadOnly IsNot Nothing Then AddHandler Facility_ReadOnly.AfterDataLoad, AddressOf AfterFacilityDataLoad
             AddHandler EDGE_Historical.AfterDataLoad, AddressOf AfterDataLoad
             AddHandler Activity_History.AfterDataLoad, AddressOf AfterDataLoad
             AddHandler contractMagSPM_Bottles.AfterDataLoad, AddressOf AfterDataLoad  'SPM 6.0  IS_EDGE
