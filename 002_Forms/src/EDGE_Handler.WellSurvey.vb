@@ -721,7 +721,7 @@ Partial Public Class EDGE_Handler
             ' A "wellhead" location also counts the separate wellhead column of the same type as
             ' an earlier reading. Example: reading_1_loc "Wellhead" with wellhead_ppm filled gives
             ' "wellhead_ppm_2". The built code is used directly as a column name here.
-            If ReadingCode.StartsWith("wellhead") AndAlso Not eddRow.IsNull(ReadingCode) Then
+            If ReadingCode.StartsWith("wellhead") AndAlso eddRow.Table.Columns.Contains(ReadingCode) AndAlso Not eddRow.IsNull(ReadingCode) Then
                 count += 1
             End If
             ' The suffix starts at 2. A count of 1 means no earlier match, and the code stays
@@ -753,10 +753,10 @@ Partial Public Class EDGE_Handler
             ' Get number of rows of target table
             Dim RowCount As Integer = targetRow.Table.Rows.Count
             ' Without a type, the parcel part is cut to 19 minus the row count of the target
-            ' table, and "-" plus that count is appended. Example: with 3 rows, a 25-character
+            ' table (no lower than zero), and "-" plus that count is appended. Example: with 3 rows, a 25-character
             ' parcel becomes 16 characters plus "-3". The limit shrinks as the table grows.
             If SubfacilityCode.Length > (19 - RowCount) Then
-                SubfacilityCode = SubfacilityCode.Substring(0, 19 - RowCount)
+                SubfacilityCode = SubfacilityCode.Substring(0, Math.Max(0, 19 - RowCount))
             End If
             ' The row count is read at call time, so the same parcel gets a different suffix as
             ' rows are added to the target table.
