@@ -39,7 +39,7 @@ Partial Public Class EDGE_Handler
     Public Function GetMaxResultDateValue(casrn As String, sys_loc_code As String, sys_sample_code As String) As String
 
         Dim fvalue As String = String.Empty
-        Dim drfr As DataRow() = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}'  and cas_rn='{2}' ", sys_loc_code, sys_sample_code, casrn), " result_date desc")
+        Dim drfr As DataRow() = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}'  and cas_rn='{2}' ", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), casrn), " result_date desc")
 
         If drfr.Length > 0 Then
             ' The value and its date are joined by a pipe, as in "7.2|" followed by the date text.
@@ -131,15 +131,15 @@ Partial Public Class EDGE_Handler
 
         Dim row As DataRow
         row = e.Row
-        ' Or does not short-circuit, and its right side alone is enough. A non-empty method is
-        ' therefore checked even while loading or outside Edge. A non-null empty method only gets
-        ' here through the left side and falls to Case Else.
-        If (IsEdge AndAlso Not IsLoading AndAlso Not row.IsNull("calc_vol_purge_method")) Or row("calc_vol_purge_method").ToString.Length > 0 Then
+        ' The checks run only for Edge rows outside loading whose method is not null. A non-null
+        ' empty method falls to Case Else.
+        If IsEdge AndAlso Not IsLoading AndAlso Not row.IsNull("calc_vol_purge_method") Then
 
 
             ' Each case first clears FieldRequired on columns its method does not use, then sets
             ' or clears it on the columns it needs. A stale error from an earlier method is
             ' dropped this way when the method changes.
+            RemoveError(e.Row, e.Row.Table.Columns("purge_vol_calc"), EddErrors.FieldRequired)
             Select Case row("calc_vol_purge_method").ToString.ToLower
 
                 Case "pump+tubing"
@@ -276,6 +276,8 @@ Partial Public Class EDGE_Handler
                     RemoveError(e.Row, e.Row.Table.Columns("pump_vol"), EddErrors.FieldRequired)
                     RemoveError(e.Row, e.Row.Table.Columns("measured_depth_of_well"), EddErrors.FieldRequired)
                     RemoveError(e.Row, e.Row.Table.Columns("well_diameter"), EddErrors.FieldRequired)
+                    RemoveError(e.Row, e.Row.Table.Columns("diameter_unit"), EddErrors.FieldRequired)
+                    RemoveError(e.Row, e.Row.Table.Columns("water_level_depth"), EddErrors.FieldRequired)
                     If (row.IsNull("purge_vol_calc") Or (row("purge_vol_calc").ToString.Length <= 0)) Then
                         AddError(e.Row, e.Row.Table.Columns("purge_vol_calc"), EddErrors.FieldRequired)
                     Else
@@ -361,10 +363,17 @@ Partial Public Class EDGE_Handler
                 RemoveError(e.Row, e.Row.Table.Columns("sample_start_date"), EddErrors.BadDKey)
                 RemoveError(e.Row, e.Row.Table.Columns("sample_end_date"), EddErrors.BadDKey)
             Else
-                ' For a non-composite row, both dates are flagged BadDKey whether or not they hold
-                ' a value.
-                AddError(e.Row, e.Row.Table.Columns("sample_start_date"), EddErrors.BadDKey)
-                AddError(e.Row, e.Row.Table.Columns("sample_end_date"), EddErrors.BadDKey)
+                ' For a non-composite row, a date is flagged BadDKey only when it holds a value.
+                If row("sample_start_date") Is DBNull.Value Then
+                    RemoveError(e.Row, e.Row.Table.Columns("sample_start_date"), EddErrors.BadDKey)
+                Else
+                    AddError(e.Row, e.Row.Table.Columns("sample_start_date"), EddErrors.BadDKey)
+                End If
+                If row("sample_end_date") Is DBNull.Value Then
+                    RemoveError(e.Row, e.Row.Table.Columns("sample_end_date"), EddErrors.BadDKey)
+                Else
+                    AddError(e.Row, e.Row.Table.Columns("sample_end_date"), EddErrors.BadDKey)
+                End If
             End If
         End If
         row = Nothing
@@ -440,8 +449,8 @@ Partial Public Class EDGE_Handler
         Dim i As Integer = 0
 
         ' Rows come newest first, so index 0 is the latest reading. The array avg is grown with
-        ' actval, so it ends up as long as the row count. Only the first n-1 slots are filled, and
-        ' the last one stays 0.
+        ' actval, so it ends up as long as the row count. For percent 0 and 1 only the first n-1
+        ' slots are filled, and the last one stays 0.
         Dim drfr As DataRow() = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date>='{2}' and result_date<='{3}'  and cas_rn='{4}' ", sys_loc_code, sys_sample_code, start_date, end_date, casrn), "result_date DESC")
         If drfr.Length > 0 Then
             For Each dataf As DataRow In drfr
@@ -458,17 +467,18 @@ Partial Public Class EDGE_Handler
                         ' first), avg becomes {0.05, 0.15, 0}.
                         avg(i - 1) = Math.Abs(actval(i) - actval(i - 1))
                     Else
-                        ' For any other percent, each slot holds the older reading itself. The
-                        ' newest reading never enters avg, so avg(0) is the second-newest value.
-                        avg(i - 1) = actval(i)
+                        ' For any other percent, each slot holds the reading itself, newest
+                        ' first, so avg(0) is the latest value.
+                        avg(i - 1) = actval(i - 1)
+                        avg(i) = actval(i)
                     End If
 
                 End If
                 i = i + 1
             Next
 
-            ' This needs at least three rows. With exactly three, avg(2) is the unfilled slot and
-            ' compares as 0.
+            ' This needs at least three rows. For percent 0 and 1 with exactly three, avg(2) is the
+            ' unfilled slot and compares as 0.
             If avg.Length > 2 Then
                 ' Any percent other than 0 to 3 leaves the result False.
                 Select Case percent
