@@ -133,6 +133,8 @@ Partial Public Class EDGE_Handler
         Dim resultDate As Date
         Dim warning_level_value As Double
         Dim warning_level_min_value As Double
+        Dim warning_level_seeded As Boolean = False
+        Dim warning_level_min_seeded As Boolean = False
         row = e.Row
         Try
 
@@ -163,6 +165,7 @@ Partial Public Class EDGE_Handler
                 Dim actionlevelrows As DataRow() = DirectCast(Efd.package, DataSet).Tables("dt_action_level").Select(evfquery)
 
                 resultDate = Date.Parse(row("result_date").ToString)
+                Dim resultWaterValue As Double = waterValue
 
 
                 If actionlevelrows.Length > 0 Then
@@ -171,6 +174,7 @@ Partial Public Class EDGE_Handler
                     ' final state. Levels skipped by the season check leave it unchanged.
                     For rowCounter = 0 To actionlevelrows.Length - 1
                         Dim arow As DataRow = actionlevelrows(rowCounter)
+                        waterValue = resultWaterValue
                         alertActionLevelCode = arow.Item("action_level_code").ToString
                         Dim casrn As String = row("cas_rn").ToString.Trim
                         Dim qualifier As String
@@ -204,11 +208,13 @@ Partial Public Class EDGE_Handler
                         End If
 
                         ' The result must fall strictly between the season start and end, so a
-                        ' result on either boundary date does not match. An empty
+                        ' result on either boundary date does not match. When the start falls
+                        ' after the end, the season wraps past the year end. An empty
                         ' season_start_month makes the level apply all year. If the start date
                         ' does not parse, sedate stays equal to resultDate and the level is
                         ' skipped.
                         If ((Date.Compare(sedate, resultDate) < 0) And (Date.Compare(eedate, resultDate) > 0)) OrElse _
+                            (Date.Compare(sedate, eedate) > 0 AndAlso ((Date.Compare(sedate, resultDate) < 0) OrElse (Date.Compare(eedate, resultDate) > 0))) OrElse _
                             Len(season_Start_Month) <= 0 Then
 
                             If analytic_method.Length > 0 Then
@@ -253,15 +259,19 @@ Partial Public Class EDGE_Handler
                                 If ((Not (row1.IsNull("warning_level")) AndAlso (Not (row1.IsNull("warning_level_min"))))) Then
                                     Dim wl_value As Double = Double.Parse(row1.Item("warning_level").ToString)
                                     Dim wl_min_value As Double = Double.Parse(row1.Item("warning_level_min").ToString)
-                                    ' The running band is seeded from this row only on the first
-                                    ' action level. Later levels may only tighten it: the upper
+                                    ' Each limit of the running band is seeded from the first
+                                    ' action level that supplies it. Later levels may only tighten it: the upper
                                     ' limit takes the lower value and the lower limit takes the
                                     ' higher value. For example, a first level of 2..10 and a
                                     ' second of 3..8 gives 3..8. A second level of 1..12 keeps
                                     ' 2..10.
-                                    If (rowCounter = 0) Then
+                                    If (Not warning_level_seeded) Then
                                         warning_level_value = Double.Parse(row1.Item("warning_level").ToString)
+                                        warning_level_seeded = True
+                                    End If
+                                    If (Not warning_level_min_seeded) Then
                                         warning_level_min_value = Double.Parse(row1.Item("warning_level_min").ToString)
+                                        warning_level_min_seeded = True
                                     End If
 
                                     If (wl_value > warning_level_value) Then
@@ -282,8 +292,9 @@ Partial Public Class EDGE_Handler
                                     End If
                                 ElseIf (Not (row1.IsNull("warning_level"))) Then
                                     Dim wl_value As Double = Double.Parse(row1.Item("warning_level").ToString)
-                                    If (rowCounter = 0) Then
+                                    If (Not warning_level_seeded) Then
                                         warning_level_value = Double.Parse(row1.Item("warning_level").ToString)
+                                        warning_level_seeded = True
                                     End If
                                     If (wl_value > warning_level_value) Then
                                         wl_value = warning_level_value
@@ -296,8 +307,9 @@ Partial Public Class EDGE_Handler
                                     End If
                                 ElseIf (Not (row1.IsNull("warning_level_min"))) Then
                                     Dim wl_min_value As Double = Double.Parse(row1.Item("warning_level_min").ToString)
-                                    If (rowCounter = 0) Then
+                                    If (Not warning_level_min_seeded) Then
                                         warning_level_min_value = Double.Parse(row1.Item("warning_level_min").ToString)
+                                        warning_level_min_seeded = True
                                     End If
                                     If (wl_min_value < warning_level_min_value) Then
                                         wl_min_value = warning_level_min_value
