@@ -149,7 +149,7 @@ Partial Public Class EDGE_Handler
                         End Select
 
                         If Not .IsNull("vol_unit") Then
-                            Select Case .Item("purge_vol_unit").ToString.Trim.ToLower
+                            Select Case .Item("vol_unit").ToString.Trim.ToLower
 
                                 Case "gallon", "gal", "gal.", "g", "gallons"
                                     ' These factors are per cubic metre. Dividing by multiple³
