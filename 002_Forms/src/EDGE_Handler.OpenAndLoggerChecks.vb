@@ -76,9 +76,9 @@ Partial Public Class EDGE_Handler : Inherits SyreRa.EDP.EddCustomHandler
 
         Dim tResult As String = String.Empty
 
-        ' Only a value of exactly four characters is changed, for example "1430" becomes "14:30".
-        ' Everything else is returned as given. sampleTime must not be Nothing.
-        If sampleTime.IndexOf(":"c) > 0 And sampleTime.Length < 4 Then
+        ' Only a value of exactly four characters with no colon is changed, for example "1430"
+        ' becomes "14:30". Everything else is returned as given. sampleTime must not be Nothing.
+        If sampleTime.IndexOf(":"c) > 0 And sampleTime.Length <= 4 Then
             tResult = sampleTime
         ElseIf sampleTime.Length = 4 Then
             sampleTime = Microsoft.VisualBasic.Left(sampleTime, 2) & ":" & Microsoft.VisualBasic.Right(sampleTime, 2)
@@ -116,7 +116,7 @@ Partial Public Class EDGE_Handler : Inherits SyreRa.EDP.EddCustomHandler
                 If equipTable IsNot Nothing Then
                     If Not e.Row.IsNull("activity_type") AndAlso e.Row("activity_type") = equipmentActivityType Then
                         ' Only the first in-use equipment row at the location is taken.
-                        Dim rViewRow() As DataRow = equipTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode, operationStatus))
+                        Dim rViewRow() As DataRow = equipTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode.Replace("'", "''"), operationStatus))
                         If rViewRow.Count > 0 Then
                             e.Row("equipment_code") = rViewRow(0)("equipment_code").ToString
                         End If
@@ -152,7 +152,7 @@ Partial Public Class EDGE_Handler : Inherits SyreRa.EDP.EddCustomHandler
 
                 If dt_equipmentTable IsNot Nothing Then
                     'We will always have one Datalogger in use at a location
-                    Dim rViewRow() As DataRow = dt_equipmentTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode, operationStatus))
+                    Dim rViewRow() As DataRow = dt_equipmentTable.Select(String.Format("sys_loc_code = '{0}' and operation_status = '{1}'", sysLocCode.Replace("'", "''"), operationStatus))
                     ' When no logger is found, datalogger_specific keeps its previous value while
                     ' datalogger_present becomes "No".
                     If rViewRow.Count > 0 Then
@@ -192,7 +192,7 @@ Partial Public Class EDGE_Handler : Inherits SyreRa.EDP.EddCustomHandler
             sysLocCode = e.Row("sys_loc_code").ToString
             equipmentCode = e.Row("equipment_code").ToString
             ' Only the first partner row is used when several match.
-            Dim rViewRow() As DataRow = LocationParameter_v1.Select(String.Format("sys_loc_code = '{0}' AND parameter_code = '{1}' AND equipment_code = '{2}'", sysLocCode, parameterCode, equipmentCode))
+            Dim rViewRow() As DataRow = LocationParameter_v1.Select(String.Format("sys_loc_code = '{0}' AND parameter_code = '{1}' AND equipment_code = '{2}'", sysLocCode.Replace("'", "''"), parameterCode.Replace("'", "''"), equipmentCode.Replace("'", "''")))
             If rViewRow.Count > 0 Then
                 'install_date
                 If parameterCode = equipmentActivityInstalledDate Then
@@ -281,14 +281,14 @@ Partial Public Class EDGE_Handler : Inherits SyreRa.EDP.EddCustomHandler
                         If Efd.package.Tables.Contains("dt_equipment") Then
                             rtEquipmentTable = Efd.package.Tables("dt_equipment")
                         End If
-                        If rtEquipmentTable IsNot Nothing Then
-                            Dim rows() As DataRow = MEquipmentTable.Select(String.Format("sys_loc_code = '{0}'", sysLocationCode))
+                        If rtEquipmentTable IsNot Nothing AndAlso MEquipmentTable IsNot Nothing Then
+                            Dim rows() As DataRow = MEquipmentTable.Select(String.Format("sys_loc_code = '{0}'", sysLocationCode.Replace("'", "''")))
                             If rows.Count > 0 Then
                                 ' Every column value of the location's first row is tried as a
                                 ' code, including sys_loc_code itself. The first column whose code
                                 ' matches the wanted equipment_type wins.
                                 For Each col As Object In rows(0).ItemArray
-                                    Dim results() As DataRow = rtEquipmentTable.Select(String.Format("equipment_code = '{0}'", col))
+                                    Dim results() As DataRow = rtEquipmentTable.Select(String.Format("equipment_code = '{0}'", col.ToString.Replace("'", "''")))
                                     ' A code that appears more than once in dt_equipment is
                                     ' skipped.
                                     If results.Count = 1 Then
