@@ -53,6 +53,7 @@ Partial Public Class EDGE_Handler
 
         Dim columnsFound() As String = New String() {}
         Dim columnsFoundUpShift() As String = New String() {}
+        Dim sr As StreamReader = Nothing
 
         Try
 
@@ -61,10 +62,10 @@ Partial Public Class EDGE_Handler
 
             ' An empty file skips straight to FinalizeLoad with bSuccess still True, so it counts
             ' as a successful load of zero rows.
-            If File.OpenRead(filename).Length <= 0 Then Exit Try
+            If New FileInfo(filename).Length <= 0 Then Exit Try
 
             ' Encoding.Default is the system ANSI code page, not UTF-8.
-            Dim sr As StreamReader = New StreamReader(File.OpenRead(filename), System.Text.Encoding.Default)
+            sr = New StreamReader(File.OpenRead(filename), System.Text.Encoding.Default)
             targetTable.Filename = filename
             targetTable.FileExtension = Path.GetExtension(filename)
 
@@ -181,9 +182,8 @@ Partial Public Class EDGE_Handler
             ' Here there is a line which contains the units
             ' we are reading in the data now
 
-            ' Ignore the 'unit' row and read in the data into the table with appropriate
+            ' The 'unit' row was already read above; read in the data into the table with appropriate
             ' column headers
-            sr.ReadLine()
 
             Do While sr.Peek() >= 0
 
@@ -268,6 +268,10 @@ Partial Public Class EDGE_Handler
             Message.Show(ex)
             bSuccess = False
 
+        Finally
+            If sr IsNot Nothing Then
+                sr.Close()
+            End If
         End Try
 
         ' Finalizes the Load and unregisters the table
@@ -290,15 +294,16 @@ Partial Public Class EDGE_Handler
         Dim delimitedHeaderLine() As String
         Dim sLocationCode As String = String.Empty
         Dim sDateTime As String = String.Empty
+        Dim sr As StreamReader = Nothing
 
         Try
 
             ' Initializes the Load and registers the table for the Load and Append functions
             targetTable.InitializeLoad()
 
-            If File.OpenRead(filename).Length <= 0 Then Exit Try
+            If New FileInfo(filename).Length <= 0 Then Exit Try
 
-            Dim sr As StreamReader = New StreamReader(File.OpenRead(filename), System.Text.Encoding.Default)
+            sr = New StreamReader(File.OpenRead(filename), System.Text.Encoding.Default)
             targetTable.Filename = filename
             targetTable.FileExtension = Path.GetExtension(filename)
 
@@ -385,6 +390,10 @@ Partial Public Class EDGE_Handler
             Message.Show(ex)
             bSuccess = False
 
+        Finally
+            If sr IsNot Nothing Then
+                sr.Close()
+            End If
         End Try
 
         ' Finalizes the Load and unregisters the table
@@ -418,8 +427,8 @@ Partial Public Class EDGE_Handler
         For i = i To lines.Count - 1
             Dim fields = lines(i).Split(","c)
             Dim columns = fields.Select(Function(field) field)
-            Dim row = rstTable.Rows.Add()
             If columns.Count > 2 Then
+                Dim row = rstTable.Rows.Add()
                 row("datalogger_id") = loggerId
                 row("date") = GetRSTDate(columns.ElementAtOrDefault(0))
                 row("pressure_transducer_a") = columns.ElementAtOrDefault(1)
@@ -450,15 +459,16 @@ Partial Public Class EDGE_Handler
         Dim sId As String = String.Empty
         Dim sDepthToWater As String = String.Empty
         Dim sUnit As String = String.Empty
+        Dim sr As StreamReader = Nothing
 
         Try
 
             ' Initializes the Load and registers the table for the Load and Append functions
             targetTable.InitializeLoad()
 
-            If File.OpenRead(filename).Length <= 0 Then Exit Try
+            If New FileInfo(filename).Length <= 0 Then Exit Try
 
-            Dim sr As StreamReader = New StreamReader(File.OpenRead(filename), System.Text.Encoding.Default)
+            sr = New StreamReader(File.OpenRead(filename), System.Text.Encoding.Default)
             targetTable.Filename = filename
             targetTable.FileExtension = Path.GetExtension(filename)
 
@@ -513,6 +523,10 @@ Partial Public Class EDGE_Handler
             Message.Show(ex)
             bSuccess = False
 
+        Finally
+            If sr IsNot Nothing Then
+                sr.Close()
+            End If
         End Try
 
         ' Finalizes the Load and unregisters the table
@@ -749,6 +763,7 @@ Partial Public Class EDGE_Handler
             End While
             success = True
         Catch ex As Exception
+            Message.Show(ex)
         Finally
             If sr IsNot Nothing Then
                 sr.Close()
