@@ -164,7 +164,7 @@ Partial Public Class EDGE_Handler
     ''' empty string, and the result is formatted with "G" in the current culture.
     ''' </summary>
     Public Function GetRSTDate(ByVal timeValue As String) As String
-        timeValue = timeValue.Replace("/", "-")
+        If timeValue IsNot Nothing Then timeValue = timeValue.Replace("/", "-")
         Dim provider As CultureInfo = CultureInfo.CreateSpecificCulture("en-US")
         Dim t As DateTime = System.DateTime.MinValue
         If timeValue IsNot Nothing AndAlso Not timeValue.Equals(String.Empty) Then
@@ -304,7 +304,7 @@ Partial Public Class EDGE_Handler
                     If Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_1")), constanValues.constandG) AndAlso Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_2")), constanValues.constandK) AndAlso Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_3")), constanValues.constandR) AndAlso Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_4")), constanValues.constandT) Then
                         ' custom_field_5 is optional; when it does not parse, 2.31 is used as the
                         ' conversion ratio.
-                        If Not Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_5")), constanValues.conversionRatio) Then
+                        If dr.IsDBNull(dr.GetOrdinal("custom_field_5")) OrElse Not Double.TryParse(dr.GetString(dr.GetOrdinal("custom_field_5")), constanValues.conversionRatio) Then
                             constanValues.conversionRatio = 2.31
                         End If
                         depth = dr.GetValue(dr.GetOrdinal("depth")).ToString()
@@ -319,7 +319,7 @@ Partial Public Class EDGE_Handler
                 If rows.Length > 0 Then
                     constanValues = New ConstanValues()
                     If Double.TryParse(rows(0).Item("custom_field_1"), constanValues.constandG) AndAlso Double.TryParse(rows(0).Item("custom_field_2"), constanValues.constandK) AndAlso Double.TryParse(rows(0).Item("custom_field_3"), constanValues.constandR) AndAlso Double.TryParse(rows(0).Item("custom_field_4"), constanValues.constandT) Then
-                        If Not Double.TryParse(rows(0).Item("custom_field_5"), constanValues.conversionRatio) Then
+                        If Not Double.TryParse(rows(0).Item("custom_field_5").ToString(), constanValues.conversionRatio) Then
                             constanValues.conversionRatio = 2.31
                         End If
                         depth = rows(0).Item("depth").ToString()
@@ -333,7 +333,7 @@ Partial Public Class EDGE_Handler
                 If rows.Length > 0 Then
                     constanValues = New ConstanValues()
                     If Double.TryParse(rows(0).Item("custom_field_1"), constanValues.constandG) AndAlso Double.TryParse(rows(0).Item("custom_field_2"), constanValues.constandK) AndAlso Double.TryParse(rows(0).Item("custom_field_3"), constanValues.constandR) AndAlso Double.TryParse(rows(0).Item("custom_field_4"), constanValues.constandT) Then
-                        If Not Double.TryParse(rows(0).Item("custom_field_5"), constanValues.conversionRatio) Then
+                        If Not Double.TryParse(rows(0).Item("custom_field_5").ToString(), constanValues.conversionRatio) Then
                             constanValues.conversionRatio = 2.31
                         End If
                         depth = rows(0).Item("depth").ToString()
@@ -353,7 +353,7 @@ Partial Public Class EDGE_Handler
                 ' earliest start_date is used.
                 Dim sqlLoc As String = String.Format("SELECT [datum_value] FROM [dt_measure_datum] where [dt_measure_datum].sys_loc_code = '{0}' order by dt_measure_datum.start_date", EscapeQuotes(sysLocCode))
                 Me.Efd.Package.Connection.Open()
-                Dim collarElev As String = CStr(Me.Efd.Package.Connection.ExecuteScalar(sqlLoc))
+                Dim collarElev As String = System.Convert.ToString(Me.Efd.Package.Connection.ExecuteScalar(sqlLoc))
                 If Double.TryParse(depth, constanValues.depthOfTransducer) AndAlso Double.TryParse(collarElev, constanValues.collarElev) Then
                     constanValues.waterConstFound = True
                 Else
