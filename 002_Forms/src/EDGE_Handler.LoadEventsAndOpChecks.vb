@@ -163,6 +163,7 @@ Partial Public Class EDGE_Handler
                     ' Each test reads the value as updated by the tests before it. A replacement
                     ' code equal to a later source code is remapped again, so the order of these
                     ' blocks matters.
+                    If table.Rows(ndxRow).IsNull("segment_type") Then Continue For
                     If table.Rows(ndxRow)("segment_type") = "END_CAP" Then
                         table.Rows(ndxRow)("segment_type") = segment_END_CAP
                     End If
