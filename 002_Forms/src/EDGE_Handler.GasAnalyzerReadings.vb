@@ -323,7 +323,7 @@ Partial Public Class EDGE_Handler
         ' The unit for "CHOSEN 1" is cached from the first row that reaches this check, like every
         ' other column.
         If Not units.ContainsKey("CHOSEN 1") Then StoreUnit(eddRow, "CHOSEN 1")
-        Return eddRow.IsNull("CHOSEN 1") AndAlso Not eddRow.IsNull("CHOSEN 1") AndAlso eddRow.Item("CHOSEN 1").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "CHOSEN 1").Length > 0
+        Return Not eddRow.IsNull("CHOSEN 1") AndAlso eddRow.Item("CHOSEN 1").ToString.Length > 0 AndAlso GetParamCode(eddRow, targetRow, "CHOSEN 1").Length > 0
     End Function
 
     Public Function GetCHOSEN1ParamCode( _
