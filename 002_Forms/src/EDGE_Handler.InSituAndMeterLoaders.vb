@@ -369,7 +369,7 @@ Partial Public Class EDGE_Handler
 
         If (eddRow("activity_type").ToString.Equals(equipmentActivityType) And _
             eddRow("parameter_code").ToString.Equals(equipmentActivityInstalled)) AndAlso _
-            eddRow("parameter_value").ToString.Length > 1 Then
+            eddRow("parameter_value").ToString.Length > 0 Then
 
             installDate = eddRow("measurement_date").ToString
 
@@ -505,11 +505,12 @@ Partial Public Class EDGE_Handler
         Dim timestring As String = String.Empty
         Dim columns As String()
         Dim colIndex As New List(Of Integer)
+        Dim stream As StreamReader = Nothing
 
         Try
 
             fieldDataTable.InitializeLoad()
-            Dim stream As StreamReader = New StreamReader(File.OpenRead(filename), Encoding.Default)
+            stream = New StreamReader(File.OpenRead(filename), Encoding.Default)
 
             ' RPT - CASRN
             ' RPT - Units
@@ -598,11 +599,18 @@ Partial Public Class EDGE_Handler
             End While
 
             stream.Close()
+            result = True
 
         Catch ex As Exception
 
             Message.Show(ex)
             result = False
+
+        Finally
+
+            If stream IsNot Nothing Then
+                stream.Close()
+            End If
 
         End Try
 
