@@ -405,7 +405,7 @@ Partial Public Class EDGE_Handler
                         ' non-empty are checked. The unit code must exist exactly as written in
                         ' rt_unit.
                         If currentColumn.ColumnName.ToLower.StartsWith("field") AndAlso Not String.IsNullOrEmpty(row(coli).ToString) _
-                            AndAlso Me.Efd.package.Tables("rt_unit").Select(String.Format("unit_code = '{0}'", row(coli).ToString)).Count() = 0 Then
+                            AndAlso Me.Efd.package.Tables("rt_unit").Select(String.Format("unit_code = '{0}'", row(coli).ToString.Replace("'", "''"))).Count() = 0 Then
                             invalidUnitColumns.Add(coli)
                             AddError(row, eddTable.Columns(coli), EddErrors.UnitNotFound)
                         End If
@@ -426,6 +426,7 @@ Partial Public Class EDGE_Handler
                     Next
                 End If
             ElseIf Not eddTable.IsCommentRow(row) Then
+                locdepth = False
                 If Not row.IsNull("Date") Then
                     If DateTime.TryParse(row("Date").ToString, eddDateTime) Then
 
@@ -445,7 +446,7 @@ Partial Public Class EDGE_Handler
                             locdepth = True
                         Else
                             locdepth = False
-                            Dim searchString As String = String.Format("sys_loc_code = '{0}'", row("sys_loc_code"))
+                            Dim searchString As String = String.Format("sys_loc_code = '{0}'", row("sys_loc_code").ToString.Replace("'", "''"))
                             If hasdepth Then
                                 searchString = String.Format("{0} and start_depth = '{1}'", searchString, depth.ToString())
                             End If
