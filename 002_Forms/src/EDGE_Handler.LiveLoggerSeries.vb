@@ -9,7 +9,7 @@ Partial Public Class EDGE_Handler
 
     ''' <summary>
     ''' Returns the cell at commentDataPosition from the first row whose first cell starts with
-    ''' commentName. The result is cached per comment name and position.
+    ''' commentName. The result is cached per table, comment name and position.
     ''' </summary>
     Public Function GetHeaderInfo(ByVal eddRow As DataRow, ByVal commentName As String, ByVal commentDataPosition As Integer) As Object
         ' Static locals in an instance method live for the life of this handler object, so every
@@ -17,10 +17,9 @@ Partial Public Class EDGE_Handler
         ' table. Nothing ever clears it.
         Static headerCache As New Dictionary(Of String, String)
         Static headerKey As String = String.Empty
-        ' The key holds only the comment name and the position, not the table. For example,
-        ' "#series" and 3 give "#series3". A later table with the same comment and position gets
-        ' the value cached from the first table read.
-        headerKey = commentName & commentDataPosition.ToString()
+        ' The key holds the table name, the comment name and the position. For example, table
+        ' "Data", "#series" and 3 give "Data|#series3". Each table keeps its own cached values.
+        headerKey = eddRow.Table.TableName & "|" & commentName & commentDataPosition.ToString()
         If Not headerCache.ContainsKey(headerKey) Then
             Dim headerValue As String = Nothing
             Dim table As DataTable = eddRow.Table
