@@ -205,7 +205,7 @@ Partial Public Class EDGE_Handler
                             ' A unit of "remark", in any case, is accepted without a lookup in
                             ' rt_unit.
                             If String.Compare(eddColumnName, "remark", True) <> 0 Then
-                                If Efd.package.Tables("rt_unit").Select(String.Format("unit_code = '{0}'", eddColumnName)).Count = 0 Then
+                                If Efd.package.Tables("rt_unit").Select(String.Format("unit_code = '{0}'", eddColumnName.Replace("'", "''"))).Count = 0 Then
                                     ' Several unit rows can flag the same column; the list keeps
                                     ' each column index once, so the second pass does not add the
                                     ' error twice.
@@ -221,7 +221,7 @@ Partial Public Class EDGE_Handler
                 ElseIf readingRow(0).ToString.ToLower.StartsWith(CommentIndicator(0).ToString & "depth_unit") Then
                     Dim unitName As String = readingRow(1).ToString
                     If (Not String.IsNullOrEmpty(unitName)) Then
-                        If Efd.package.Tables("rt_unit").Select(String.Format("unit_code = '{0}'", unitName)).Count = 0 Then
+                        If Efd.package.Tables("rt_unit").Select(String.Format("unit_code = '{0}'", unitName.Replace("'", "''"))).Count = 0 Then
                             ' This flag is set by the depth unit check, and the second pass tags
                             ' every data row with the depth unit error when it is set.
                             facCodeWrong = True
@@ -253,7 +253,7 @@ Partial Public Class EDGE_Handler
                     Dim Locode As String = readingRow.Item(1).ToString
 
                     ' First check for LOCODE in location_v1, then in dt_location
-                    If String.IsNullOrEmpty(Locode) OrElse (Efd.Tables("location_v1").Select(String.Format("sys_loc_code = '{0}'", Locode)).Count = 0 AndAlso Efd.package.Connection.ExecuteScalar(String.Format("select sys_loc_code from dt_location where facility_id = {0} and sys_loc_code='{1}'", Efd.package.Connection.FacilityId, Locode.Replace("'", "''"))) Is Nothing) Then
+                    If String.IsNullOrEmpty(Locode) OrElse (Efd.Tables("location_v1").Select(String.Format("sys_loc_code = '{0}'", Locode.Replace("'", "''"))).Count = 0 AndAlso Efd.package.Connection.ExecuteScalar(String.Format("select sys_loc_code from dt_location where facility_id = {0} and sys_loc_code='{1}'", Efd.package.Connection.FacilityId, Locode.Replace("'", "''"))) Is Nothing) Then
                         locodeMissing = True
                         AddError(readingRow, readingRow.Table.Columns(1), EddErrors.EDD_IMPORT_SAMPLE_LOCATION_ID_NOT_FOUND)
                     End If
