@@ -505,11 +505,11 @@ Partial Public Class EDGE_Handler
                             flowError = True
                             noFlowErrorMessage = String.Format("Could not calculate flow total because one or more values is not numeric: '{0}'", row("interval_flow").ToString)
                         End If
-                    End If
-                Else
-                    If Not groupFlowMethod.ToLower.Contains("culvert") OrElse flowHasValue Then
-                        flowError = True
-                        noFlowErrorMessage = "Could not calculate flow total because one or more rows are missing interval_flow"
+                    ElseIf Not row("flow_method").ToString.ToLower.Contains("curve") Then
+                        If Not groupFlowMethod.ToLower.Contains("culvert") OrElse flowHasValue Then
+                            flowError = True
+                            noFlowErrorMessage = "Could not calculate flow total because one or more rows are missing interval_flow"
+                        End If
                     End If
                 End If
             Next
@@ -550,7 +550,7 @@ Partial Public Class EDGE_Handler
                     If flRow.IsNull("flow_method") Then
                         flRow("flow_method") = groupFlowMethod
                     End If
-                    If flowHasValue Then
+                    If flowHasValue AndAlso Not flowError Then
                         flRow("instant_flow") = Math.Round(velocityavg, 3)
                         flRow("instant_flow_unit") = intervalFlowUnit
                         ' New remark text is appended after "; " and existing text is kept, so
