@@ -348,8 +348,8 @@ Partial Public Class EDGE_Handler
         Dim facilityRow As DataRow = Nothing
         Dim test_value As String = String.Empty
         ' The name is built only for the equipment activity type and test name, when the proposed
-        ' value and sys_loc_code are both non-empty.
-        If e.Row("activity_type").ToString.Equals(equipmentActivityType) AndAlso Not e.ProposedValue.ToString.Equals(String.Empty) AndAlso e.Row("parameter_code").ToString.Equals(equipmentActivityTestname) AndAlso Not e.Row("sys_loc_code").ToString.Equals(String.Empty) Then
+        ' value, sys_loc_code and measurement_date are all non-empty.
+        If e.Row("activity_type").ToString.Equals(equipmentActivityType) AndAlso Not e.ProposedValue.ToString.Equals(String.Empty) AndAlso e.Row("parameter_code").ToString.Equals(equipmentActivityTestname) AndAlso Not e.Row("sys_loc_code").ToString.Equals(String.Empty) AndAlso Not e.Row("measurement_date").ToString.Equals(String.Empty) Then
             ' With several rows, a facility row is taken only when row 0 is a comment row, and
             ' then row 1 is used. Otherwise the test name is built without a facility code.
             If (Me.Facility_ReadOnly.Rows.Count > 1) Then
@@ -364,8 +364,8 @@ Partial Public Class EDGE_Handler
             If Not facilityRow Is Nothing Then
                 Dim facilityCode = facilityRow.Item("facility_code").ToString
                 Dim SysLocCode = e.Row.Item("sys_loc_code").ToString
-                ' CDate needs measurement_date to hold a date here, because only sys_loc_code is
-                ' checked beforehand.
+                ' CDate needs measurement_date to hold a date here; only its presence is checked
+                ' beforehand.
                 Dim dateValue = CDate(e.Row.Item("measurement_date"))
                 ' Facility "F1" and location "MW-01" give "F1-MW-01-" followed by the date as
                 ' MMddyyyy.
