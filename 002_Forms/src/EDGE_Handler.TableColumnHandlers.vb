@@ -227,7 +227,7 @@ Partial Public Class EDGE_Handler
             If Not dataRow.IsNull("sys_loc_code") AndAlso Not dataRow.IsNull("cas_rn") _
                 AndAlso dataRow("cas_rn").ToString().ToUpper().Equals(purgeSchemaField.ToUpper()) Then
 
-                Dim expression As String = "sys_loc_code = '" + dataRow("sys_loc_code") + "' and cas_rn = '" + purgeSchemaField + "'"
+                Dim expression As String = "sys_loc_code = '" + dataRow("sys_loc_code").ToString().Replace("'", "''") + "' and cas_rn = '" + purgeSchemaField + "'"
                 Dim rows As DataRow() = dataRow.Table.[Select](expression)
                 If rows.Length > 0 Then
                     Dim purgeTotal As Double = 0
@@ -242,7 +242,7 @@ Partial Public Class EDGE_Handler
 
                     ' Every WaterLevel_Purge row at this location gets the same total. This
                     ' happens only when at least one purge result row exists there.
-                    Dim dataRows As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").[Select]("sys_loc_code = '" + dataRow("sys_loc_code") + "'")
+                    Dim dataRows As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").[Select]("sys_loc_code = '" + dataRow("sys_loc_code").ToString().Replace("'", "''") + "'")
                     For Each wlrow As DataRow In dataRows
                         wlrow("purge_vol") = purgeTotal
                     Next
@@ -374,11 +374,11 @@ Partial Public Class EDGE_Handler
                 bufferVaule = e.Row("buffer_ph")
                 ' buffer_ph 4 allows 127 to 227 mV, 7 allows -50 to 50, and 10 allows -227 to
                 ' -127. Any other buffer value gets no mV range check.
-                If (bufferVaule = "4") Then
+                If (Not IsDBNull(bufferVaule) AndAlso bufferVaule = "4") Then
                     CheckRangeField(e, "mv", "127", "227")
-                ElseIf (bufferVaule = "7") Then
+                ElseIf (Not IsDBNull(bufferVaule) AndAlso bufferVaule = "7") Then
                     CheckRangeField(e, "mv", "-50", "50")
-                ElseIf (bufferVaule = "10") Then
+                ElseIf (Not IsDBNull(bufferVaule) AndAlso bufferVaule = "10") Then
                     CheckRangeField(e, "mv", "-227", "-127")
                 End If
         End Select
