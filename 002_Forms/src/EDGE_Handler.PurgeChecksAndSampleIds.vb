@@ -231,10 +231,9 @@ Partial Public Class EDGE_Handler
             For Each sn In snrows
 
                 If Not IsCommentRow(sn) AndAlso Not sn.IsNull("sampler") Then
-                    ' Every pass writes the first row of the date-sorted result. The sampler
-                    ' therefore always comes from the earliest-dated row that has one, not from
-                    ' the row being iterated.
-                    e.Row("sampler") = snrows(0)("sampler")
+                    ' The sampler comes from the earliest-dated non-comment row that has one.
+                    e.Row("sampler") = sn("sampler")
+                    Exit For
 
                 End If
             Next
@@ -345,7 +344,7 @@ Partial Public Class EDGE_Handler
                     ' Rows without an EDGE_rowID go through the duplicate check. Rows that have
                     ' one take the code directly.
                     If String.IsNullOrEmpty(dr("EDGE_rowID").ToString) Then
-                        Dim sysCodeExist As String = String.Format("sys_sample_code='{0}'", customSysCode)
+                        Dim sysCodeExist As String = String.Format("sys_sample_code='{0}'", customSysCode.Replace("'", "''"))
                         Dim count As Double = Efd.Tables.Item(e.Row.Table.TableName).Select(sysCodeExist).Count
                         ' With copyCounter at 0 the code is kept while fewer than two rows of this
                         ' table hold it. At 1 it is kept only if no row holds it yet.
@@ -371,7 +370,7 @@ Partial Public Class EDGE_Handler
                             Dim genBio As DataRow()
                             ' Purge rows at this location that still carry the old sample code are
                             ' moved to the new code, so they stay linked to this sample.
-                            genBio = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString(), oldSysCode))
+                            genBio = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString().Replace("'", "''"), oldSysCode.Replace("'", "''")))
                             For Each normalRow As DataRow In genBio
                                 normalRow.Item("sys_sample_code") = customSysCode
 
@@ -429,7 +428,7 @@ Partial Public Class EDGE_Handler
             If (Not isSysCodeEmpty) Then
                 oldSysCode = dr("sys_sample_code").ToString
             End If
-            Dim sampleExists As Boolean = Efd.Tables.Item("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSysCode)).Length > 0
+            Dim sampleExists As Boolean = Efd.Tables.Item("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", oldSysCode.Replace("'", "''"))).Length > 0
             If schemaSPM.ToUpper = "REPLACE" OrElse Not sampleExists Then
                 Dim locSysCode As String = String.Empty
                 Dim sampleDate As DateTime = DateTime.MinValue
@@ -442,7 +441,7 @@ Partial Public Class EDGE_Handler
                 If dr("sys_loc_code").ToString.Length > 0 Then
                     locSysCode = String.Format("{0}", dr("sys_loc_code").ToString)
                     If String.IsNullOrEmpty(dr("EDGE_rowID").ToString) Then
-                        Dim sysCodeExist As String = String.Format("sys_sample_code='{0}'", locSysCode)
+                        Dim sysCodeExist As String = String.Format("sys_sample_code='{0}'", locSysCode.Replace("'", "''"))
                         Dim count As Double = Efd.Tables.Item(e.Row.Table.TableName).Select(sysCodeExist).Count
                         ' This is the same duplicate rule as the custom code path: fewer than two
                         ' holders when copyCounter is 0, and none when it is 1.
@@ -467,7 +466,7 @@ Partial Public Class EDGE_Handler
                             Dim genBio As DataRow()
                             ' Purge rows at this location with the old code move to the new code.
                             ' They also take this row's sample date when it parsed.
-                            genBio = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString(), oldSysCode))
+                            genBio = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", dr("sys_loc_code").ToString().Replace("'", "''"), oldSysCode.Replace("'", "''")))
                             For Each normalRow As DataRow In genBio
                                 normalRow.Item("sys_sample_code") = locSysCode
                                 If sampleDate <> DateTime.MinValue Then
