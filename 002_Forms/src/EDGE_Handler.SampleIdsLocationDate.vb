@@ -32,7 +32,7 @@ Partial Public Class EDGE_Handler
                 If SampleId = False Then
                     SampleCode = SampleRow("sys_sample_code").ToString
                 End If
-                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode)).Length > 0
+                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode.Replace("'", "''"))).Length > 0
                 ' Generation runs when schemaSPM is "REPLACE" in any case, or when no SampleSPM_v1
                 ' row holds the current code. schemaSPM must not be Nothing here, because ToUpper
                 ' is called on it.
@@ -78,7 +78,7 @@ Partial Public Class EDGE_Handler
                             ' Rows with an EDGE_rowID take the generated code directly. They get
                             ' no duplicate check and no water level update.
                             If String.IsNullOrEmpty(SampleRow("EDGE_rowID").ToString) Then
-                                criteria = String.Format("sys_sample_code='{0}'", fld_samp_id)
+                                criteria = String.Format("sys_sample_code='{0}'", fld_samp_id.Replace("'", "''"))
                                 count = Efd.Tables(e.Row.Table.TableName).Select(criteria).Count
 
                                 ' A code is accepted when fewer than 2 - copyCounter rows already
@@ -112,7 +112,7 @@ Partial Public Class EDGE_Handler
                                     Next
 
                                     'end child
-                                    Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString, SampleCode))
+                                    Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString.Replace("'", "''"), SampleCode.Replace("'", "''")))
                                     ' Water level rows are matched on the code the sample had
                                     ' before it was overwritten, so purge records follow the
                                     ' renamed sample and take its date. When the sample had no
@@ -179,7 +179,7 @@ Partial Public Class EDGE_Handler
                 If SampleId = False Then
                     SampleCode = SampleRow("sys_sample_code").ToString
                 End If
-                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode)).Length > 0
+                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode.Replace("'", "''"))).Length > 0
                 If (schemaSPM.ToUpper = "REPLACE" OrElse Not spmMatch) Then
                     Dim fld_samp_id As String = String.Empty
                     Dim by As String = "_"
@@ -234,7 +234,7 @@ Partial Public Class EDGE_Handler
                             Dim ChildSampleIDs As String
 
                             If String.IsNullOrEmpty(SampleRow("EDGE_rowID").ToString) Then
-                                criteria = String.Format("sys_sample_code='{0}'", fld_samp_id)
+                                criteria = String.Format("sys_sample_code='{0}'", fld_samp_id.Replace("'", "''"))
                                 count = Efd.Tables(e.Row.Table.TableName).Select(criteria).Count
                                 If count < 2 - copyCounter Then
                                     SampleRow("sys_sample_code") = fld_samp_id
@@ -264,7 +264,7 @@ Partial Public Class EDGE_Handler
                                     Next
 
                                     'end child
-                                    Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString, SampleCode))
+                                    Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString.Replace("'", "''"), SampleCode.Replace("'", "''")))
                                     For Each row As DataRow In wellShutIn
 
                                         row.Item("sys_sample_code") = fld_samp_id
@@ -324,7 +324,7 @@ Partial Public Class EDGE_Handler
                 If SampleId = False Then
                     SampleCode = SampleRow("sys_sample_code").ToString
                 End If
-                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode)).Length > 0
+                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode.Replace("'", "''"))).Length > 0
                 If (schemaSPM.ToUpper = "REPLACE" OrElse Not spmMatch) Then
                     Dim fld_samp_id As String = String.Empty
                     ' This generator defaults to "-" as separator, while the others default to
@@ -388,7 +388,7 @@ Partial Public Class EDGE_Handler
                                 Dim sameSampleID As DataRow()
                                 Dim ChildSampleIDs As String
                                 If String.IsNullOrEmpty(SampleRow("EDGE_rowID").ToString) Then
-                                    criteria = String.Format("sys_sample_code='{0}'", fld_samp_id)
+                                    criteria = String.Format("sys_sample_code='{0}'", fld_samp_id.Replace("'", "''"))
                                     count = Efd.Tables(e.Row.Table.TableName).Select(criteria).Count
                                     If count < 2 - copyCounter Then
 
@@ -415,7 +415,7 @@ Partial Public Class EDGE_Handler
                                         Next
 
                                         'end child
-                                        Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString, SampleCode))
+                                        Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString.Replace("'", "''"), SampleCode.Replace("'", "''")))
                                         For Each row As DataRow In wellShutIn
 
                                             row.Item("sys_sample_code") = fld_samp_id
@@ -476,7 +476,7 @@ Partial Public Class EDGE_Handler
                 If SampleId = False Then
                     SampleCode = SampleRow("sys_sample_code").ToString
                 End If
-                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode)).Length > 0
+                Dim spmMatch As Boolean = Efd.Tables("SampleSPM_v1").Select(String.Format("sys_sample_code='{0}'", SampleCode.Replace("'", "''"))).Length > 0
                 If (schemaSPM.ToUpper = "REPLACE" OrElse Not spmMatch) Then
                     Dim fld_samp_id As String = String.Empty
                     Dim by As String = "_"
@@ -522,13 +522,13 @@ Partial Public Class EDGE_Handler
                                 If smp_code.ToUpper = "FD" Or smp_code.ToUpper = "FR" Then
                                     Dim adderString As String = String.Empty
                                     ' The number is read from the current code. LastIndexOf finds
-                                    ' the last "F" (normally the one in "FD" or "FR"), and the +3
-                                    ' skips those two letters plus one separator character. A code
+                                    ' the last "F" (normally the one in "FD" or "FR"), and the offset
+                                    ' skips those two letters plus the separator. A code
                                     ' ending in "FD_2" therefore gives "2". With no "F" in the
-                                    ' code the substring starts at index 2, but the regex check
+                                    ' code the substring starts at index 1 plus the separator length, but the regex check
                                     ' below then fails and the text is not used.
-                                    If SampleCode.LastIndexOf("F"c) + 3 < SampleCode.Length Then
-                                        adderString = SampleCode.Substring(SampleCode.LastIndexOf("F"c) + 3)
+                                    If SampleCode.LastIndexOf("F"c) + 2 + by.Length < SampleCode.Length Then
+                                        adderString = SampleCode.Substring(SampleCode.LastIndexOf("F"c) + 2 + by.Length)
                                     End If
                                     ' The pattern matches a code ending in FD or FR, then the
                                     ' current separator, then optional digits. The separator is
@@ -610,7 +610,7 @@ Partial Public Class EDGE_Handler
                                 Dim sameSampleID As DataRow()
                                 Dim ChildSampleIDs As String
                                 If String.IsNullOrEmpty(SampleRow("EDGE_rowID").ToString) Then
-                                    criteria = String.Format("sys_sample_code='{0}'", fld_samp_id)
+                                    criteria = String.Format("sys_sample_code='{0}'", fld_samp_id.Replace("'", "''"))
                                     count = Efd.Tables(e.Row.Table.TableName).Select(criteria).Count
                                     If count < 2 - copyCounter Then
 
@@ -637,7 +637,7 @@ Partial Public Class EDGE_Handler
                                         Next
 
                                         'end child
-                                        Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString, SampleCode))
+                                        Dim wellShutIn As DataRow() = WaterLevel_Purge.Select(String.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", SampleRow("sys_loc_code").ToString.Replace("'", "''"), SampleCode.Replace("'", "''")))
                                         For Each row As DataRow In wellShutIn
 
                                             row.Item("sys_sample_code") = fld_samp_id
