@@ -532,11 +532,11 @@ Partial Public Class EDGE_Handler
                                 Dim sampleDate As String = r("sample_date").ToString
                                 Dim tempIdEnding As String
                                 ' The number runs from the end of the "-e" prefix up to the next
-                                ' "-", or to the end of the code. For "MW1-e3" the number is 3.
-                                If existingSampleCode.IndexOf("-", locLen) < 1 Then
+                                ' "-" or "(", or to the end of the code. For "MW1-e3" the number is 3.
+                                If existingSampleCode.IndexOfAny(New Char() {"-"c, "("c}, locLen) < 1 Then
                                     tempIdEnding = existingSampleCode.Substring(locLen)
                                 Else
-                                    tempIdEnding = existingSampleCode.Substring(locLen, existingSampleCode.IndexOf("-", locLen) - locLen)
+                                    tempIdEnding = existingSampleCode.Substring(locLen, existingSampleCode.IndexOfAny(New Char() {"-"c, "("c}, locLen) - locLen)
                                 End If
 
                                 ' Only the highest number is kept. With e1 and e3 present, the
