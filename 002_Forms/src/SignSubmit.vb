@@ -163,9 +163,9 @@ Partial Public Class SignSubmit
             Common.Resources.ImpersonateCulture()
 
             Dim filename As String = String.Format("{0:yyyyMMdd HHmmss}.{1}.{2}.zip", Date.Now, Facility, m_EFD.Schema.Id)
-            ' The test is case-sensitive. Any address not starting with lowercase "ftp" goes
+            ' The test ignores case. Any address not starting with "ftp" goes
             ' through web-service authentication and chunked upload.
-            If Not Me.SubmitURL.StartsWith("ftp") Then
+            If Not Me.SubmitURL.StartsWith("ftp", StringComparison.OrdinalIgnoreCase) Then
                 ' CancelAsync only sets this flag, so cancellation takes effect only at these
                 ' checks between steps.
                 If Me.BackgroundWorker1.CancellationPending Then
@@ -210,7 +210,7 @@ Partial Public Class SignSubmit
 
             Me.BackgroundWorker1.ReportProgress(0, "Sending EDD ...")
             Application.DoEvents()
-            If Me.SubmitURL.StartsWith("ftp") Then
+            If Me.SubmitURL.StartsWith("ftp", StringComparison.OrdinalIgnoreCase) Then
                 Try
                     ' SignAndSave leaves the stream positioned at its end, so it is rewound before
                     ' the FTP upload.
@@ -416,6 +416,7 @@ Partial Public Class SignSubmit
             End If
 
         Catch ex As Exception
+            log.Error(ex.Message, ex)
             ' After any load error the address combo stays editable so a URL can still be typed.
             Me.cmbSubmitURL.DropDownStyle = ComboBoxStyle.DropDown
         End Try
