@@ -248,8 +248,11 @@ Partial Public Class EDGE_Handler
         Next
 
         ' The two readings closest in time are used, with distance in absolute minutes rounded by
-        ' CInt. OrderBy is stable, so on a tie the row listed first wins. At least two rows with a
-        ' non-null datum_value are required; with fewer, First throws.
+        ' CInt. OrderBy is stable, so on a tie the row listed first wins. With a single reading,
+        ' its value is returned; with none, First throws.
+        If values.Count = 1 Then
+            Return values(0).value
+        End If
         Dim topTwoTimeSpans = values.OrderBy(Function(x) x.timeSpan).First()
         Dim lastTwoTimeSpans = values.OrderBy(Function(x) x.timeSpan).Skip(1).First()
 
@@ -301,7 +304,7 @@ Partial Public Class EDGE_Handler
                     ' interpolated from the two readings closest to it.
                     levelValue = InterpolatedValue(ds.Tables("dt_logger_datum").Select(), date1).Value
                 Else
-                    query = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", EscapeSqlText(levelSeriesId), date1.AddHours(3).ToString("yyyy-MM-dd"), date1.Subtract(TimeSpan.FromHours(3)).ToString("yyyy-MM-dd"))
+                    query = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", EscapeSqlText(levelSeriesId), date1.Subtract(TimeSpan.FromHours(3)).ToString("s"), date1.AddHours(3).ToString("s"))
                     If CType(Efd.package, DataSet).Tables.Contains("dt_logger_datum") Then
                         Dim rows = CType(Efd.package, DataSet).Tables("dt_logger_datum").Select(query)
                         If rows.Length > 0 Then
@@ -353,7 +356,7 @@ Partial Public Class EDGE_Handler
                 If ds.Tables.Contains("dt_logger_datum") AndAlso ds.Tables("dt_logger_datum").Rows.Count > 0 Then
                     levelValue = True
                 Else
-                    query = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", EscapeSqlText(levelSeriesId), date1.AddHours(3).ToString("yyyy-MM-dd"), date1.Subtract(TimeSpan.FromHours(3)).ToString("yyyy-MM-dd"))
+                    query = String.Format("logger_series_id = '{0}' and datum_utc_dt >= #{1}# and datum_utc_dt < #{2}#", EscapeSqlText(levelSeriesId), date1.Subtract(TimeSpan.FromHours(3)).ToString("s"), date1.AddHours(3).ToString("s"))
                     If CType(Efd.package, DataSet).Tables.Contains("dt_logger_datum") Then
                         Dim rows = CType(Efd.package, DataSet).Tables("dt_logger_datum").Select(query)
                         If rows.Length > 0 Then
@@ -590,7 +593,7 @@ Partial Public Class EDGE_Handler
         ' A cached entry is returned as is, whatever defaultValue is passed. After
         ' GetNewLiveLoggerId has cached a new id for a pair, GetLiveLoggerId returns that same id
         ' rather than DBNull.
-        Dim loggerId As Object = cacheValue
+        Dim loggerId As Object = defaultValue
         If loggerCode IsNot Nothing Then
             Dim cashedValue As String = loggerCode
             If sysLocCode IsNot Nothing Then
