@@ -168,7 +168,7 @@ Namespace SyreRa.EDGE
                 For Each taskRow As DataRow In spmTaskTable.Rows
 
                     ' SPM tasks use remark as their description instead of task_desc.
-                    If Not DirectCast(spmTaskTable, EddTable).IsCommentRow(taskRow) Then
+                    If Not DirectCast(spmTaskTable, EddTable).IsCommentRow(taskRow) AndAlso Not taskRow.IsNull(GetSPMTaskColKey()) Then
 
                         Dim taskCode As Object = taskRow.Item(GetSPMTaskColKey())
                         If Not taskCodes.Contains(CStr(taskCode)) Then
@@ -210,15 +210,16 @@ Namespace SyreRa.EDGE
 
             ' On cancel, the data set is left untouched and the caller gets False.
             If awin.ShowDialog(SyreRa.EDGE.Forms.Main.GetInstance()) = System.Windows.Forms.DialogResult.Cancel Then
+                awin.Dispose()
                 Return False
             End If
             loadEDP = awin.LoadEDP
 
 
             ' Walks backwards so deleting a row does not shift the indexes still to be visited.
-            ' Newly added rows are removed from the collection outright on Delete. Index 0 is not
-            ' visited by this loop. This bottle cleanup runs before every choice below.
-            For i As Integer = edd.Tables("ContractMagSPM_Bottles").Rows.Count - 1 To 1 Step -1
+            ' Newly added rows are removed from the collection outright on Delete. This bottle
+            ' cleanup runs before every choice below.
+            For i As Integer = edd.Tables("ContractMagSPM_Bottles").Rows.Count - 1 To 0 Step -1
                 If edd.Tables("ContractMagSPM_Bottles").Rows(i).Item("chain_of_custody").ToString.Equals(String.Empty) Then
                     edd.Tables("ContractMagSPM_Bottles").Rows(i).Delete()
                 End If
@@ -266,7 +267,7 @@ Namespace SyreRa.EDGE
                     End If
                 Next
                 'restore location rows
-                For i As Integer = edd.Tables("Location_v1").Rows.Count - 1 To 1 Step -1
+                For i As Integer = edd.Tables("Location_v1").Rows.Count - 1 To 0 Step -1
 
                     Dim photoColInfos() As DataRow = Format.Config.GetFileAttachementInfo("Location_v1")
                     If photoColInfos Is Nothing = False Then
@@ -279,7 +280,7 @@ Namespace SyreRa.EDGE
                     End If
                 Next
 
-                For i As Integer = edd.Tables("FieldSample_v1").Rows.Count - 1 To 1 Step -1
+                For i As Integer = edd.Tables("FieldSample_v1").Rows.Count - 1 To 0 Step -1
                     Dim sysCode As Object
                     sysCode = edd.Tables("FieldSample_v1").Rows(i).Item("sys_sample_code")
                     ' Samples with no sys_sample_code are never deleted. Samples on a chosen chain
@@ -302,7 +303,7 @@ Namespace SyreRa.EDGE
                     End If
                 Next
 
-                For i As Integer = edd.Tables("FieldResults_v1").Rows.Count - 1 To 1 Step -1
+                For i As Integer = edd.Tables("FieldResults_v1").Rows.Count - 1 To 0 Step -1
                     Dim sysCode As Object
                     sysCode = edd.Tables("FieldResults_v1").Rows(i).Item("sys_sample_code")
                     ' Results with no sys_sample_code are kept. Other results survive only if
@@ -318,7 +319,7 @@ Namespace SyreRa.EDGE
                 ' A file row survives only if a kept attachment matches it on file_name,
                 ' place_code and place_type. Rows already deleted or detached, and comment rows,
                 ' are skipped and never deleted here.
-                For i As Integer = edd.Tables("Files_v1").Rows.Count - 1 To 1 Step -1
+                For i As Integer = edd.Tables("Files_v1").Rows.Count - 1 To 0 Step -1
                     Dim delete As Boolean
                     delete = True
                     For Each Filrow As DataRow In filteredLocs
@@ -369,7 +370,10 @@ Namespace SyreRa.EDGE
 
                 For Each locTable As String In locTables
                     If Not locTable.Equals("Files_v1") Then
-                        For i As Integer = edd.Tables(locTable).Rows.Count - 1 To 1 Step -1
+                        For i As Integer = edd.Tables(locTable).Rows.Count - 1 To 0 Step -1
+                            ' Rows already deleted, such as the bottles with no chain of custody
+                            ' removed above, are skipped.
+                            If edd.Tables(locTable).Rows(i).RowState = DataRowState.Deleted Then Continue For
                             Dim locNum As Object
                             locNum = edd.Tables(locTable).Rows(i).Item("sys_loc_code")
                             ' Rows with no location are kept. Rows at a chosen location also keep
@@ -395,7 +399,7 @@ Namespace SyreRa.EDGE
                 Next
                 ' The same attachment match as the chain-of-custody branch. It runs after every
                 ' location table has added its kept attachments to the list.
-                For i As Integer = edd.Tables("Files_v1").Rows.Count - 1 To 1 Step -1
+                For i As Integer = edd.Tables("Files_v1").Rows.Count - 1 To 0 Step -1
                     Dim delete As Boolean
                     delete = True
                     For Each Filrow As DataRow In filteredLocs
@@ -515,6 +519,7 @@ Namespace SyreRa.EDGE
                 edd.Tables.Remove("SampleCOCSPM_v1")
 
             End If
+            If awin IsNot Nothing Then awin.Dispose()
             Return True
 
         End Function
@@ -967,9 +972,8 @@ Namespace SyreRa.EDGE
                 For Each cocName As String In coc
                     cocRows.AddRange(edd.Tables(tableName).Select(String.Format("chain_of_custody = '{0}'", EscapeFilterValue(cocName))))
                 Next
-                ' Walks backwards for the same reason as the other deletion loops. Index 0 is not
-                ' visited.
-                For i As Integer = edd.Tables(tableName).Rows.Count - 1 To 1 Step -1
+                ' Walks backwards for the same reason as the other deletion loops.
+                For i As Integer = edd.Tables(tableName).Rows.Count - 1 To 0 Step -1
                     If Not cocRows.Contains(edd.Tables(tableName).Rows(i)) Then
                         edd.Tables(tableName).Rows(i).Delete()
 
@@ -1066,6 +1070,7 @@ Namespace SyreRa.EDGE
         Public Shared Sub Handler_GridWithClassification_AfterCellUpdate(e As Infragistics.Win.UltraWinGrid.CellEventArgs, ByRef proxy As SyreRa.EDGE.Data.DataTableProxyMulti)
             Dim column As DataColumn = proxy.GetColumnEdd(e.Cell.Column)
             Dim masterRow As DataRow = proxy.GetEddMasterRow(proxy.GetProxyRow(e.Cell))
+            If column Is Nothing Then Return
 
             Select Case column.ColumnName.ToLower
                 ' Compares against the lowercased column name, so a Case value only matches if the
