@@ -1014,9 +1014,11 @@ Public Class TabWellConstruction
 
         If copySelectedLocations.Count = 0 Then
             Windows.Forms.MessageBox.Show("Please select a location to copy.", "No location selected", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            copySelectedLocations = Nothing
             Exit Sub
         ElseIf copySelectedLocations.Count > 1 Then
             Windows.Forms.MessageBox.Show("Please select only one location.", "No location selected", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            copySelectedLocations = Nothing
             Exit Sub
         Else
             ' Only single selections are stored. The message confirms that nothing else happens
@@ -1064,6 +1066,11 @@ Public Class TabWellConstruction
 
         End If
 
+        If myLocations.Count = 0 Then
+            Windows.Forms.MessageBox.Show("Please select one location first.", "Unable to paste", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+
         'Check if row exists. If it does, paste the data to it.
         If user.Rows.Contains(myLocations(0).Item("sys_loc_code")) Then
             'do nothing
@@ -1074,6 +1081,9 @@ Public Class TabWellConstruction
             ' Rows.Contains needs a primary key on the Well table.
             locs = mainForm.GetLocationChooser.GetSelectedLocations
             AddRows(locs, mainForm.GetTaskChooser.GetTaskCode)
+            If Not user.Rows.Contains(myLocations(0).Item("sys_loc_code")) Then
+                Exit Sub
+            End If
             checkIfDataExists = False
         End If
 
@@ -1144,7 +1154,7 @@ Public Class TabWellConstruction
 
         End If
 
-        UpdateForLocation(dmRowLocation)
+        UpdateForLocations(myLocations)
         Windows.Forms.MessageBox.Show("Paste successful.", "Success", MessageBoxButtons.OK)
 
     End Sub
