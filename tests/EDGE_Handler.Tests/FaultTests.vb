@@ -148,4 +148,85 @@ Public Class FaultTests
     Public Sub ErrSetterNeedsAnErrorObject()
         Assert.Throws(Of NullReferenceException)(Sub() CType(New EDGE_Handler(), EddCustomHandler).Err = Nothing)
     End Sub
+
+    ''' <summary>Sets one of the handler's settings, as the format's "-enum" include would.</summary>
+    Private Shared Sub SetSetting(efd As EddFormatDefinition, name As String, value As String)
+        GetType(EDGE_Handler).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(efd.CustomHandler, value)
+    End Sub
+
+    Public Shared Function SampleCodeAtApostropheLocation() As Object
+        Dim a = Args()
+        Dim efd = OpenFormat()
+        SetSetting(efd, "schemaID", a(0))
+        AddRow(efd.Tables("Facility_ReadOnly"), "facility_code", "FAC1")
+        Dim row = AddRow(efd.Tables("FieldSample_v1"), "sample_matrix_code", "WG", "sys_loc_code", "O'Hare", "sample_date", New DateTime(2024, 1, 15, 10, 30, 0))
+        row("sample_date") = New DateTime(2024, 1, 16, 10, 30, 0)
+        Return row("sys_sample_code").ToString()
+    End Function
+
+    <TestCase("EDGE_LocDate", "O'Hare-20240116")>
+    <TestCase("EDGE_LocDateDepth", "O'Hare-20240116")>
+    <TestCase("EDGE_LocDateMatrixDepth", "O'Hare-20240116-WG")>
+    <TestCase("EDGE_LocDateMatrixDepth_Type", "O'Hare-20240116-WG")>
+    <TestCase("EDGE_LocDateMatrixDepth_Type2", "O'Hare-20240116-WG")>
+    <TestCase("EDGE_LocSDepthEDepthDate", "O'Hare-20240116")>
+    <TestCase("EDGE_FacLocDate", "FAC1-O'Hare-20240116")>
+    <TestCase("EDGE_Loc", "O'Hare")>
+    Public Sub SampleCodeKeepsTheApostropheOfTheLocation(scheme As String, expected As String)
+        Assert.That(Run(AddressOf SampleCodeAtApostropheLocation, scheme), [Is].EqualTo(expected))
+    End Sub
+
+    Public Shared Function DuplicateNumberWithoutSeparator() As Object
+        Dim efd = OpenFormat()
+        SetSetting(efd, "schemaID", Args()(0))
+        SetSetting(efd, "schemaSep", "X")
+        Dim samples = efd.Tables("FieldSample_v1")
+        Dim first = AddRow(samples, "sys_loc_code", "MW-1", "sample_type_code", "FD", "sample_matrix_code", "WG", "sample_date", New DateTime(2024, 1, 15))
+        AddRow(samples, "sys_loc_code", "MW-1", "sample_type_code", "FD", "sample_matrix_code", "WG", "sample_date", New DateTime(2024, 1, 15))
+        first("sample_date") = New DateTime(2024, 1, 16)
+        Return first("sys_sample_code").ToString()
+    End Function
+
+    <TestCase("EDGE_LocDateMatrixDepth_Type")>
+    <TestCase("EDGE_LocDateMatrixDepth_Type2")>
+    Public Sub DuplicateKeepsItsNumberWhenEdited(scheme As String)
+        Assert.That(Run(AddressOf DuplicateNumberWithoutSeparator, scheme), [Is].EqualTo("20240116WGFD1"))
+    End Sub
+
+    Public Shared Function SecondSoilSampleCode() As Object
+        Dim efd = OpenFormat()
+        SetSetting(efd, "schemaID", "EDGE_ifMatrixSO_LocCountSDepthEDepth")
+        Dim samples = efd.Tables("FieldSample_v1")
+        AddRow(samples, "sys_loc_code", "MW1", "sample_matrix_code", "SO", "start_depth", "0", "end_depth", "5", "depth_unit", "ft")
+        Dim second = AddRow(samples, "sys_loc_code", "MW1", "sample_matrix_code", "SO", "start_depth", "5", "end_depth", "10", "depth_unit", "ft")
+        Return second("sys_sample_code").ToString()
+    End Function
+
+    <Test>
+    Public Sub SecondSoilSampleTakesTheNextNumber()
+        Assert.That(Run(AddressOf SecondSoilSampleCode), [Is].EqualTo("MW1-e2(5-10ft)"))
+    End Sub
+
+    Public Shared Function PurgeVolume() As Object
+        Dim row = AddRow(OpenFormat().Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1", "well_volume", "41152.25", "well_volumes_to_purge", "3")
+        Return row("purge_vol_calc").ToString()
+    End Function
+
+    <Test>
+    Public Sub PurgeVolumeIsStoredWhole()
+        Assert.That(Run(AddressOf PurgeVolume), [Is].EqualTo("123456.75"))
+    End Sub
+
+    Public Shared Function CompositeDateErrors() As Object
+        Dim efd = OpenFormat()
+        SetSetting(efd, "Comp_Check", "Y")
+        Dim row = AddRow(efd.Tables("FieldSample_v1"), "sys_loc_code", "MW-1", "composite_yn", "N", "sample_start_date", Args()(0))
+        Return Errors(row, "sample_start_date") & "|" & Errors(row, "sample_end_date")
+    End Function
+
+    <TestCase(Nothing, "|")>
+    <TestCase("2024-01-15", "BadDKey|")>
+    Public Sub GrabSampleDatesFlaggedOnlyWhenGiven(start As String, expected As String)
+        Assert.That(Run(AddressOf CompositeDateErrors, If(start Is Nothing, Nothing, CObj(DateTime.Parse(start)))), [Is].EqualTo(expected))
+    End Sub
 End Class
