@@ -229,4 +229,91 @@ Public Class FaultTests
     Public Sub GrabSampleDatesFlaggedOnlyWhenGiven(start As String, expected As String)
         Assert.That(Run(AddressOf CompositeDateErrors, If(start Is Nothing, Nothing, CObj(DateTime.Parse(start)))), [Is].EqualTo(expected))
     End Sub
+
+    Public Shared Function PurgeDepthFromHistory() As Object
+        Dim efd = OpenFormat()
+        AddRow(efd.Tables("EDGE_Historical"), "sys_loc_code", "MW-1", "value_parameter", "MEASURED_DEPTH", "value", "20", "unit", "ft")
+        Dim row = AddRow(efd.Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1")
+        Return row("measured_depth_of_well").ToString() & " " & row("depth_unit").ToString()
+    End Function
+
+    <Test>
+    Public Sub MeasuredDepthFromHistoryBringsItsUnit()
+        Assert.That(Run(AddressOf PurgeDepthFromHistory), [Is].EqualTo("20 ft"))
+    End Sub
+
+    Public Shared Function SiteLevelExceeded() As Object
+        Dim a = Args()
+        Dim efd = OpenFormat()
+        Dim package = CType(efd.package, DataSet)
+        AddRow(package.Tables("dt_action_level"), "action_level_code", "SITE", "action_level_type", "field", "action_level_desc", "{LOWFLOW}",
+               "season_start_month", a(0), "season_start_day", "1", "season_end_month", a(1), "season_end_day", "28")
+        AddRow(package.Tables("dt_action_level_parameter"), "action_level_code", "SITE", "param_code", a(2), "warning_level", a(3), "unit", a(4), "matrix", "WG")
+        AddRow(efd.Tables("Location_v1"), "sys_loc_code", "MW-1", "alert_purge_criteria", "LOWFLOW")
+        Dim row = AddRow(efd.Tables("FieldResults_v1"), "sys_loc_code", "MW-1", "sys_sample_code", "S1", "result_date", DateTime.Parse(a(7)),
+                         "cas_rn", a(2), "result_unit", a(5), "result_value", a(6))
+        Return Errors(row, "result_value").Contains("AlertLevelExceeded")
+    End Function
+
+    <TestCase("11", "2", "COND", "1000", "uS/cm", "mS/cm", "1.5", "2024-01-10", True)>
+    <TestCase("11", "2", "COND", "1000", "uS/cm", "mS/cm", "1.5", "2024-07-10", False)>
+    <TestCase(Nothing, Nothing, "COND", "1800", "uS/cm", "mS/cm", "1.5", "2024-07-10", False)>
+    <TestCase(Nothing, Nothing, "TURB", "10", "NTU", "NTU", "5", "2024-07-10", False)>
+    Public Sub SecondActionLevel(startMonth As String, endMonth As String, casRn As String, warning As String, unit As String, resultUnit As String, value As String, taken As String, expected As Boolean)
+        Assert.That(Run(AddressOf SiteLevelExceeded, startMonth, endMonth, casRn, warning, unit, resultUnit, value, taken), [Is].EqualTo(expected))
+    End Sub
+
+    Public Shared Function MetricTubingVolume() As Object
+        Dim row = AddRow(OpenFormat().Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1", "calc_vol_purge_method", "equipment volume", "depth_unit", "m",
+                         "vol_unit", "L", "purge_vol_unit", "gal", "tubing_diam_unit", "cm", "tubing_diam", "1", "pump_vol", "0.5", "tubing_length", "10")
+        Return row("tubing_vol").ToString() & " " & row("purge_vol_calc").ToString() & " " & row("vol_unit").ToString()
+    End Function
+
+    <Test>
+    Public Sub MetricTubingVolumeInItsVolumeUnit()
+        Assert.That(Run(AddressOf MetricTubingVolume), [Is].EqualTo("0.79 1.29 L"))
+    End Sub
+
+    <Test>
+    Public Sub BlankSegmentRowInALoadedWell()
+        Dim efd = OpenFormat()
+        Dim segments = CType(efd.Tables("WellConstruction_v1"), EddTable)
+        segments.InitializeLoad()
+        Dim cap = AddRow(segments, "sys_loc_code", "MW-1", "segment_type", "END_CAP", "start_depth", "20", "material_type_code", "PVC")
+        Dim blank = AddRow(segments, "sys_loc_code", "MW-1")
+        segments.FinalizeLoad()
+        Assert.That(cap("end_depth").ToString(), [Is].EqualTo("20.05"))
+        Assert.That(blank("sys_loc_code"), [Is].EqualTo(efd.CommentIndicator(0) & "MW-1"))
+    End Sub
+
+    Public Shared Function FlowTotal() As Object
+        Dim a = Args()
+        Dim efd = OpenFormat()
+        Dim flow = AddRow(efd.Tables("Flow"), "sys_loc_code", "MW-1", "sys_sample_code", "MW-1_20240115", "flow_method", a(0))
+        Dim measures As New List(Of DataRow)
+        For i As Integer = 2 To 6 Step 4
+            measures.Add(AddRow(efd.Tables("Flow_Measurement"), "flow_method", a(0), "interval_unit", "ft", "depth_unit", "ft", "velocity_unit", "ft/s", "interval_flow_unit", a(1),
+                                "interval", a(i), "velocity", a(i + 1), "depth", a(i + 2), "interval_flow", a(i + 3), "sys_loc_code", "MW-1", "measurement_date", New DateTime(2024, 1, 15, 10, 0, 0)))
+        Next
+        measures(0)("interval") = measures(0)("interval")
+        Return flow("instant_flow").ToString()
+    End Function
+
+    <TestCase("Velocity-Area", "ft3/s", "2", "1.5", "0.5", Nothing, "2", "1.0", Nothing, Nothing, "")>
+    <TestCase("Volumetric", "gal", "20", Nothing, Nothing, "10", "10", Nothing, Nothing, Nothing, "")>
+    Public Sub FlowTotalNeedsEveryMeasure(method As String, flowUnit As String, interval1 As String, velocity1 As String, depth1 As String, flow1 As String,
+                                          interval2 As String, velocity2 As String, depth2 As String, flow2 As String, expected As String)
+        Assert.That(Run(AddressOf FlowTotal, method, flowUnit, interval1, velocity1, depth1, flow1, interval2, velocity2, depth2, flow2), [Is].EqualTo(expected))
+    End Sub
+
+    <TestCase(1)>
+    <TestCase(5)>
+    Public Sub OtherMethodOfABlankName(n As Integer)
+        Dim handler = OpenFormat().CustomHandler
+        Dim table As New DataTable()
+        table.Columns.Add("method_other" & n)
+        table.Columns.Add("name_other" & n)
+        Dim row As DataRow = table.Rows.Add()
+        Assert.That(CallByName(handler, "GetMethodOther" & n, CallType.Method, row, Nothing), [Is].Empty)
+    End Sub
 End Class
