@@ -316,4 +316,74 @@ Public Class FaultTests
         Dim row As DataRow = table.Rows.Add()
         Assert.That(CallByName(handler, "GetMethodOther" & n, CallType.Method, row, Nothing), [Is].Empty)
     End Sub
+
+    ' EDGE_Handler.OpenAndLoggerChecks.vb
+
+    Public Shared Function LocationParameterValue() As Object
+        Dim row = AddRow(OpenFormat().Tables("LocationParameter_v1"), "sys_loc_code", Args()(0), "equipment_code", "DL-1", "parameter_value", "Y")
+        Return row("parameter_value").ToString()
+    End Function
+
+    <Test>
+    Public Sub LoggerParameterAtLocationWithApostrophe()
+        Assert.That(Run(AddressOf LocationParameterValue, "O'Hare"), [Is].EqualTo("Y"))
+    End Sub
+
+    ' EDGE_Handler.DataLoggerFields.vb
+
+    <TestCase("MW-1")>
+    <TestCase("O'Hare")>
+    Public Sub UndatedLoggerRowHasNoSample(location As String)
+        Dim efd = OpenFormat()
+        AddRow(efd.Tables("FieldSample_v1"), "sys_loc_code", location, "sample_date", New DateTime(2024, 1, 15, 9, 0, 0))
+        Dim logger = CType(efd.Tables("field_logger_data"), EddTable)
+        logger.InitializeLoad()
+        Dim dated = AddRow(logger, "date", "2024/01/15 10:00:00", "sys_loc_code", location, "field1", "7.1")
+        Dim undated = AddRow(logger, "sys_loc_code", location, "field1", "7.2")
+        logger.FinalizeLoad()
+        Assert.That(dated.RowError & "|" & undated.RowError, [Is].EqualTo("|SampleDataNotFound"))
+    End Sub
+
+    ' EDGE_Handler.LiveLoggerSeries.vb
+
+    <Test>
+    Public Sub LoggerHeaderOfEachTable()
+        Dim efd = OpenFormat()
+        Dim handler = CType(efd.CustomHandler, EDGE_Handler)
+        Dim gold = efd.Tables("Solinst_GoldLevel")
+        Dim baro = efd.Tables("Solinst_Barologger")
+        AddRow(gold, "date", "#units", "field1", "m")
+        AddRow(baro, "date", "#units", "field1", "kPa")
+        Dim goldUnit = handler.GetHeaderInfo(AddRow(gold, "date", "2024/01/15 10:00:00", "field1", "10.1"), "#units", "field1")
+        Dim baroUnit = handler.GetHeaderInfo(AddRow(baro, "date", "2024/01/15 10:00:00", "field1", "101.3"), "#units", "field1")
+        Assert.That(goldUnit & " " & baroUnit, [Is].EqualTo("m kPa"))
+    End Sub
+
+    ' EDGE_Handler.LiveLoggerChecksAndSpecies.vb
+
+    <Test>
+    Public Sub LiveLoggerFileAtLocationWithApostrophe()
+        Dim efd = OpenFormat()
+        AddRow(efd.Tables("Location_v1"), "sys_loc_code", "O'Hare")
+        Dim live = CType(efd.Tables("Live_Logger_Data"), EddTable)
+        live.InitializeLoad()
+        AddRow(live, "date", "#loggerid", "field1", "L-1")
+        AddRow(live, "date", "#sys_loc_code", "field1", "O'Hare")
+        AddRow(live, "date", "#series", "field1", "LEVEL")
+        AddRow(live, "date", "#units", "field1", "ft")
+        Dim data = AddRow(live, "date", "2024/01/15 10:00:00", "field1", "10.1")
+        live.FinalizeLoad()
+        Assert.That(data.RowError & "|" & data.GetColumnError("field1"), [Is].EqualTo("|"))
+    End Sub
+
+    ' EDGE_Handler.SolinstAndLiveRemaps.vb
+
+    <Test>
+    Public Sub LevelFromTheOnlyReadingInTheWindow()
+        Dim datum As New DataTable("dt_logger_datum")
+        datum.Columns.Add("datum_utc_dt", GetType(DateTime))
+        datum.Columns.Add("datum_value", GetType(Decimal))
+        datum.Rows.Add(New DateTime(2024, 1, 15, 9, 0, 0), 10.5D)
+        Assert.That(EDGE_Handler.InterpolatedValue(datum.Select(), New DateTime(2024, 1, 15, 10, 0, 0)), [Is].EqualTo(10.5F))
+    End Sub
 End Class
