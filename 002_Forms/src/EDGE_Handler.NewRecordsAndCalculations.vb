@@ -146,7 +146,7 @@ Partial Public Class EDGE_Handler
         ' A row is matched on location, sample, date to the second in MyDateformat, fraction and
         ' cas_rn. An existing match only gets its result_value replaced. Unit, matrix, remark,
         ' task and method are set only on a new row.
-        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date='{2}' and fraction='{3}' and cas_rn='{4}'", sys_loc_code, sys_sample_code, curr_date.ToString(dateformat), fraction, casrn))
+        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date='{2}' and fraction='{3}' and cas_rn='{4}'", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), curr_date.ToString(dateformat), fraction, casrn))
         If rows.Length > 0 Then
             rows(0).Item("result_value") = value
         Else
@@ -166,7 +166,7 @@ Partial Public Class EDGE_Handler
         End If
     End Sub
     Private Sub UpdateFieldSampleValue(ByVal [field] As String, ByVal sys_sample_code As String, ByVal value As String, ByVal unit As String)
-        Dim rows() As DataRow = Efd.Tables("FieldSample_v1").Select(String.Format("sys_sample_code='{0}'", sys_sample_code))
+        Dim rows() As DataRow = Efd.Tables("FieldSample_v1").Select(String.Format("sys_sample_code='{0}'", sys_sample_code.Replace("'", "''")))
         If rows.Length > 0 Then
             ' Value and unit are stored in one string, e.g. "5 mg/L". Nothing is written when the
             ' sample has no row.
@@ -177,7 +177,7 @@ Partial Public Class EDGE_Handler
     Public Sub RefreshPurgeValue(ByVal casrn As String, ByVal sys_loc_code As String, ByVal sys_sample_code As String, ByVal start_date As String)
         Dim val As String = String.Empty
 
-        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date<'{2}'  and cas_rn='{3}' ", sys_loc_code, sys_sample_code, start_date, casrn))
+        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date<'{2}'  and cas_rn='{3}' ", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), start_date, casrn))
 
         If rows.Length > 0 Then
             For Each r As DataRow In rows
@@ -192,7 +192,7 @@ Partial Public Class EDGE_Handler
 
         Dim value As String
         Dim dateformat As String = MyDateformat + " HH:mm:ss"
-        Dim s As String = String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date='{2}' and fraction='{3}' and cas_rn='{4}'", sys_loc_code, sys_sample_code, curr_date.ToString(dateformat), fraction, casrn)
+        Dim s As String = String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date='{2}' and fraction='{3}' and cas_rn='{4}'", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), curr_date.ToString(dateformat), fraction, casrn)
 
         Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(s)
         If rows.Length > 0 Then
@@ -206,7 +206,7 @@ Partial Public Class EDGE_Handler
 
         Dim value As String
         Dim dateformat As String = MyDateformat + " HH:mm:ss"
-        Dim s As String = String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date<'{2}' and fraction='{3}' and cas_rn='{4}' ", sys_loc_code, sys_sample_code, curr_date.ToString(dateformat), fraction, casrn)
+        Dim s As String = String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date<'{2}' and fraction='{3}' and cas_rn='{4}' ", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), curr_date.ToString(dateformat), fraction, casrn)
 
         Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(s, "result_date DESC")
         If rows.Length > 0 Then
@@ -230,7 +230,7 @@ Partial Public Class EDGE_Handler
         Dim dateformat As String = MyDateformat + " HH:mm:ss"
         ' Unlike GetprevResultDate, no row is skipped here; the value comes from the latest
         ' earlier reading.
-        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date<'{2}' and fraction='{3}' and cas_rn='{4}' ", sys_loc_code, sys_sample_code, curr_date.ToString(dateformat), fraction, casrn), "result_date DESC")
+        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date<'{2}' and fraction='{3}' and cas_rn='{4}' ", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), curr_date.ToString(dateformat), fraction, casrn), "result_date DESC")
         If rows.Length > 0 Then
             value = rows(0).Item("result_value").ToString()
         Else
@@ -426,7 +426,7 @@ Partial Public Class EDGE_Handler
                         Dim Actionlevel1 As String = GetCachedActionLevel(Actionlevel_string, flow_rate, Efd.package)
 
 
-                        Dim wtr_vol_purge_rows As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}'", curr_sys_loc_code, curr_sys_sample_code))
+                        Dim wtr_vol_purge_rows As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}'", curr_sys_loc_code.Replace("'", "''"), curr_sys_sample_code.Replace("'", "''")))
                         'get volume unit of well purge 
                         Dim vol_unit As String = "mL"
                         If wtr_vol_purge_rows.Length > 0 AndAlso wtr_vol_purge_rows(0).IsNull("vol_unit") = False Then
@@ -531,7 +531,7 @@ Partial Public Class EDGE_Handler
                                 UpdateResultValue(Elasped_Time_cas_rn, curr_sys_loc_code, curr_sys_sample_code, curr_fraction, curr_date, final_duration_value, Elasped_Time_unit, curr_matrix_code, curr_remark, curr_task_code, curr_analytic_method)
                             End If
 
-                            Dim wtr_rows As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}'", curr_sys_loc_code, curr_sys_sample_code))
+                            Dim wtr_rows As DataRow() = e.Row.Table.DataSet.Tables("WaterLevel_Purge").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}'", curr_sys_loc_code.Replace("'", "''"), curr_sys_sample_code.Replace("'", "''")))
                             If (wtr_rows.Length > 0) Then
                                 ' If the pair's volume is not numeric or its span is not positive,
                                 ' vol_purge_value stays 0 and "0" is written here.
@@ -565,7 +565,7 @@ Partial Public Class EDGE_Handler
     Private Sub UpdateFlowData(ByVal pureRow As DataRow)
         Dim fr_row() As DataRow
         If Not pureRow Is Nothing AndAlso pureRow.IsNull("sys_sample_code") = False Then
-            Dim filter As String = String.Format("cas_rn = '{0}' and sys_sample_code = '{1}'", VOL_PURGE, pureRow.Item("sys_sample_code").ToString())
+            Dim filter As String = String.Format("cas_rn = '{0}' and sys_sample_code = '{1}'", VOL_PURGE, pureRow.Item("sys_sample_code").ToString().Replace("'", "''"))
             fr_row = FieldResults_v1.Select(filter, "result_date")
             If fr_row.Length > 0 Then
                 ' Reruns the flow calculation as though the earliest purge-volume reading of the
@@ -579,7 +579,7 @@ Partial Public Class EDGE_Handler
     ' the action leavel for alert_purge_criteria
     Private Function getAlertPurgevalue(ByVal sys_loc_code As String) As String
         Dim val As String = String.Empty
-        Dim rows() As DataRow = Efd.Tables("Location_v1").Select(String.Format("sys_loc_code='{0}'", sys_loc_code))
+        Dim rows() As DataRow = Efd.Tables("Location_v1").Select(String.Format("sys_loc_code='{0}'", sys_loc_code.Replace("'", "''")))
         If rows.Length > 0 Then
 
             val = rows(0).Item("alert_purge_criteria").ToString()
@@ -590,7 +590,7 @@ Partial Public Class EDGE_Handler
     Private Function IsActionLevel(ByVal sys_loc_code As String) As Boolean
         Dim prev_result_date As String = String.Empty
         Dim bval As Boolean = True
-        Dim rows() As DataRow = Efd.Tables("Location_v1").Select(String.Format("sys_loc_code='{0}'", sys_loc_code))
+        Dim rows() As DataRow = Efd.Tables("Location_v1").Select(String.Format("sys_loc_code='{0}'", sys_loc_code.Replace("'", "''")))
         If rows.Length > 0 Then
             ' Returns True unless the location exists and its alert_purge_criteria is empty. An
             ' unknown location counts as having an action level.
@@ -604,7 +604,7 @@ Partial Public Class EDGE_Handler
     Public Function GetMinFRvalue(ByVal casrn As String, ByVal sys_loc_code As String, ByVal sys_sample_code As String, ByVal start_date As String, ByVal end_date As String) As Double
         Dim valu As Double = 0
         Dim val As Integer = 0
-        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date>='{2}' and result_date<='{3}'  and cas_rn='{4}' ", sys_loc_code, sys_sample_code, start_date, end_date, casrn))
+        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date>='{2}' and result_date<='{3}'  and cas_rn='{4}' ", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), start_date, end_date, casrn))
 
         If rows.Length > 0 Then
             For Each r As DataRow In rows
@@ -627,7 +627,7 @@ Partial Public Class EDGE_Handler
         Dim valudate As String = String.Empty
         Dim valu As Double = 0
         Dim val As Integer = 0
-        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date>='{2}' and result_date<='{3}'  and cas_rn='{4}' ", sys_loc_code, sys_sample_code, start_date, end_date, casrn))
+        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date>='{2}' and result_date<='{3}'  and cas_rn='{4}' ", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), start_date, end_date, casrn))
 
         If rows.Length > 0 Then
             For Each r As DataRow In rows
@@ -653,7 +653,7 @@ Partial Public Class EDGE_Handler
     Public Function GetMaxFRvalue(ByVal casrn As String, ByVal sys_loc_code As String, ByVal sys_sample_code As String, ByVal start_date As String, ByVal end_date As String) As Double
         Dim valu As Double = 0
         Dim val As Integer = 0
-        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date>='{2}' and result_date<='{3}'  and cas_rn='{4}' ", sys_loc_code, sys_sample_code, start_date, end_date, casrn))
+        Dim rows() As DataRow = Efd.Tables("FieldResults_v1").Select(String.Format("sys_loc_code='{0}' and sys_sample_code='{1}' and result_date>='{2}' and result_date<='{3}'  and cas_rn='{4}' ", sys_loc_code.Replace("'", "''"), sys_sample_code.Replace("'", "''"), start_date, end_date, casrn))
 
         If rows.Length > 0 Then
             For Each r As DataRow In rows

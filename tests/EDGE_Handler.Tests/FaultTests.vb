@@ -386,4 +386,20 @@ Public Class FaultTests
         datum.Rows.Add(New DateTime(2024, 1, 15, 9, 0, 0), 10.5D)
         Assert.That(EDGE_Handler.InterpolatedValue(datum.Select(), New DateTime(2024, 1, 15, 10, 0, 0)), [Is].EqualTo(10.5F))
     End Sub
+
+    Public Shared Function AlkalinityAt() As Object
+        Dim efd = OpenFormat()
+        Dim results = efd.Tables("FieldResults_v1")
+        AddRow(efd.Tables("FieldSample_v1"), "sys_loc_code", "O'Hare", "sys_sample_code", "O'Hare-1")
+        For Each reading In {New String() {"ALK_TIT", "2"}, New String() {"ALK_VOL", "50"}}
+            AddRow(results, "sys_loc_code", "O'Hare", "sys_sample_code", "O'Hare-1", "result_date", New DateTime(2024, 1, 15, 10, 0, 0), "fraction", "N",
+                   "sample_matrix_code", "WG", "remark", "Alkalinity", "task_code", "T1", "analytic_method", "FIELD MEASURE", "cas_rn", reading(0), "result_value", reading(1))
+        Next
+        Return efd.Tables("FieldSample_v1").Rows(0)("alkalinity_calc_value").ToString()
+    End Function
+
+    <Test>
+    Public Sub AlkalinityAtALocationWithAnApostrophe()
+        Assert.That(Run(AddressOf AlkalinityAt), [Is].EqualTo("4 mg/L"))
+    End Sub
 End Class
