@@ -402,4 +402,92 @@ Public Class FaultTests
     Public Sub AlkalinityAtALocationWithAnApostrophe()
         Assert.That(Run(AddressOf AlkalinityAt), [Is].EqualTo("4 mg/L"))
     End Sub
+
+    ' EDGE_Handler.PreSamplingEdd.vb
+
+    ''' <summary>A segment row loaded outside EDGE at a well with no screen: riser inner diameter 5 cm, hole 8 in.</summary>
+    Private Shared Function LoadedSegmentUnit(segment As String) As String
+        Dim efd = OpenFormat()
+        AddRow(efd.Tables("Location_v1"), "sys_loc_code", "MW-1", "hole_diameter", "8", "hole_diameter_unit", "in")
+        Dim segments = CType(efd.Tables("WellConstruction_v1"), EddTable)
+        segments.InitializeLoad()
+        AddRow(segments, "sys_loc_code", "MW-1", "segment_type", "SOLID_WELL_RISER", "start_depth", "0", "inner_diameter", "5", "diameter_unit", "cm")
+        Dim row = AddRow(segments, "sys_loc_code", "MW-1", "segment_type", segment, "start_depth", "1")
+        segments.FinalizeLoad()
+        Return row("diameter_unit").ToString()
+    End Function
+
+    <TestCase("GROUTED_ANNULUS", "cm")>
+    <TestCase("END_CAP", "cm")>
+    <TestCase("PROTECTIVE_COVER", "in")>
+    Public Sub LoadedSegmentTakesTheUnitOfItsDiameter(segment As String, expected As String)
+        Assert.That(LoadedSegmentUnit(segment), [Is].EqualTo(expected))
+    End Sub
+
+    <Test>
+    Public Sub AtterbergRowWithoutLiquidLimitMapsToBlank()
+        Dim atterberg As New DataTable()
+        atterberg.Columns.Add("geo_sample_code")
+        atterberg.Columns.Add("liquid_limit")
+        Dim target As New DataTable()
+        target.Columns.Add("sys_sample_code")
+        Dim row = AddRow(atterberg, "geo_sample_code", "MW-1-SS1")
+        Assert.That(New EDGE_Handler().GetLiquidLimit(row, target.NewRow()), [Is].Empty)
+    End Sub
+
+    ' EDGE_Handler.SiteInspection.vb
+
+    ''' <summary>An import row of O'Hare at facility ST MARY'S; dt_location holds O'Hare (no inspector) under SITE-A.</summary>
+    Private Shared Function SiteInspectionLookup(name As String) As Object
+        Dim efd = OpenFormat()
+        Dim package = CType(efd.package, DataSet)
+        Dim locations = package.Tables.Add("dt_location")
+        For Each column In {"sys_loc_code", "parent_loc_code", "inspector"}
+            locations.Columns.Add(column)
+        Next
+        AddRow(locations, "sys_loc_code", "O'Hare", "parent_loc_code", "SITE-A")
+        AddRow(locations, "sys_loc_code", "SITE-A")
+        Dim facilities = If(package.Tables("dt_facility"), package.Tables.Add("dt_facility"))
+        For Each column In {"facility_id", "facility_code"}
+            If Not facilities.Columns.Contains(column) Then facilities.Columns.Add(column)
+        Next
+        AddRow(facilities, "facility_id", "7", "facility_code", "ST MARY'S")
+        Dim import As New DataTable()
+        import.Columns.Add("sys_loc_code")
+        import.Columns.Add("facility_code")
+        Dim row = AddRow(import, "sys_loc_code", "O'Hare", "facility_code", "ST MARY'S")
+        Dim arguments As Object() = If(name = "GetFacilityIDFromFacilityCode", {row}, {row, package.Tables.Add("dt_inspection").NewRow()})
+        Return CallByName(efd.CustomHandler, name, CallType.Method, arguments)
+    End Function
+
+    <TestCase("GetInspector", Nothing)>
+    <TestCase("GetParentCoordTypeCode", "SITE-A")>
+    <TestCase("GetFacilityIDFromFacilityCode", "7")>
+    Public Sub SiteInspectionLookupsInThePackage(name As String, expected As String)
+        Assert.That(SiteInspectionLookup(name), [Is].EqualTo(expected))
+    End Sub
+
+    ' EDGE_Handler.WellSurvey.vb
+
+    <Test>
+    Public Sub WellheadPitReadingKeepsItsOwnCode()
+        Dim survey As New DataTable()
+        For Each column In {"reading_1_loc", "reading_1_ppm"}
+            survey.Columns.Add(column)
+        Next
+        Dim row = AddRow(survey, "reading_1_loc", "Wellhead Pit", "reading_1_ppm", "3")
+        Assert.That(New EDGE_Handler().GetReading(row, 1, "PPM"), [Is].EqualTo("wellhead_pit_ppm"))
+    End Sub
+
+    <Test>
+    Public Sub SubfacilityCodeOfTheTwentiethRow()
+        Dim parcels As New DataTable()
+        parcels.Columns.Add("parcel_number")
+        Dim target As New DataTable()
+        target.Columns.Add("subfacility_type")
+        For i As Integer = 1 To 20
+            AddRow(target)
+        Next
+        Assert.That(New EDGE_Handler().GetSubfacilityCode(AddRow(parcels, "parcel_number", "P-12"), target.Rows(19)), [Is].EqualTo("-20"))
+    End Sub
 End Class
