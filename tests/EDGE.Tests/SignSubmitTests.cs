@@ -185,8 +185,8 @@ namespace EDGE.Tests
 			Assert.That(CurrentUser.GetCurrentUser().GetValue("EDGE_SignedEDDPassword", null), Is.Not.Null.And.Not.Contains("secret"));
 		}
 
-		[Test]
-		public void Prepare_ByChainOfCustody_KeepsItsSamplesAndTheCocTablesOnly()
+		/// <summary>Two chains of custody, COC-A with sample S1 and COC-B with S2; the EDD prepared for the one chosen.</summary>
+		private System.Data.DataSet PrepareByChain(string chosen)
 		{
 			System.Data.DataTable cocs = Table("SampleCOCSPM_v1");
 			foreach (string[] coc in new[] { new[] { "COC-A", "S1" }, new[] { "COC-B", "S2" } })
@@ -197,18 +197,34 @@ namespace EDGE.Tests
 				cocs.Rows.Add(row);
 			}
 			System.Data.DataSet prepared = null;
-			Run(Prepare("Chains of custody", "COC-A"), form =>
+			Run(Prepare("Chains of custody", chosen), form =>
 			{
 				prepared = ((SignSubmit)form).m_EFD;
 				form.Close();
 			});
+			return prepared;
+		}
+
+		[Test]
+		public void Prepare_ByChainOfCustody_KeepsItsSamplesAndTheCocTablesOnly()
+		{
+			System.Data.DataSet prepared = PrepareByChain("COC-A");
 			Assert.That(prepared.Tables["FieldSample_v1"].Select().Select(r => r["sys_sample_code"]), Is.EqualTo(new[] { "S1" }));
 			Assert.That(prepared.Tables["SampleCOCSPM_v1"].Select().Select(r => r["chain_of_custody"]), Is.EqualTo(new[] { "COC-A" }));
 			Assert.That(prepared.Tables.Contains("WaterLevel_v1"), Is.False);
 		}
 
+		[Test]
+		public void Prepare_ByChainOfCustody_DropsTheFirstRowsOfTheOtherChains()
+		{
+			System.Data.DataSet prepared = PrepareByChain("COC-B");
+			string Live(string table, string column) => string.Join(",", prepared.Tables[table].Select().Select(r => r[column]));
+			Assert.That(new[] { Live("FieldSample_v1", "sys_sample_code"), Live("FieldResults_v1", "sys_sample_code"), Live("SampleCOCSPM_v1", "chain_of_custody") }, Is.EqualTo(new[] { "S2", "", "COC-B" }));
+		}
+
 		[TestCase("Locations", "MW-1", "S1", "MW-1", "T2,T1", TestName = "Prepare_ByLocation_KeepsTheChosenLocationsAndRowsWithoutLocation")]
 		[TestCase("Tasks", "T2", "S2", "MW-1,MW-2", "T2", TestName = "Prepare_ByTask_DeletesTheOtherTasksDataAndKeepsRowsWithoutTask")]
+		[TestCase("Locations", "MW-2", "S2", "MW-2", "T2,T1", TestName = "Prepare_ByLocation_DropsTheFirstRowsOfTheOtherLocations")]
 		public void Prepare(string choice, string item, string samples, string locations, string tasks)
 		{
 			System.Data.DataSet prepared = null;
