@@ -61,6 +61,18 @@ namespace EDGE.Tests
 		}
 
 		[Test]
+		public void WellConstruction_PasteOntoSeveralLocationsPastesNothing()
+		{
+			Form tab = Show<Form>("TabWellConstruction");
+			var tools = Field<UltraToolbarsManager>(tab, "_ultraToolbarsManager");
+			SelectLocations("MW-1");
+			AnswerMessageBoxes(() => tools.Click(tools.Tools["Copy"]));
+			SelectLocations("MW-2", "MW-1");
+			AnswerMessageBoxes(() => tools.Click(tools.Tools["Paste"]));
+			Assert.That(Rows(Table("WellConstruction_v1"), "sys_loc_code = 'MW-2'"), Is.Empty);
+		}
+
+		[Test]
 		public void WellConstruction_SumpTakesItsDepthsFromTheClientsScreenAndEndCapRows()
 		{
 			DataRow endCap = Table("WellConstruction_v1").Rows.Add("MW-1");

@@ -1012,7 +1012,8 @@ Public Class TabWellConstruction
         If wellEDGETable.Rows.Contains(selectedPasteLocations(0).Item("sys_loc_code")) = False Then
             AddRows(Main.GetLocationChooser.GetSelectedLocations, Main.GetTaskChooser.GetTaskCode)
             ' A target that had no well row gets one from AddRows, and the overwrite prompt is
-            ' skipped.
+            ' skipped. When AddRows refuses (several locations, or no key), nothing is pasted.
+            If wellEDGETable.Rows.Contains(selectedPasteLocations(0).Item("sys_loc_code")) = False Then Exit Sub
             selectedLocation = False
         End If
 
@@ -1080,9 +1081,8 @@ Public Class TabWellConstruction
 
         End If
 
-        ' This refreshes the location currently shown on the tab, which need not be the paste
-        ' target.
-        Me.UpdateForLocation(dmRowLocation)
+        ' This refreshes the tab for the selected locations, as the chooser does.
+        Me.UpdateForLocations(selectedPasteLocations)
         MessageBox.Show(My.Resources.msg_PasteSuccess, My.Resources.Title_Success, MessageBoxButtons.OK)
 
     End Sub
