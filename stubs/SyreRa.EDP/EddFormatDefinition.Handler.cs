@@ -24,6 +24,12 @@ namespace SyreRa.EDP
 			return Tables[tableName] as EddTable;
 		}
 
+		private static void SetKey(DataSet package, string tableName, params string[] columns)
+		{
+			if (package.Tables.Contains(tableName))
+				package.Tables[tableName].PrimaryKey = columns.Select(c => package.Tables[tableName].Columns[c]).ToArray();
+		}
+
 		/// <summary>
 		/// Each top-level element of the schema with a sequence is an EDD table, its child elements
 		/// the columns (type from the simple type, lookup from the edp:lookup="table.key" attribute).
@@ -43,6 +49,9 @@ namespace SyreRa.EDP
 			EddPackage pkg = new EddPackage();
 			if (rvfPath != null && File.Exists(rvfPath))
 				pkg.ReadXml(rvfPath);
+			// The reference tables keep the keys they have in the database, which Rows.Find needs.
+			SetKey(pkg, "rt_company", "company_code");
+			SetKey(pkg, "rt_unit_conversion_factor", "reported_unit", "target_unit");
 			efd.package = pkg;
 			foreach (XmlSchemaElement element in efd.Schema.Items.OfType<XmlSchemaElement>())
 			{

@@ -435,6 +435,13 @@ Public Class FaultTests
         Assert.That(New EDGE_Handler().GetLiquidLimit(row, target.NewRow()), [Is].Empty)
     End Sub
 
+    <Test>
+    Public Sub DataProviderInThePackageIsNotCreatedAgain()
+        Dim import As New DataTable()
+        import.Columns.Add("data_provider")
+        Assert.That(CType(OpenFormat().CustomHandler, EDGE_Handler).CreateDataProvider(AddRow(import, "data_provider", "LAB1")), [Is].False)
+    End Sub
+
     ' EDGE_Handler.SiteInspection.vb
 
     ''' <summary>An import row of O'Hare at facility ST MARY'S; dt_location holds O'Hare (no inspector) under SITE-A.</summary>
