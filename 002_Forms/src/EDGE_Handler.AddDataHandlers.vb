@@ -491,7 +491,7 @@ Partial Public Class EDGE_Handler
                                 Case "equipment_persistence_by_type"
                                     ' Cleared first, so each "equipment_persistence_by_type" type
                                     ' read replaces the list instead of adding to it.
-                                    equipmentBlankingSampleTypes.Clear()
+                                    equipmentPersistenceSampleTypes.Clear()
                                     For Each facet As XmlSchemaObject In CType(CType(itm, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
                                         If facet.GetType.Name = "XmlSchemaEnumerationFacet" Then
                                             ' Stored trimmed and lowercased. Empty values are
@@ -499,7 +499,7 @@ Partial Public Class EDGE_Handler
                                             Dim typeString As String = CType(facet, XmlSchemaEnumerationFacet).Value.Trim.ToLower
                                             If String.IsNullOrEmpty(typeString) Then Continue For
 
-                                            equipmentBlankingSampleTypes.Add(typeString)
+                                            equipmentPersistenceSampleTypes.Add(typeString)
                                         End If
                                     Next
 

@@ -33,8 +33,8 @@ Partial Public Class EDGE_Handler
     ''' <remarks></remarks>
     Private Sub UpdateSampleEquipment(ByVal e As System.Data.DataColumnChangeEventArgs)
         ' Equipment is cleared only when the new value is non-empty and its lowercase form is not
-        ' in equipmentBlankingSampleTypes. The list entries must therefore be lowercase to match.
-        If Not [String].IsNullOrEmpty(e.Row(e.Column).ToString()) AndAlso Not Me.equipmentBlankingSampleTypes.Contains(e.Row(e.Column).ToString().ToLower()) Then
+        ' in equipmentPersistenceSampleTypes. The list entries must therefore be lowercase to match.
+        If Not [String].IsNullOrEmpty(e.Row(e.Column).ToString()) AndAlso Not Me.equipmentPersistenceSampleTypes.Contains(e.Row(e.Column).ToString().ToLower()) Then
             If e.Row.Table.DataSet.Tables.Contains("measurement_equipment") AndAlso Not [String].IsNullOrEmpty(e.Row("EDGE_rowID").ToString()) Then
                 ' Child rows are linked through EDGE_parent_rowID. Every column whose name starts
                 ' with "equipment_code" (case-sensitive) is set to DBNull.

@@ -136,7 +136,7 @@ Partial Public Class EDGE_Handler
     Private ConvertToUpper As String = "Y"
     Private StartEndDepth As String = "Y"
     Private schemaActionLevelMatrixCheck As Boolean = False
-    Private equipmentBlankingSampleTypes As New List(Of String)
+    Private equipmentPersistenceSampleTypes As New List(Of String)
     Private purgeSchemaField As String = String.Empty
     Private locationSchemaID As String = String.Empty
     Private calculateWLElev As String = String.Empty
