@@ -47,7 +47,7 @@ namespace EDGE.CustomForms.Forms
                 parMeter = (!sender.ColumnName.Equals(COLUMN_PURGE_MEASUREMENT)) ? value : EquipmentControlRelevantDataModel.ParameterMeasurementData.NOT_TAKEN.ToString();
                 // When a purge row already exists for this location and sample, the newest one
                 // (last match) takes the value and no new row is made.
-                var rows = (_edgeFormat.Edd as EddDataSet)[WATER_PURGE_TABLE].Select($"[{locationColKey}] = '{_locationRow[locationColKey]}' and [{COLUMN_SYS_SAMPLE_CODE}] = '{_sampleRow.Row[COLUMN_SYS_SAMPLE_CODE]}'");
+                var rows = (_edgeFormat.Edd as EddDataSet)[WATER_PURGE_TABLE].Select($"[{locationColKey}] = '{EscapeFilterValue(_locationRow[locationColKey].ToString())}' and [{COLUMN_SYS_SAMPLE_CODE}] = '{EscapeFilterValue(_sampleRow.Row[COLUMN_SYS_SAMPLE_CODE].ToString())}'");
                 if (rows.Length > 0)
                 {
                     sender.PopulateRow(ref rows[rows.Length - 1]);
@@ -166,7 +166,7 @@ namespace EDGE.CustomForms.Forms
                     var locationColKey = _edgeFormat.FormatInfo.GetLocationColKey();
                     // The lookup uses the _locationRow and _sampleRow fields, not the locationRow
                     // and sampleRow parameters; the parameters only gate the null check.
-                    var rows = equipmentTable.Select($"[{locationColKey}] = '{_locationRow[locationColKey]}' and [{COLUMN_EDGE_PARENT_ID}] = '{_sampleRow.Row[COLUMN_EDGE_ID]}'");
+                    var rows = equipmentTable.Select($"[{locationColKey}] = '{EscapeFilterValue(_locationRow[locationColKey].ToString())}' and [{COLUMN_EDGE_PARENT_ID}] = '{_sampleRow.Row[COLUMN_EDGE_ID]}'");
 
                     if (rows.Length > 0)
                     {
@@ -488,7 +488,7 @@ namespace EDGE.CustomForms.Forms
             DataRow purgeRow = null;
             if (sampleRow != null && !string.IsNullOrEmpty(sampleRow[COLUMN_SYS_LOC_CODE].ToString()) && !string.IsNullOrEmpty(sampleRow[COLUMN_SYS_SAMPLE_CODE].ToString()))
             {
-                var rows = (_edgeFormat.Edd as EddDataSet)[WATER_PURGE_TABLE].Select($"[{COLUMN_SYS_LOC_CODE}] = '{sampleRow[COLUMN_SYS_LOC_CODE].ToString()}' and [{COLUMN_SYS_SAMPLE_CODE}] = '{sampleRow[COLUMN_SYS_SAMPLE_CODE].ToString()}'");
+                var rows = (_edgeFormat.Edd as EddDataSet)[WATER_PURGE_TABLE].Select($"[{COLUMN_SYS_LOC_CODE}] = '{EscapeFilterValue(sampleRow[COLUMN_SYS_LOC_CODE].ToString())}' and [{COLUMN_SYS_SAMPLE_CODE}] = '{EscapeFilterValue(sampleRow[COLUMN_SYS_SAMPLE_CODE].ToString())}'");
                 if (rows.Length > 0)
                 {
                     purgeRow = rows[rows.Length - 1];
@@ -505,7 +505,7 @@ namespace EDGE.CustomForms.Forms
             DataRow equipmentRow = null;
             if (sampleRow != null && !string.IsNullOrEmpty(sampleRow[COLUMN_SYS_LOC_CODE].ToString()) && !string.IsNullOrEmpty(sampleRow[COLUMN_EDGE_ID].ToString()))
             {
-                var rows = (_edgeFormat.Edd as EddDataSet)[EQUIPMENT_TABLE].Select($"[{COLUMN_SYS_LOC_CODE}] = '{sampleRow[COLUMN_SYS_LOC_CODE].ToString()}' and [{COLUMN_EDGE_PARENT_ID}] = '{sampleRow[COLUMN_EDGE_ID].ToString()}'");
+                var rows = (_edgeFormat.Edd as EddDataSet)[EQUIPMENT_TABLE].Select($"[{COLUMN_SYS_LOC_CODE}] = '{EscapeFilterValue(sampleRow[COLUMN_SYS_LOC_CODE].ToString())}' and [{COLUMN_EDGE_PARENT_ID}] = '{sampleRow[COLUMN_EDGE_ID].ToString()}'");
                 if (rows.Length > 0)
                 {
                     equipmentRow = rows[rows.Length - 1];
@@ -566,7 +566,7 @@ namespace EDGE.CustomForms.Forms
             {
                 if ((_edgeFormat.Edd as EddDataSet).Tables.Contains(SPM_ACTIVITY_TABLE) && (_edgeFormat.Edd as EddDataSet).Tables.Contains(LOC_PARAM_TABLE))
                 {
-                    var rows = (_edgeFormat.Edd as EddDataSet)[SPM_ACTIVITY_TABLE].Select($"{COLUMN_SYS_LOC_CODE} = '{locationRow[COLUMN_SYS_LOC_CODE]}' and {COLUMN_ACTIVITY_CODE} <> '{CONST_WATER_LEVEL}'");
+                    var rows = (_edgeFormat.Edd as EddDataSet)[SPM_ACTIVITY_TABLE].Select($"{COLUMN_SYS_LOC_CODE} = '{EscapeFilterValue(locationRow[COLUMN_SYS_LOC_CODE].ToString())}' and {COLUMN_ACTIVITY_CODE} <> '{CONST_WATER_LEVEL}'");
                     if (rows.Length > 0)
                     {
                         foreach (var row in rows)
@@ -575,7 +575,7 @@ namespace EDGE.CustomForms.Forms
                             {
                                 // Any one unrecorded activity is enough, so the loop stops at the
                                 // first.
-                                activityLinkPresent = (_edgeFormat.Edd as EddDataSet)[LOC_PARAM_TABLE].Select($"{COLUMN_SYS_LOC_CODE} = '{locationRow[COLUMN_SYS_LOC_CODE]}' and {COLUMN_PARAM_CODE} = '{row[COLUMN_ACTIVITY_CODE]}'").Length == 0;
+                                activityLinkPresent = (_edgeFormat.Edd as EddDataSet)[LOC_PARAM_TABLE].Select($"{COLUMN_SYS_LOC_CODE} = '{EscapeFilterValue(locationRow[COLUMN_SYS_LOC_CODE].ToString())}' and {COLUMN_PARAM_CODE} = '{row[COLUMN_ACTIVITY_CODE]}'").Length == 0;
                                 if (activityLinkPresent)
                                 {
                                     break;
@@ -586,14 +586,14 @@ namespace EDGE.CustomForms.Forms
                 }
                 if ((_edgeFormat.Edd as EddDataSet).Tables.Contains(SPM_ACTIVITY_TABLE) && (_edgeFormat.Edd as EddDataSet).Tables.Contains(TABLE_WATER_LEVEL))
                 {
-                    var rows = (_edgeFormat.Edd as EddDataSet)[SPM_ACTIVITY_TABLE].Select($"{COLUMN_SYS_LOC_CODE} = '{locationRow[COLUMN_SYS_LOC_CODE]}' and {COLUMN_ACTIVITY_CODE} = '{CONST_WATER_LEVEL}'");
+                    var rows = (_edgeFormat.Edd as EddDataSet)[SPM_ACTIVITY_TABLE].Select($"{COLUMN_SYS_LOC_CODE} = '{EscapeFilterValue(locationRow[COLUMN_SYS_LOC_CODE].ToString())}' and {COLUMN_ACTIVITY_CODE} = '{CONST_WATER_LEVEL}'");
                     if (rows.Length > 0)
                     {
                         foreach (var row in rows)
                         {
                             if (!row.IsNull(COLUMN_ACTIVITY_CODE))
                             {
-                                waterLevelLinkPresent = (_edgeFormat.Edd as EddDataSet)[TABLE_WATER_LEVEL].Select($"{COLUMN_SYS_LOC_CODE} = '{locationRow[COLUMN_SYS_LOC_CODE]}'").Length == 0;
+                                waterLevelLinkPresent = (_edgeFormat.Edd as EddDataSet)[TABLE_WATER_LEVEL].Select($"{COLUMN_SYS_LOC_CODE} = '{EscapeFilterValue(locationRow[COLUMN_SYS_LOC_CODE].ToString())}'").Length == 0;
                                 if (waterLevelLinkPresent)
                                 {
                                     break;
