@@ -179,7 +179,7 @@ namespace EDGE.CustomForms.Controls
           }
           _tempMagsCheckbox.Clear();
           DataRow[] cocSPMRow = _edgeFormat.Edd.Tables[COC_SPM_TABLE].Select(string.Format("[{0}] = '{1}' and [{2}] = '{3}'",
-                  "chain_of_custody", cocId, "sys_sample_code", sampleCode));
+                  "chain_of_custody", cocId, "sys_sample_code", sampleCode.Replace("'", "''")));
 
           foreach (DataRow row in cocSPMRow)
           {
@@ -247,7 +247,7 @@ namespace EDGE.CustomForms.Controls
       if(_edgeFormat != null && _edgeFormat.Edd != null && _edgeFormat.Edd.Tables.Contains("SampleSPM_v1") && _edgeFormat.Edd.Tables.Contains("ResultsSPM_v1")
         && _edgeFormat.Edd.Tables.Contains("ContractSPM_v1") && _edgeFormat.Edd.Tables.Contains("ContractMagSPM_v1"))
       {
-        DataRow[] sampleRows = _edgeFormat.Edd.Tables["SampleSPM_v1"].Select(string.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", locationCode.Replace("'", "''"), sampleCode));
+        DataRow[] sampleRows = _edgeFormat.Edd.Tables["SampleSPM_v1"].Select(string.Format("sys_loc_code = '{0}' and sys_sample_code = '{1}'", locationCode.Replace("'", "''"), sampleCode.Replace("'", "''")));
         if(sampleRows.Length > 0)
         {
           string sampleId = sampleRows[0]["sample_id"].ToString();
@@ -414,7 +414,7 @@ namespace EDGE.CustomForms.Controls
                 magId = string.Format("and spm_contract_mag_id = '{0}'", details.CONTRACT_MAG_ID);
               }
               string args = string.Format("[{0}] = '{1}' and [{2}] = '{3}' and [{4}] = '{5}' {6}", 
-                  "chain_of_custody", _cocId, "sys_sample_code", _sampleCode, 
+                  "chain_of_custody", _cocId, "sys_sample_code", _sampleCode.Replace("'", "''"), 
                   "method_analyte_group_code", details.METHOD_ANALYTE_GROUP_CODE.Replace("'", "''"), magId);
 
               allRows = _edgeFormat.Edd.Tables[COC_SPM_TABLE].Select(args).ToList();
@@ -441,7 +441,7 @@ namespace EDGE.CustomForms.Controls
                   }
                   if(_edgeFormat.Edd.Tables.Contains(COC_BOTTLE_TABLE))
                   {
-                    bottlesRows = _edgeFormat.Edd.Tables[COC_BOTTLE_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' {2}", _sampleCode, details.METHOD_ANALYTE_GROUP_CODE.Replace("'", "''"), contactMag)).ToList();
+                    bottlesRows = _edgeFormat.Edd.Tables[COC_BOTTLE_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' {2}", _sampleCode.Replace("'", "''"), details.METHOD_ANALYTE_GROUP_CODE.Replace("'", "''"), contactMag)).ToList();
                     foreach (var bottleRow in bottlesRows)
                     {
                       // A bottle with no contract MAG id is deleted with the COC row. A bottle
@@ -508,11 +508,11 @@ namespace EDGE.CustomForms.Controls
       List<DataRow> existingRows = new List<DataRow>();
       if (!string.IsNullOrEmpty(contactMagId))
       {
-        existingRows = edgeFormat.Edd.Tables[COC_SPM_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' and chain_of_custody = '{2}' and spm_contract_mag_id = '{3}'", sampleCode, magAnalyte.Replace("'", "''"), cocId, contactMagId)).ToList();
+        existingRows = edgeFormat.Edd.Tables[COC_SPM_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' and chain_of_custody = '{2}' and spm_contract_mag_id = '{3}'", sampleCode.Replace("'", "''"), magAnalyte.Replace("'", "''"), cocId, contactMagId)).ToList();
       }
       else
       {
-        existingRows = edgeFormat.Edd.Tables[COC_SPM_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' and chain_of_custody = '{2}'", sampleCode, magAnalyte.Replace("'", "''"), cocId)).ToList();
+        existingRows = edgeFormat.Edd.Tables[COC_SPM_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' and chain_of_custody = '{2}'", sampleCode.Replace("'", "''"), magAnalyte.Replace("'", "''"), cocId)).ToList();
       }
 
       if (existingRows.Count() == 0)
@@ -538,7 +538,7 @@ namespace EDGE.CustomForms.Controls
         {
           if (!string.IsNullOrEmpty(contactMagId))
           {
-            var bottleRow = edgeFormat.Edd.Tables[COC_BOTTLE_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' and spm_contract_mag_id = '{2}'", sampleCode, magAnalyte.Replace("'", "''"), contactMagId.Replace("'", "''")));
+            var bottleRow = edgeFormat.Edd.Tables[COC_BOTTLE_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}' and spm_contract_mag_id = '{2}'", sampleCode.Replace("'", "''"), magAnalyte.Replace("'", "''"), contactMagId.Replace("'", "''")));
             foreach (var row2 in bottleRow)
             {
               row2["chain_of_custody"] = cocId;
@@ -546,7 +546,7 @@ namespace EDGE.CustomForms.Controls
           }
           else
           {
-            var bottleRow = edgeFormat.Edd.Tables[COC_BOTTLE_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}'", sampleCode, magAnalyte.Replace("'", "''")));
+            var bottleRow = edgeFormat.Edd.Tables[COC_BOTTLE_TABLE].Select(string.Format("sys_sample_code = '{0}' and method_analyte_group_code = '{1}'", sampleCode.Replace("'", "''"), magAnalyte.Replace("'", "''")));
             foreach (var row2 in bottleRow)
             {
               row2["chain_of_custody"] = cocId;
