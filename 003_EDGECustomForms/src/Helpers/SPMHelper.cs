@@ -113,7 +113,7 @@ namespace EDGE.CustomForms.Helpers
                 string sampleCode = _fieldRow["sys_sample_code"].ToString();
 
                 // search for any coc records that are linked to the sample
-                _cocRows = ((DataSet)edgeFormat.Edd).Tables[edgeFormat.FormatInfo.GetSPMSampleCOCTableKey()].Select(String.Format("[{0}] = '{1}'", "sys_sample_code", sampleCode));
+                _cocRows = ((DataSet)edgeFormat.Edd).Tables[edgeFormat.FormatInfo.GetSPMSampleCOCTableKey()].Select(String.Format("[{0}] = '{1}'", "sys_sample_code", sampleCode.Replace("'", "''")));
             }
         }
 
@@ -192,9 +192,9 @@ namespace EDGE.CustomForms.Helpers
 
             if (((DataSet)formatDef).Tables.Contains(SPM_SAMPLE_TABLE))
             {   // check to see if a sample exists that has not been linked to a data row
-                // Unescaped; a code with a quote makes the filter expression invalid. Returns
-                // false when the SPM table is absent.
-                exists = ((DataSet)formatDef).Tables[SPM_SAMPLE_TABLE].Select("sys_sample_code = '" + sysSampleCode + "'").Length > 0;
+                // Single quotes in the code are doubled for the filter literal. Returns false
+                // when the SPM table is absent.
+                exists = ((DataSet)formatDef).Tables[SPM_SAMPLE_TABLE].Select("sys_sample_code = '" + (sysSampleCode ?? string.Empty).Replace("'", "''") + "'").Length > 0;
             }
 
             return exists;
