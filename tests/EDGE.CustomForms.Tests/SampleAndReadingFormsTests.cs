@@ -263,5 +263,32 @@ namespace EDGE.CustomForms.Tests
             Assert.That(Rows("Op_Check_PH_ORP_COND"), Is.Empty);
             Assert.That(Proxy(Find<DataSectionControl>(form, "generalSectionControl"), "multiparameter_id").Text, Is.Empty);
         }
+
+        [Test]
+        public void ALocationCodeWithAnApostropheIsSelectedInEachCustomForm_FieldSampleFormWorksOnItsSample()
+        {
+            System.IO.File.WriteAllText(EddFile, EDD_START + EddRows + @"
+  <Location_v1><sys_loc_code>O'Hare</sys_loc_code></Location_v1>
+  <FieldSample_v1><sys_loc_code>O'Hare</sys_loc_code><sys_sample_code>O'Hare-20240115</sys_sample_code><EDGE_rowID>R9</EDGE_rowID></FieldSample_v1>
+  <ActivitySPM_v1><sys_loc_code>O'Hare</sys_loc_code><activity_code>LOCK_PRESENT</activity_code></ActivitySPM_v1>
+  <ActivitySPM_v1><sys_loc_code>O'Hare</sys_loc_code><activity_code>water_level</activity_code></ActivitySPM_v1>
+  <COC_v1><chain_of_custody>COC-1</chain_of_custody></COC_v1>
+</EDGE>");
+            Main.OpenEdd(EddFile);
+            foreach (string tab in Main.GetTabs().Where(t => t.Form.GetType().Namespace == typeof(FieldSampleForm).Namespace).Select(t => t.Name).ToList())
+            {
+                Assert.That(Main.ShowTab(tab), Is.True);
+                SelectLocations("O'Hare");
+            }
+
+            FieldSampleForm form = Show<FieldSampleForm>();
+            SelectLocations("O'Hare");
+            Assert.That(Proxy(Field<DataSectionControl>(form, "_sampleDataSectionControl"), "sys_sample_code").Text, Is.EqualTo("O'Hare-20240115"));
+            Proxy(Field<DataSectionControl>(form, "_waterDataSectionControl"), "water_level_depth").Text = "12.5";
+            Field<FlowLayoutPanel>(Field<COCSelector>(form, "cocSelector1"), "_flowLayoutPanel").Controls.OfType<CheckBox>().First().Checked = true;
+
+            Assert.That(Rows("WaterLevel_Purge", "sys_loc_code = 'O''Hare'").Single()["sys_sample_code"], Is.EqualTo("O'Hare-20240115"));
+            Assert.That(Rows("SampleCOCSPM_v1", "chain_of_custody = 'COC-1'").Single()["sys_sample_code"], Is.EqualTo("O'Hare-20240115"));
+        }
     }
 }
