@@ -104,6 +104,21 @@ namespace EDGE.CustomForms.Tests
         }
 
         [Test]
+        public void Sample_NewSampleFromThePlannedSampleTakesItsPlan()
+        {
+            System.IO.File.WriteAllText(EddFile, EDD_START + EddRows + @"
+  <SampleSPM_v1><sys_loc_code>MW-2</sys_loc_code><sys_sample_code>MW-2-PLAN</sys_sample_code><matrix_code>WG</matrix_code><sample_method>GRAB</sample_method></SampleSPM_v1>
+</EDGE>");
+            Main.OpenEdd(EddFile);
+            SampleForm form = Show<SampleForm>();
+            Main.GetLocationChooser().FilterBySelection = true;
+            SelectLocations("MW-2");
+            Click(form, "new", "_ultraToolbarsManager");
+            DataRow created = Rows("FieldSample_v1", "sys_loc_code = 'MW-2'").Single();
+            Assert.That(new[] { created["sys_sample_code"], created["sample_matrix_code"], created["sampling_method"] }, Is.EqualTo(new[] { "MW-2-PLAN", "WG", "GRAB" }));
+        }
+
+        [Test]
         public void SampleTable_NewRowForTheChosenLocationHasItsSample_TableEditsReachTheSample()
         {
             SampleTableForm form = Show<SampleTableForm>();
