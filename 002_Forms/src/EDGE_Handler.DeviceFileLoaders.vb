@@ -260,8 +260,6 @@ Partial Public Class EDGE_Handler
                 End If
             Loop
 
-            sr.Close()
-
         Catch ex As Exception
 
             ' Rows added before the failure stay in the table, and FinalizeLoad below still runs.
@@ -382,8 +380,6 @@ Partial Public Class EDGE_Handler
 
                 End If
             Loop
-
-            sr.Close()
 
         Catch ex As Exception
 
@@ -515,8 +511,6 @@ Partial Public Class EDGE_Handler
 
 
             Loop
-
-            sr.Close()
 
         Catch ex As Exception
 

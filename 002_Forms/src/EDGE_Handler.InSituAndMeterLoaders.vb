@@ -598,7 +598,6 @@ Partial Public Class EDGE_Handler
 
             End While
 
-            stream.Close()
             result = True
 
         Catch ex As Exception
