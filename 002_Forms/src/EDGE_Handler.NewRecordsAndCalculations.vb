@@ -275,8 +275,8 @@ Partial Public Class EDGE_Handler
                         Dim curr_sys_loc_code As String = row("sys_loc_code").ToString.Trim
                         Dim curr_fraction As String = row("fraction").ToString.Trim
 
-                        Dim curr_matrix_code As String = row("sample_matrix_code")
-                        Dim curr_remark As String = row("remark")
+                        Dim curr_matrix_code As String = row("sample_matrix_code").ToString
+                        Dim curr_remark As String = row("remark").ToString
 
                         Dim curr_task_code As String = row("task_code").ToString()
                         Dim curr_analytic_method As String = row("analytic_method").ToString()
