@@ -158,9 +158,10 @@ Partial Public Class EDGE_Handler
         ' value.
         If Not row.IsNull("sample_top") AndAlso Decimal.TryParse(row("sample_top").ToString, tSampleTop) AndAlso _
             Not row.IsNull("sample_bottom") AndAlso Decimal.TryParse(row("sample_bottom").ToString, tSampleBottom) AndAlso _
-            Not row.IsNull("recovery_length") AndAlso Decimal.TryParse(row("recovery_length").ToString, tRecLength) Then
+            Not row.IsNull("recovery_length") AndAlso Decimal.TryParse(row("recovery_length").ToString, tRecLength) AndAlso _
+            tSampleBottom <> tSampleTop Then
             ' Example: top 2, bottom 6 and recovery 3 give 3 / (6 - 2) * 100 = 75. Equal top and
-            ' bottom raise DivideByZeroException, as the values are Decimal.
+            ' bottom give no interval, so percent_recovery keeps its previous value.
             row("percent_recovery") = (tRecLength / (tSampleBottom - tSampleTop)) * 100
         End If
 
