@@ -108,6 +108,7 @@ Partial Public Class EDGE_Handler
         AddHandler FieldSample_v1.ColumnChanged, AddressOf CheckFieldSample_v1
         AddHandler FieldSample_v1.ColumnChanged, AddressOf SampleCodeGeneration
         AddHandler FieldSample_v1.ColumnChanging, AddressOf CheckFieldSample_v1_before_value_change
+        AddHandler FieldResults_v1.ColumnChanging, AddressOf CheckFieldResults_v1_before_value_change
         AddHandler FieldSample_MultiLocation.ColumnChanged, AddressOf CheckFieldSampleMultiLocation
         AddHandler SafetyTable.ColumnChanged, AddressOf SafetyTopicPopulate
 

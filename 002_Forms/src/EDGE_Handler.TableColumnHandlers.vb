@@ -229,13 +229,17 @@ Partial Public Class EDGE_Handler
 
                 Dim expression As String = "sys_loc_code = '" + dataRow("sys_loc_code").ToString().Replace("'", "''") + "' and cas_rn = '" + purgeSchemaField + "'"
                 Dim rows As DataRow() = dataRow.Table.[Select](expression)
+                ' Select finds a row by its stored values, so a row whose change is not stored yet
+                ' is added to the group it joins here.
+                If Array.IndexOf(rows, dataRow) < 0 Then rows = rows.Concat({dataRow}).ToArray()
                 If rows.Length > 0 Then
                     Dim purgeTotal As Double = 0
                     Dim tmpTotal As Double = 0
                     For Each gwlrow As DataRow In rows
                         ' Blank or non-numeric purge results are left out rather than counted as
-                        ' zero. For example, results 2.5, blank and 1.5 give a total of 4.0.
-                        If Not gwlrow.IsNull("result_value") AndAlso Double.TryParse(gwlrow("result_value"), tmpTotal) Then
+                        ' zero. For example, results 2.5, blank and 1.5 give a total of 4.0. Before
+                        ' a change is stored, the changed row is left out of the group it leaves.
+                        If (gwlrow IsNot dataRow OrElse Object.Equals(gwlrow(e.Column), e.ProposedValue)) AndAlso Not gwlrow.IsNull("result_value") AndAlso Double.TryParse(gwlrow("result_value"), tmpTotal) Then
                             purgeTotal += tmpTotal
                         End If
                     Next
@@ -252,6 +256,21 @@ Partial Public Class EDGE_Handler
 
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Before a row's location or parameter changes, the purge total of the group it leaves is
+    ''' computed again without it.
+    ''' </summary>
+    Private Sub CheckFieldResults_v1_before_value_change(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs)
+        If ignoreFieldResultChecks Then
+            Return
+        End If
+
+        Select Case e.Column.ColumnName.ToLower()
+            Case "sys_loc_code", "cas_rn"
+                UpdateVolumnPurgeTotal(e)
+        End Select
     End Sub
 
     Private Sub CheckLocation_v1(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs)
