@@ -250,6 +250,7 @@ Partial Public Class EDGE_Handler
                     RemoveError(e.Row, e.Row.Table.Columns("tubing_diam_unit"), EddErrors.FieldRequired)
                     RemoveError(e.Row, e.Row.Table.Columns("tubing_length"), EddErrors.FieldRequired)
                     RemoveError(e.Row, e.Row.Table.Columns("pump_vol"), EddErrors.FieldRequired)
+                    RemoveError(e.Row, e.Row.Table.Columns("diameter_unit"), EddErrors.FieldRequired)
                     If (row.IsNull("well_diameter") Or (row("well_diameter").ToString.Length <= 0)) Then
                         AddError(e.Row, e.Row.Table.Columns("well_diameter"), EddErrors.FieldRequired)
                     Else
@@ -292,6 +293,7 @@ Partial Public Class EDGE_Handler
                     RemoveError(e.Row, e.Row.Table.Columns("tubing_diam_unit"), EddErrors.FieldRequired)
                     RemoveError(e.Row, e.Row.Table.Columns("tubing_length"), EddErrors.FieldRequired)
                     RemoveError(e.Row, e.Row.Table.Columns("pump_vol"), EddErrors.FieldRequired)
+                    RemoveError(e.Row, e.Row.Table.Columns("diameter_unit"), EddErrors.FieldRequired)
 
                     If (row.IsNull("well_diameter") Or (row("well_diameter").ToString.Length <= 0)) Then
                         AddError(e.Row, e.Row.Table.Columns("well_diameter"), EddErrors.FieldRequired)
