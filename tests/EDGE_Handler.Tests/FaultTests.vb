@@ -388,19 +388,53 @@ Public Class FaultTests
     End Sub
 
     Public Shared Function AlkalinityAt() As Object
+        Dim a = Args()
         Dim efd = OpenFormat()
         Dim results = efd.Tables("FieldResults_v1")
-        AddRow(efd.Tables("FieldSample_v1"), "sys_loc_code", "O'Hare", "sys_sample_code", "O'Hare-1")
+        AddRow(efd.Tables("FieldSample_v1"), "sys_loc_code", a(0), "sys_sample_code", a(0) & "-1")
         For Each reading In {New String() {"ALK_TIT", "2"}, New String() {"ALK_VOL", "50"}}
-            AddRow(results, "sys_loc_code", "O'Hare", "sys_sample_code", "O'Hare-1", "result_date", New DateTime(2024, 1, 15, 10, 0, 0), "fraction", "N",
-                   "sample_matrix_code", "WG", "remark", "Alkalinity", "task_code", "T1", "analytic_method", "FIELD MEASURE", "cas_rn", reading(0), "result_value", reading(1))
+            AddRow(results, "sys_loc_code", a(0), "sys_sample_code", a(0) & "-1", "result_date", New DateTime(2024, 1, 15, 10, 0, 0), "fraction", "N",
+                   "sample_matrix_code", "WG", "remark", a(1), "task_code", "T1", "analytic_method", "FIELD MEASURE", "cas_rn", reading(0), "result_value", reading(1))
         Next
         Return efd.Tables("FieldSample_v1").Rows(0)("alkalinity_calc_value").ToString()
     End Function
 
+    <TestCase("O'Hare", "Alkalinity")>
+    <TestCase("MW-1", Nothing)>
+    Public Sub AlkalinityAtALocationWithAnApostropheOrOfReadingsWithoutRemark(location As String, remark As String)
+        Assert.That(Run(AddressOf AlkalinityAt, location, remark), [Is].EqualTo("4 mg/L"))
+    End Sub
+
+    ' EDGE_Handler.TableColumnHandlers.vb
+
+    Public Shared Function PurgeTotalsAfterAMove() As Object
+        Dim efd = OpenFormat()
+        SetSetting(efd, "purgeSchemaField", "VOL_PURGE")
+        Dim mw1 = AddRow(efd.Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1")
+        Dim mw2 = AddRow(efd.Tables("WaterLevel_Purge"), "sys_loc_code", "MW-2")
+        Dim results = {"2", "3", "4"}.Select(Function(v) AddRow(efd.Tables("FieldResults_v1"), "result_value", v, "sys_loc_code", "MW-1", "cas_rn", "VOL_PURGE")).ToArray()
+        results(1)("sys_loc_code") = "MW-2"
+        Return mw1("purge_vol").ToString() & " " & mw2("purge_vol").ToString()
+    End Function
+
     <Test>
-    Public Sub AlkalinityAtALocationWithAnApostrophe()
-        Assert.That(Run(AddressOf AlkalinityAt), [Is].EqualTo("4 mg/L"))
+    Public Sub PurgeResultMovedToAnotherLocationCountsInTheNewTotalOnly()
+        Assert.That(Run(AddressOf PurgeTotalsAfterAMove), [Is].EqualTo("6 3"))
+    End Sub
+
+    ' EDGE_Handler.FieldSampleChecksAndCodes.vb
+
+    Public Shared Function RecoveryOfAnEmptyInterval() As Object
+        Dim efd = OpenFormat()
+        SetSetting(efd, "geoSchemaId", "EDGE_LocSampleName")
+        Dim row = AddRow(efd.Tables("GeoSample_v1"), "sys_loc_code", "MW-1", "recovery_length", "3", "sample_top", "2", "sample_bottom", "6")
+        row("sample_bottom") = "2"
+        Return row("percent_recovery").ToString()
+    End Function
+
+    <Test>
+    Public Sub RecoveryKeptWhenTopAndBottomAreEqual()
+        Assert.That(Run(AddressOf RecoveryOfAnEmptyInterval), [Is].EqualTo("75.00"))
     End Sub
 
     ' EDGE_Handler.PreSamplingEdd.vb
