@@ -244,6 +244,19 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
+        public void MergeKeepsTheFirstSchemaHeaderAttribute()
+        {
+            File.WriteAllText(FilePath("TestFmt-enum.xml"), FormatFolder.Enums.Replace("<xs:schema ", "<xs:schema id=\"TestEnums\" "));
+            File.WriteAllText(FilePath("merge-enum.xml"), FormatFolder.Enums);
+            Run(f =>
+            {
+                Assert.IsTrue((bool)Call(f, "initializeEnumMerge", FilePath("merge-enum.xml")));
+                Click(f, "_closeUltraButton");
+            });
+            Assert.AreEqual("TestEnums", (string)XDocument.Load(FilePath("TestFmt-enum.xml")).Root.Attribute("id"));
+        }
+
+        [Test]
         public void MigrateAnOldInstallationFromTheToolsMenu()
         {
             string old = FilePath("old"), formats = Path.Combine(old, "Formats", "EDGE"), host = FilePath("EDGE");

@@ -562,7 +562,7 @@ namespace EDGE_Configuration.Forms
                {
                   xmlReader.MoveToFirstAttribute();
 
-                  while (xmlReader.MoveToNextAttribute() && !schema_complete)
+                  do
                   {
                      //read in schema attributes
                      if (!(xmlReader.Value.Equals("http://www.syrera.com/support/edp/ff") || 
@@ -573,7 +573,7 @@ namespace EDGE_Configuration.Forms
                         schemaNames.Add(xmlReader.Name);
                         schemaValues.Add(xmlReader.Value);
                      }
-                  }
+                  } while (xmlReader.MoveToNextAttribute() && !schema_complete);
                   // Only the first xs:schema element supplies header attributes.
                   schema_complete = true;
                }
