@@ -391,6 +391,19 @@ namespace EDGE_Configuration.Tests
             Assert.IsTrue(File.Exists(FilePath("TestFmt-enum.xmlbak")));
         }
 
+        [Test]
+        public void UpperCaseOffWithOnlyAnNEntryLeavesTheEnumFileWhole()
+        {
+            int y = FormatFolder.Enums.LastIndexOf("<xs:enumeration value=\"Y\" />");
+            File.WriteAllText(FilePath("TestFmt-enum.xml"), FormatFolder.Enums.Remove(y, 28));
+            Run(f =>
+            {
+                Field<CheckBox>(f, "upperCaseKeyValuesCheckBox").Checked = false;
+                Click(f, "_closeUltraButton");
+            });
+            StringAssert.StartsWith("<?xml", File.ReadAllText(FilePath("TestFmt-enum.xml")));
+        }
+
         [TestCase(DialogResult.Yes, true)]
         [TestCase(DialogResult.No, false)]
         public void CloseWithUnsavedChangesAsks(DialogResult answer, bool saved)

@@ -215,14 +215,14 @@ namespace EDGE_Configuration.Forms
             }
             if (On)
             {
-                if (nSwap < ySwap)
+                if (nSwap > 0 && nSwap < ySwap)
                 {
                     Swap(fileRaw,nSwap, ySwap);
                 }
             }
             else
             {
-                if (ySwap < nSwap)
+                if (ySwap > 0 && ySwap < nSwap)
                 {
                     Swap(fileRaw,nSwap, ySwap);
                 }
