@@ -83,6 +83,17 @@ namespace EDGE.CustomForms.Tests
         }
 
         [Test]
+        public void Safety_EddWithNoSafetyRecordOpenedAfterOneWithARecord_DeleteAfterTypingARecordDoesNotThrow()
+        {
+            SafetyForm form = Show<SafetyForm>();
+            System.IO.File.WriteAllText(EddFile, EDD_START + "</EDGE>");
+            Main.OpenEdd(EddFile);
+            Proxy(Find<DataSectionControl>(form, "safetySectionControl"), "topics").Text = "Noise";
+
+            Assert.DoesNotThrow(() => Answering(DialogResult.Yes, () => Click(form, "deleteButton")));
+        }
+
+        [Test]
         public void Sample_NewSampleAtTheNextLocationIsEditedAndSaved_DefaultLayoutResetsTheSection()
         {
             SampleForm form = Show<SampleForm>();

@@ -164,7 +164,9 @@ namespace EDGE.CustomForms.Forms
             this.Enabled = true;
 
             // Shows the first data row of the newly opened data set. When the table is empty the
-            // section is cleared, and the current row keeps its earlier value.
+            // section is cleared and no row is current, so no row of an earlier data set is kept.
+            _currentSafetyRow = null;
+            _currentTaskRow = null;
             DataTable safetyDataTable = dmFormat.Edd.Tables[SAFETY_TABLE_NAME];
             List<DataRow> safetyRows = GetRows(safetyDataTable);
             if (safetyRows.Count > 0)
