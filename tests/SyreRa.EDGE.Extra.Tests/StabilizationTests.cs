@@ -35,7 +35,7 @@ namespace SyreRa.EDGE.Extra.Tests
 			level.Columns.Add("action_level_type"); level.Columns.Add("action_level_desc"); level.Columns.Add("action_level_code"); level.Columns.Add("custom_field_5");
 			level.Rows.Add("purge", "Low flow {LOW}", actionLevelCode, customField5);
 			var parameter = efd.package.Tables.Add("dt_action_level_parameter");
-			parameter.Columns.Add("param_code"); parameter.Columns.Add("action_level_code"); parameter.Columns.Add("action_level"); parameter.Columns.Add("action_level_note"); parameter.Columns.Add("action_level_min_note");
+			parameter.Columns.Add("param_code"); parameter.Columns.Add("action_level_code"); parameter.Columns.Add("action_level"); parameter.Columns.Add("action_level_note"); parameter.Columns.Add("action_level_min_note"); parameter.Columns.Add("action_level_min");
 			return efd;
 		}
 
@@ -99,6 +99,19 @@ namespace SyreRa.EDGE.Extra.Tests
 
 			Assert.AreEqual(expected, Flagged(newest));
 			Assert.AreEqual(expected ? string.Format(Met, "primary") : "", efd.Tables["WaterLevel_Purge"].Rows[0]["well_stability_met"]);
+		}
+
+		[TestCase("+-%", "1", "+-", "0.1", "7.00,7.05,7.10,7.15")]
+		[TestCase("<overall", "0.5", ">overall", "0.3", "10,10.5,11,11.5")]
+		public void MinNoteRuleTakesLimitFromActionLevelMin(string note, string limit, string minNote, string min, string readings)
+		{
+			var efd = Efd("AL1");
+			efd.package.Tables["dt_action_level_parameter"].Rows.Add("PH", "AL1", limit, note, minNote, min);
+			DataRow newest = AddReadings(efd, "PH", readings).Last();
+
+			CustomHandler.ApplyStabilization(_handler, newest, efd, "primary", null);
+
+			Assert.IsTrue(Flagged(newest));
 		}
 
 		[TestCase(true, false)]

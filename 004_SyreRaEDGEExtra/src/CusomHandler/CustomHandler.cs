@@ -324,7 +324,7 @@ namespace SyreRa.EDGE.Extra.CusomHandler
                         }
                     }
                 }
-                else if (double.TryParse(minNotes, out minNotesAsNumber))
+                else if (double.TryParse(drActionLevelParam["action_level_min"].ToString(), out minNotesAsNumber))
                 {
                     if (isFifthRow)
                     {
@@ -332,10 +332,9 @@ namespace SyreRa.EDGE.Extra.CusomHandler
                         {
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                // Either limit is enough to qualify. Both calls run on the same
-                                // list, so the second one sees differences that the first call has
-                                // already overwritten.
-                                errorStatus = GetVariance(values, actionLevel, 1) || GetVariance(values, minNotesAsNumber, 0);
+                                // Either limit is enough to qualify. The first call gets a copy,
+                                // so the second one still sees the readings.
+                                errorStatus = GetVariance(new List<double>(values), actionLevel, 1) || GetVariance(values, minNotesAsNumber, 0);
                             }
                         }
                         else if (notes == "+-" && minNotes == "+-%")
@@ -343,21 +342,21 @@ namespace SyreRa.EDGE.Extra.CusomHandler
 
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                errorStatus = GetVariance(values, actionLevel, 0) || GetVariance(values, minNotesAsNumber, 1);
+                                errorStatus = GetVariance(new List<double>(values), actionLevel, 0) || GetVariance(values, minNotesAsNumber, 1);
                             }
                         }
                         else if (notes == "<" && minNotes == "+-%")
                         {
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                errorStatus = GetVariance(values, actionLevel, 2) || GetVariance(values, minNotesAsNumber, 1);
+                                errorStatus = GetVariance(new List<double>(values), actionLevel, 2) || GetVariance(values, minNotesAsNumber, 1);
                             }
                         }
                         else if (notes == "+-%" && minNotes == "<")
                         {
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                errorStatus = GetVariance(values, actionLevel, 1) || GetVariance(values, minNotesAsNumber, 2);
+                                errorStatus = GetVariance(new List<double>(values), actionLevel, 1) || GetVariance(values, minNotesAsNumber, 2);
                             }
                         }
                     }
@@ -426,7 +425,7 @@ namespace SyreRa.EDGE.Extra.CusomHandler
                         }
 
                     }
-                    else if (double.TryParse(minNotes, out minNotesAsNumber))
+                    else if (double.TryParse(drActionLevelParam["action_level_min"].ToString(), out minNotesAsNumber))
                     {
                         if (notes.Contains("<overall") && minNotes.Contains(">overall"))
                         {
