@@ -118,6 +118,21 @@ namespace SyreRa.EDGE.Extra.Tests
 			Directory.Delete(dir, true);
 		}
 
+		[Test]
+		public void MonitorFolderListCanBeReadWhileFilesArrive()
+		{
+			string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+			Directory.CreateDirectory(dir);
+			var monitor = new MonitorFolder(dir);
+			var raised = new AutoResetEvent(false);
+			monitor.FolderUpdate += (s, e) => raised.Set();
+			File.WriteAllText(Path.Combine(dir, "a.csv"), "x");
+			Assert.IsTrue(raised.WaitOne(10000));
+
+			Assert.DoesNotThrow(() => { foreach (string path in monitor.ReturnFilePaths()) { File.WriteAllText(Path.Combine(dir, "b.csv"), "y"); raised.WaitOne(10000); } });
+			Directory.Delete(dir, true);
+		}
+
 		private static UltraGrid Grid(int rows)
 		{
 			var table = new DataTable();

@@ -41,6 +41,7 @@ namespace SyreRa.EDGE.Extra.Helpers
 			{
 				_fileSystemWatcher.Path = value;
 				// Changing the folder clears the collected paths without raising FolderUpdate.
+				lock (_filePaths)
 				_filePaths.Clear();
 			}
 		}
@@ -82,6 +83,7 @@ namespace SyreRa.EDGE.Extra.Helpers
 		/// </summary>
 		public void Reset()
 		{
+			lock (_filePaths)
 			_filePaths.Clear();
 			
 			if (FolderUpdate != null) { FolderUpdate(this, new FolderEvent(_filePaths.Count)); }
@@ -92,8 +94,10 @@ namespace SyreRa.EDGE.Extra.Helpers
 		/// </summary>
 		public List<String> ReturnFilePaths()
 		{
-			// This is the live list, so callers see later additions and can change it.
-			return _filePaths;
+			// A copy taken under the lock, so the watcher's threads cannot change it while the
+			// caller reads it.
+			lock (_filePaths)
+			return new List<String>(_filePaths);
 		}
 
 		public class FolderEvent : EventArgs
