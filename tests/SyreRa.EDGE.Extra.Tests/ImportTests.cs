@@ -122,6 +122,20 @@ namespace SyreRa.EDGE.Extra.Tests
 			Assert.AreEqual(0, efd.Tables["t"].Rows.Count);
 		}
 
+		[TestCase("10,16", 13f)]
+		[TestCase("10.5", 10.5f)]
+		public void InterpolatedValueOverReadingsHoursApart(string values, float expected)
+		{
+			var datum = new DataTable();
+			datum.Columns.Add("datum_utc_dt", typeof(DateTime)); datum.Columns.Add("datum_value", typeof(decimal));
+			string[] v = values.Split(',');
+			for (int i = 0; i < v.Length; i++)
+			{
+				datum.Rows.Add(new DateTime(2024, 1, 15, 8 + 2 * i, 0, 0), decimal.Parse(v[i]));
+			}
+			Assert.AreEqual(expected, Import.InterpolatedValue(datum.Select(), new DateTime(2024, 1, 15, 9, 0, 0)));
+		}
+
 		[Test]
 		public void ImportGA2000KeepsUnitsAcrossFiles()
 		{

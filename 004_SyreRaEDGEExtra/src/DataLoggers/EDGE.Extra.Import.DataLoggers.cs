@@ -2059,8 +2059,8 @@ namespace SyreRa.EDGE.Extra.DataLoggers
 
         /// <summary>
         /// Estimates the value at a given time by straight-line interpolation between the two rows
-        /// closest to it, skipping rows with a null datum_value. Fewer than two such rows throws.
-        /// Rows with the same time give a zero divisor.
+        /// closest to it, skipping rows with a null datum_value. A single such row gives its value;
+        /// none throws. Rows with the same time give a zero divisor.
         /// </summary>
         public static Nullable<float> InterpolatedValue(DataRow[] rows, DateTime time)
         {
@@ -2073,30 +2073,31 @@ namespace SyreRa.EDGE.Extra.DataLoggers
                     ValueData vd = new ValueData();
                     vd.time = ((DateTime)row["datum_utc_dt"]);
                     TimeSpan ts = (time - vd.time);
-                    // TimeSpan.Minutes is only the minutes part (0-59), not the total, so 2 h 5
-                    // min counts as 5. Nearness is judged on that part alone.
-                    if (ts.Minutes < 0)
-                        vd.timeSpan = ts.Minutes * -1;
+                    // Nearness is judged on the whole distance in minutes.
+                    if (ts.TotalMinutes < 0)
+                        vd.timeSpan = ts.TotalMinutes * -1;
                     else
-                        vd.timeSpan = ts.Minutes;
-                    vd.value = ((float)row["datum_value"]);
+                        vd.timeSpan = ts.TotalMinutes;
+                    vd.value = Convert.ToSingle(row["datum_value"]);
                     rowSamples.Add(vd);
                 }
             }
 
+            if (rowSamples.Count == 1)
+                return rowSamples[0].value;
             ValueData x1 = rowSamples.OrderBy(x => x.timeSpan).First();
             ValueData x2 = rowSamples.OrderBy(x => x.timeSpan).Skip(1).First();
 
-            // The float division by an integer minute count gives the slope. For example, values
+            // The division by the minutes between the two gives the slope. For example, values
             // 10 and 16, 6 minutes apart, at 2 minutes past x1 give 10 + 1 × 2 = 12.
-            return x1.value + (((x2.value - x1.value) / (x2.time - x1.time).Minutes) * (time - x1.time).Minutes);
+            return (float)(x1.value + (((x2.value - x1.value) / (x2.time - x1.time).TotalMinutes) * (time - x1.time).TotalMinutes));
         }
 
         private struct ValueData
         {
             public float value;
             public DateTime time;
-            public int timeSpan;
+            public double timeSpan;
         };
 
         /// <summary>
