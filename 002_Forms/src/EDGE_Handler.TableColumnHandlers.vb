@@ -112,6 +112,7 @@ Partial Public Class EDGE_Handler
             Case "result_value"
                 EDGE_ERR00(e)
                 EDGE_ERR05(e)
+                UpdateVolumnPurgeTotal(e)
                 Dim vol As String = GetALKCasrn("{VOL}")
                 Dim titrator As String = GetALKCasrn("{TITRATOR}")
                 If Not e.Row.IsNull("cas_rn") AndAlso (e.Row("cas_rn") = vol Or e.Row("cas_rn") = titrator) Then

@@ -412,14 +412,15 @@ Public Class FaultTests
         SetSetting(efd, "purgeSchemaField", "VOL_PURGE")
         Dim mw1 = AddRow(efd.Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1")
         Dim mw2 = AddRow(efd.Tables("WaterLevel_Purge"), "sys_loc_code", "MW-2")
-        Dim results = {"2", "3", "4"}.Select(Function(v) AddRow(efd.Tables("FieldResults_v1"), "result_value", v, "sys_loc_code", "MW-1", "cas_rn", "VOL_PURGE")).ToArray()
+        Dim results = {"2", "3", "4"}.Select(Function(v) AddRow(efd.Tables("FieldResults_v1"), "sys_loc_code", "MW-1", "cas_rn", "VOL_PURGE", "result_value", v)).ToArray()
+        Dim before = mw1("purge_vol").ToString()
         results(1)("sys_loc_code") = "MW-2"
-        Return mw1("purge_vol").ToString() & " " & mw2("purge_vol").ToString()
+        Return before & " " & mw1("purge_vol").ToString() & " " & mw2("purge_vol").ToString()
     End Function
 
     <Test>
     Public Sub PurgeResultMovedToAnotherLocationCountsInTheNewTotalOnly()
-        Assert.That(Run(AddressOf PurgeTotalsAfterAMove), [Is].EqualTo("6 3"))
+        Assert.That(Run(AddressOf PurgeTotalsAfterAMove), [Is].EqualTo("9 6 3"))
     End Sub
 
     ' EDGE_Handler.FieldSampleChecksAndCodes.vb
