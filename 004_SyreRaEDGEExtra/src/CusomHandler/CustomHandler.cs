@@ -38,11 +38,12 @@ namespace SyreRa.EDGE.Extra.CusomHandler
         /// Returns false unless more than two values are supplied. Modes 0, 1 and 2 replace each value
         /// with the step to the next value, so values[0..2] become the three successive
         /// differences. Example: 7.0, 7.1, 7.3, 7.2 become 0.1, 0.2, 0.1 in the first three slots.
-        /// The caller's list is changed in place.
+        /// This is done on a copy; the caller's list stays as it was.
         /// </summary>
         private static bool GetVariance(System.Collections.Generic.List<double> values, double actionlevel, int percent)
         {
             bool errorStatus = false;
+            values = new System.Collections.Generic.List<double>(values);
             if (values.Count() > 2)
             {
                 if (percent == 0 || percent == 1 || percent == 2)
@@ -332,9 +333,9 @@ namespace SyreRa.EDGE.Extra.CusomHandler
                         {
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                // Either limit is enough to qualify. The first call gets a copy,
-                                // so the second one still sees the readings.
-                                errorStatus = GetVariance(new List<double>(values), actionLevel, 1) || GetVariance(values, minNotesAsNumber, 0);
+                                // Either limit is enough to qualify. Each call works on its own
+                                // copy, so the second one still sees the readings.
+                                errorStatus = GetVariance(values, actionLevel, 1) || GetVariance(values, minNotesAsNumber, 0);
                             }
                         }
                         else if (notes == "+-" && minNotes == "+-%")
@@ -342,21 +343,21 @@ namespace SyreRa.EDGE.Extra.CusomHandler
 
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                errorStatus = GetVariance(new List<double>(values), actionLevel, 0) || GetVariance(values, minNotesAsNumber, 1);
+                                errorStatus = GetVariance(values, actionLevel, 0) || GetVariance(values, minNotesAsNumber, 1);
                             }
                         }
                         else if (notes == "<" && minNotes == "+-%")
                         {
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                errorStatus = GetVariance(new List<double>(values), actionLevel, 2) || GetVariance(values, minNotesAsNumber, 1);
+                                errorStatus = GetVariance(values, actionLevel, 2) || GetVariance(values, minNotesAsNumber, 1);
                             }
                         }
                         else if (notes == "+-%" && minNotes == "<")
                         {
                             if ((values = GetResultValues(resultRows, 4)) != null)
                             {
-                                errorStatus = GetVariance(new List<double>(values), actionLevel, 1) || GetVariance(values, minNotesAsNumber, 2);
+                                errorStatus = GetVariance(values, actionLevel, 1) || GetVariance(values, minNotesAsNumber, 2);
                             }
                         }
                     }
