@@ -435,8 +435,8 @@ Partial Public Class EDGE_Handler
 
 
                             ' Sets the unit text for the results. "L" becomes "mL/min", matching
-                            ' the × 1000 applied when the text contains "ml" or "mil". Units not
-                            ' listed, or a missing purge row or vol_unit, keep "mL/min".
+                            ' the × 1000 applied to litres below. Units not listed, or a missing
+                            ' purge row or vol_unit, keep "mL/min".
                             Select Case vol_unit.ToLower
                                 Case "gallon", "gal", "gal.", "g", "gallons"
                                     overall_unit = vol_unit + "/min"
@@ -498,21 +498,21 @@ Partial Public Class EDGE_Handler
                         ' overall rate and the action-level check.
                         If (actual_result_value >= 0) AndAlso (final_duration_value > 0) Then
                             'call change event for result_value
-                            If (overall_unit.ToLower.Contains("ml")) Or (overall_unit.ToLower.Contains("mil")) Then
+                            If vol_unit.ToLower.StartsWith("l") Then
                                 ' Readings are cumulative purge volumes. The rate is the volume
                                 ' added since the previous reading, divided by the seconds between
-                                ' them, times 60 to give a per-minute value. This branch also
-                                ' multiplies by 1000 and rounds to whole units; e.g. 1.0 then 1.5
+                                ' them, times 60 to give a per-minute value. Litres are multiplied
+                                ' by 1000 to give mL and rounded to whole units; e.g. 1.0 then 1.5
                                 ' read 120 s apart gives (0.5 × 1000) / 120 × 60 = 250.
                                 flowrate_value = System.Math.Round(((actual_result_value - prev_result_value) * 1000) / final_duration_value * 60, 0)
                             Else
-                                ' Other units keep the volume as read, rounded to 3 places; e.g.
-                                ' 2.0 gallons over 240 s gives 2.0 / 240 × 60 = 0.5.
+                                ' Other units, mL among them, keep the volume as read, rounded to
+                                ' 3 places; e.g. 2.0 gallons over 240 s gives 2.0 / 240 × 60 = 0.5.
                                 flowrate_value = System.Math.Round((actual_result_value - prev_result_value) / final_duration_value * 60, 3)
                             End If
 
                             If ([Double].TryParse(latest_vol_purge_text, elased_vol_purge)) AndAlso (elasped_value > 0) Then 'if is numeric
-                                If (overall_unit.ToLower.Contains("ml")) Or (overall_unit.ToLower.Contains("mil")) Then
+                                If vol_unit.ToLower.StartsWith("l") Then
                                     ' This is the overall rate since the start: the volume from
                                     ' the split pair over the seconds from curr_pure_date to the
                                     ' pair's date; e.g. 3.0 after 600 s gives 3.0 × 1000 / 600 ×

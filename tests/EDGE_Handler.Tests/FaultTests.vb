@@ -405,6 +405,23 @@ Public Class FaultTests
         Assert.That(Run(AddressOf AlkalinityAt, location, remark), [Is].EqualTo("4 mg/L"))
     End Sub
 
+    Public Shared Function FlowRateOfPurgeReadings() As Object
+        Dim efd = OpenFormat()
+        AddRow(efd.Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1", "sys_sample_code", "S1", "vol_unit", Args()(0))
+        For Each reading In {"100", "150"}
+            AddRow(efd.Tables("FieldResults_v1"), "sys_loc_code", "MW-1", "sys_sample_code", "S1", "fraction", "N", "result_date", New DateTime(2024, 1, 15, 10, CInt(reading) \ 150, 0),
+                   "cas_rn", "VOL_PURGE", "result_value", reading)
+        Next
+        Dim rate = efd.Tables("FieldResults_v1").Select("cas_rn = 'FLOW_RATE'")(0)
+        Return rate("result_value").ToString() & " " & rate("result_unit").ToString()
+    End Function
+
+    <TestCase("mL", "50 mL/min")>
+    <TestCase("L", "50000 mL/min")>
+    Public Sub FlowRateOfMillilitreAndLitreReadings(volumeUnit As String, expected As String)
+        Assert.That(Run(AddressOf FlowRateOfPurgeReadings, volumeUnit), [Is].EqualTo(expected))
+    End Sub
+
     ' EDGE_Handler.TableColumnHandlers.vb
 
     Public Shared Function PurgeTotalsAfterAMove() As Object
