@@ -106,12 +106,13 @@ namespace EDGE.CustomForms.Tests
             Assert.AreEqual(0, sampleCoc.Select().Length);
         }
 
-        [Test]
-        public void CocSelectorSetUpAgainOnAFormatReopenKeepsOneBoxPerGroup()
+        [TestCase(true)]
+        [TestCase(false)]
+        public void CocSelectorSetUpAgainOnAFormatReopenKeepsOneBoxPerGroup(bool withMemberList)
         {
             COCSelector selector = NewCocSelector();
 
-            selector.SetUp(Format, new List<string> { "VOC" }, new List<string>());
+            selector.SetUp(Format, new List<string> { "VOC" }, withMemberList ? new List<string>() : null);
 
             Assert.AreEqual(1, Find<CheckBox>(selector).Count(c => c.Text == "VOC"));
         }

@@ -67,11 +67,12 @@ namespace EDGE.CustomForms.Controls
       if(_edgeFormat != null)
       {
 
-        // If either override list is given, both replace the lists read from the EDD.
+        // If either override list is given, both replace the lists read from the EDD; a list
+        // not given counts as empty.
         if(overrideAnalytesGroups != null || overrideAnalytesMembers != null)
         {
-          analyteGroups = overrideAnalytesGroups;
-          analyteMembers = overrideAnalytesMembers;
+          analyteGroups = overrideAnalytesGroups ?? analyteGroups;
+          analyteMembers = overrideAnalytesMembers ?? analyteMembers;
       }
         else
         {
