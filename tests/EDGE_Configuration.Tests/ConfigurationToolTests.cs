@@ -244,6 +244,21 @@ namespace EDGE_Configuration.Tests
         }
 
         [Test]
+        public void ConfigImportedIntoAFormatWithoutAConfigFile()
+        {
+            string other = Path.Combine(_dir, "other");
+            Directory.CreateDirectory(other);
+            File.WriteAllText(Path.Combine(other, "TestFmt_Config.xml"), "<Config version=\"6.4\"><ITab><name>TabFieldSamples</name></ITab></Config>");
+            File.Delete(FilePath("TestFmt_Config.xml"));
+            Run(f =>
+            {
+                Assert.IsTrue(f.MigrateConfigFile(Path.Combine(other, "TestFmt_Config.xml")));
+                Click(f, "_closeUltraButton");
+            });
+            Assert.AreEqual("TabFieldSamples", XDocument.Load(FilePath("TestFmt_Config.xml")).Root.Element("ITab").Element("name").Value);
+        }
+
+        [Test]
         public void MergeKeepsTheFirstSchemaHeaderAttribute()
         {
             File.WriteAllText(FilePath("TestFmt-enum.xml"), FormatFolder.Enums.Replace("<xs:schema ", "<xs:schema id=\"TestEnums\" "));

@@ -930,8 +930,9 @@ namespace EDGE_Configuration.Forms
                {
                   File.Delete(newFile + ".old");
                }
-               // Save the old file in format of old in case need to restore, copy the file anyways in case the file does not exist for a back-up.
-               File.Copy(newFile, newFile + ".old");
+               // Save the old file in format of old in case need to restore; a format without a config has nothing to back up.
+               if (File.Exists(newFile))
+                  File.Copy(newFile, newFile + ".old");
                //rename selected config -> name of old file
                if (File.Exists(newFile))
                {
@@ -953,8 +954,9 @@ namespace EDGE_Configuration.Forms
                   {
                      File.Delete(newFile + ".old");
                   }
-                  // copy the file anyways in case the file does not exist for a back-up.
-                  File.Copy(newFile, newFile + ".old");
+                  // a format without a config has nothing to back up.
+                  if (File.Exists(newFile))
+                     File.Copy(newFile, newFile + ".old");
                   //rename selected config -> name of old file
                   if (File.Exists(newFile))
                   {
