@@ -98,13 +98,21 @@ namespace SyreRa.EDGE.Extra.Tests
 		{
 			Assert.AreEqual("True\n#casrn|||Temperature|pH\n#units|||C|pH\n02/01/2020 10:00|EQ1||12.3|7.1\n02/01/2020 10:05|EQ1||12.4|7.2",
 				Run("ImportSmarTrollMP", Lines(12, "2", "Location,EQ1", "9", "Created,Temperature (C),pH (pH)", "10", "2020-01-02 10:00:00,12.3,7.1", "11", "2020-01-02 10:05:00,12.4,7.2")));
-			Assert.AreEqual("True\n#loggerid|LG1\n#depth|12.5\n#depth_unit|ft\n#series|Elapsed Time|Pressure|Temperature\n#units|Seconds|PSI|C\n#sys_loc_code|W5|W5\n"
+			Assert.AreEqual("True\n#loggerid|LG1\n#depth|12.5\n#depth_unit|ft\n#series|Elapsed Time|Pressure|Temperature\n#units|Seconds|PSI|C\n#sys_loc_code|W5|W5|W5\n"
 				+ "01/02/2020 10:00:00|0|1.5|12.3\n01/02/2020 10:05:00|300|1.6|12.4",
 				Run("ImportLevelTroll500", Lines(78, "14", "Logger ID,LG1", "15", "Equipment,EQ5", "73", ",12.5ft", "75", "Date and Time,Seconds,Pressure (PSI),Temperature (C)",
 					"76", "2020-01-02 10:00:00,0,1.5,12.3", "77", "2020-01-02 10:05:00,300,1.6,12.4")));
 			Assert.AreEqual("False\n#sys_loc_code|W7|W7|W7\n#loggerid|EQ7\n#series|ET|Pressure|Temp\n#units|sec|psi|C\n01/02/2020 10:00:00|0|1.5|12.3\n01/02/2020 10:05:00|300|1.6|12.4",
 				Run("ImportLevelTroll", Lines(14, "6", "Device\tEQ7", "8", "Chan[1]", "9", "Pressure\tTemp", "10", "Date\tTime\tET (sec)\tpsi\tC",
 					"12", "01/02/20\t10:00:00\t0\t1.5\t12.3", "13", "01/02/20\t10:05:00\t300\t1.6\t12.4")));
+		}
+
+		[TestCase("Depth,", "#depth\n#depth_unit")]
+		[TestCase("", "#depth\n#depth_unit")]
+		public void ImportLevelTroll500KeepsDepthMarkers(string depthLine, string depthRows)
+		{
+			Assert.AreEqual("True\n#loggerid|LG1\n" + depthRows + "\n#series|Elapsed Time|Pressure\n#units|Seconds|PSI\n#sys_loc_code|W5|W5\n01/02/2020 10:00:00|0|1.5",
+				Run("ImportLevelTroll500", Lines(77, "14", "Logger ID,LG1", "15", "Equipment,EQ5", "73", depthLine, "75", "Date and Time,Seconds,Pressure (PSI)", "76", "2020-01-02 10:00:00,0,1.5")));
 		}
 
 		[TestCase("ImportYSI556ProPlus")]

@@ -1709,10 +1709,7 @@ namespace SyreRa.EDGE.Extra.DataLoggers
                 pointer_row[COMMENT_NAME_POSITION] = COMMENT_SERIES;
                 newSeries[COMMENT_NAME_POSITION] = COMMENT_UNITS;
                 depth[COMMENT_NAME_POSITION] = COMMENT_DEPTH;
-                // This overwrites the marker just set on the same row, so depth carries
-                // #depth_unit until the loop below sets the date column. The depthUnit row gets no
-                // column 0 marker.
-                depth[COMMENT_NAME_POSITION] = COMMENT_DEPTH_UNIT;
+                depthUnit[COMMENT_NAME_POSITION] = COMMENT_DEPTH_UNIT;
                 logID[COMMENT_NAME_POSITION] = COMMENT_LOGGER_ID;
                 sys_loc_code[COMMENT_NAME_POSITION] = COMMENT_SYS_LOC_CODE;
 
@@ -1729,7 +1726,7 @@ namespace SyreRa.EDGE.Extra.DataLoggers
 
                 table.Rows.Add(logID);
 
-                for (int i = 0; i < depthunits.Count; ++i)
+                for (int i = COMMENT_DATA_POSITION; i < depthunits.Count; ++i)
                 {
                     if (!depthunits[i].Equals(string.Empty))
                     {
@@ -1741,7 +1738,8 @@ namespace SyreRa.EDGE.Extra.DataLoggers
                         string depthunt = Regex.Replace(wholeColTry, "[^A-Za-z]+", "");
                         depth[COLUMN_DATE] = COMMENT_DEPTH;
                         depthUnit[COLUMN_DATE] = COMMENT_DEPTH_UNIT;
-                        // Field i goes to column i, so field 0 overwrites column 0.
+                        // Field i goes to column i, as in the data rows. Field 0 sits under
+                        // the date and is skipped, so column 0 keeps the marker.
                         depth[i] = depthval;
                         depthUnit[i] = depthunt;
                     }
@@ -1750,8 +1748,9 @@ namespace SyreRa.EDGE.Extra.DataLoggers
                 table.Rows.Add(depth);
                 table.Rows.Add(depthUnit);
 
-                // Series start at column 3 (COMMENT_DATA_POSITION + 2). The location code is
-                // written one column to the left of each series.
+                // Series start at column 3 (COMMENT_DATA_POSITION + 2). A "Seconds" header
+                // moves them one column back and puts Elapsed Time in the column before them.
+                // The location code is written under each series, Elapsed Time included.
                 int tmpint = serie_pos;
                 foreach(string hdr in dataheaders)
                 {
@@ -1779,7 +1778,7 @@ namespace SyreRa.EDGE.Extra.DataLoggers
 
                         pointer_row[COMMENT_DATA_POSITION + tmpint] = wholeColTry;
                         newSeries[COMMENT_DATA_POSITION + tmpint] = dataunit.Substring(openBracketpos + 1, closeBratpos - openBracketpos - 1);
-                        sys_loc_code[COMMENT_DATA_POSITION + tmpint - 1] = paramname;
+                        sys_loc_code[COMMENT_DATA_POSITION + tmpint] = paramname;
                         tmpint++;
 	                }
 	                else if ((!hdr.ToUpper().Contains("DATE AND TIME")) && (hdr.ToUpper().Contains("SECONDS")))
@@ -1787,6 +1786,7 @@ namespace SyreRa.EDGE.Extra.DataLoggers
                         tmpint--;
                         pointer_row[tmpint] = "Elapsed Time";
                         newSeries[tmpint] = "Seconds";
+                        sys_loc_code[tmpint] = paramname;
 
 			        }
                     
