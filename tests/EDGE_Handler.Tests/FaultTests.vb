@@ -329,6 +329,22 @@ Public Class FaultTests
         Assert.That(Run(AddressOf LocationParameterValue, "O'Hare"), [Is].EqualTo("Y"))
     End Sub
 
+    ' EDGE_Handler.RedevelopmentAndInspection.vb
+
+    Public Shared Function TestNameAfterLocation() As Object
+        Dim efd = OpenFormat()
+        SetSetting(efd, "equipmentActivityType", "EQUIP")
+        SetSetting(efd, "equipmentActivityTestname", "TEST_NAME")
+        Dim row = AddRow(efd.Tables("LocationParameter_v1"), "activity_type", "EQUIP", "parameter_code", "TEST_NAME", "measurement_date", Args()(0), "sys_loc_code", "MW-1")
+        Return row("parameter_value").ToString()
+    End Function
+
+    <TestCase("2024-01-15", "MW-1-01152024")>
+    <TestCase(Nothing, "")>
+    Public Sub TestNameBuiltOnceTheLocationAndDateAreSet(measurementDate As String, expected As String)
+        Assert.That(Run(AddressOf TestNameAfterLocation, measurementDate), [Is].EqualTo(expected))
+    End Sub
+
     ' EDGE_Handler.DataLoggerFields.vb
 
     <TestCase("MW-1")>
