@@ -424,9 +424,10 @@ Public Class FaultTests
     Public Shared Function FlowRateOfPurgeReadings() As Object
         Dim efd = OpenFormat()
         AddRow(efd.Tables("WaterLevel_Purge"), "sys_loc_code", "MW-1", "sys_sample_code", "S1", "vol_unit", Args()(0))
-        For Each reading In {"100", "150"}
-            AddRow(efd.Tables("FieldResults_v1"), "sys_loc_code", "MW-1", "sys_sample_code", "S1", "fraction", "N", "result_date", New DateTime(2024, 1, 15, 10, CInt(reading) \ 150, 0),
-                   "cas_rn", "VOL_PURGE", "result_value", reading)
+        Dim readings = {"100", "150"}
+        For minute As Integer = 0 To 1
+            AddRow(efd.Tables("FieldResults_v1"), "sys_loc_code", "MW-1", "sys_sample_code", "S1", "fraction", "N", "result_date", New DateTime(2024, 1, 15, 10, minute, 0),
+                   "cas_rn", "VOL_PURGE", "result_value", readings(minute))
         Next
         Dim rate = efd.Tables("FieldResults_v1").Select("cas_rn = 'FLOW_RATE'")(0)
         Return rate("result_value").ToString() & " " & rate("result_unit").ToString()

@@ -107,11 +107,11 @@ namespace SyreRa.EDGE.Extra.Tests
 					"12", "01/02/20\t10:00:00\t0\t1.5\t12.3", "13", "01/02/20\t10:05:00\t300\t1.6\t12.4")));
 		}
 
-		[TestCase("Depth,", "#depth\n#depth_unit")]
-		[TestCase("", "#depth\n#depth_unit")]
-		public void ImportLevelTroll500KeepsDepthMarkers(string depthLine, string depthRows)
+		[TestCase("Depth,")]
+		[TestCase("")]
+		public void ImportLevelTroll500KeepsDepthMarkers(string depthLine)
 		{
-			Assert.AreEqual("True\n#loggerid|LG1\n" + depthRows + "\n#series|Elapsed Time|Pressure\n#units|Seconds|PSI\n#sys_loc_code|W5|W5\n01/02/2020 10:00:00|0|1.5",
+			Assert.AreEqual("True\n#loggerid|LG1\n#depth\n#depth_unit\n#series|Elapsed Time|Pressure\n#units|Seconds|PSI\n#sys_loc_code|W5|W5\n01/02/2020 10:00:00|0|1.5",
 				Run("ImportLevelTroll500", Lines(77, "14", "Logger ID,LG1", "15", "Equipment,EQ5", "73", depthLine, "75", "Date and Time,Seconds,Pressure (PSI)", "76", "2020-01-02 10:00:00,0,1.5")));
 		}
 
